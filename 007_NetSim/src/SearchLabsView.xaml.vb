@@ -1,0 +1,5 @@
+Class SearchLabsView
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+End Class

@@ -1,0 +1,12 @@
+Option Strict On
+Option Explicit On
+
+Namespace FileAccessServices
+    ''' <summary>
+    ''' It is typed to this call's own completion arguments, so handlers need no cast.
+    ''' </summary>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.1")> _
+    Public Delegate Sub getApplicationFileUpdateCompletedEventHandler(
+        sender As Object,
+        e As getApplicationFileUpdateCompletedEventArgs)
+End Namespace

@@ -1,0 +1,5 @@
+Namespace NetSim.AutomatedRegressionTester.View
+	Partial Public Class RecordPingCommandView
+
+	End Class
+End Namespace

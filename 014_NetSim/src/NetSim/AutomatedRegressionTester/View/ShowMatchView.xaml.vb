@@ -1,0 +1,5 @@
+Namespace NetSim.AutomatedRegressionTester.View
+	Partial Public Class ShowMatchView
+
+	End Class
+End Namespace

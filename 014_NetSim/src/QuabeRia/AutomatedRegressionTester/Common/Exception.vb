@@ -1,0 +1,3 @@
+Namespace QuabeRia.AutomatedRegressionTester.Common
+
+End Namespace

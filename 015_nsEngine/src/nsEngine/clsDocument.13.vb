@@ -1,0 +1,283 @@
+Option Strict Off
+Option Explicit On
+
+Namespace nsEngine
+Partial Public Class clsDocument
+    Inherits AccessLists.DeviceBase
+
+    Public Sub Send_GLBP_Hello(ByVal intNum As Short, ByVal instance As Short)
+        Dim intInterfaceNum As Integer = intNum
+        Dim instanceNum As Integer = instance
+        Dim hsrpGroupList As New List(Of String)
+        Dim newhsrp As New packet_type
+
+
+        If String.IsNullOrEmpty(Router.interface(intInterfaceNum).ip_Address) Then Exit Sub
+        If String.IsNullOrEmpty(Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).ip) Then Exit Sub
+
+
+        ' Hellos are held back until Krang_Time is at least 7 past calculate_master_hold_time. For
+        ' example, with a hold time of 100, sending starts at Krang_Time 107.
+        If Router.interface(intInterfaceNum).calculate_master_hold_time > Krang_Time - 7 Then Exit Sub
+        If Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).Protocol <> "GLBP" Then Exit Sub
+
+        'recalculate
+        Api.GlbpReport.Calculate_Hsrp_VRRP_Master_State(Router, intInterfaceNum, instanceNum)
+
+        If Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).State = "MASTER" Then
+            CalculateGLBPVrfTable(intInterfaceNum, instanceNum)
+        End If
+
+
+        ' The interface's own MAC always goes first, so one copy is sent even with no forwarders.
+        ' Duplicate entries are not removed and each one produces a send.
+        hsrpGroupList.Add(Router.interface(intInterfaceNum).mac_address)
+
+        For Each nextForwarder In Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.fowarders
+            ' When the AVG is not Short, only forwarders whose Description2 is this interface's IP
+            ' are added. When it is Short, only the master adds every forwarder's virtual MAC.
+            If Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG <> TrackStatus.Short Then
+                If nextForwarder.Description2 = Router.interface(intInterfaceNum).ip_Address AndAlso nextForwarder.nextVmac <> "" Then hsrpGroupList.Add(nextForwarder.nextVmac)
+            Else
+                'short so send to the Master
+                If Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).State = "MASTER" AndAlso nextForwarder.nextVmac <> "" Then hsrpGroupList.Add(nextForwarder.nextVmac)
+            End If
+        Next
+
+        newhsrp.Initialize()
+        newhsrp.ip_source_address = Router.interface(intInterfaceNum).ip_Address
+        newhsrp.ip_dest_address = "224.0.0.102"
+        newhsrp.layer3_protocol = "IP"
+        newhsrp.layer4_protocol = "GLBP-HELLO"
+        newhsrp.port_num = "3222"
+        newhsrp.layer2_dest_mac = "FFFF.FFFF.FFFF"
+
+        newhsrp.GLBP_Hello.group_num = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).groupnum
+        newhsrp.GLBP_Hello.group_ip = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).ip
+        newhsrp.GLBP_Hello.group_AVG_enumNum = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG_State.AVG_EnumNum
+        ' The receiver compares auth_password for equality, so both sides must agree on it.
+        If Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).authentication_enabled Then
+            newhsrp.GLBP_Hello.auth_password = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).auth_password
+        End If
+        newhsrp.GLBP_Hello.group_master = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).State = "MASTER"
+        If newhsrp.GLBP_Hello.group_master Then
+            'newhsrp is master
+            newhsrp.GLBP_Hello.Forwarders = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.fowarders
+            For cnt = 0 To newhsrp.GLBP_Hello.Forwarders.Count - 1
+                'Get the master interface in the list and change the AVG to the hello to the correct enumeration
+                If newhsrp.GLBP_Hello.Forwarders(cnt).Remark.ToLower = Router.interface(intInterfaceNum).mac_address.ToLower Then
+                    ' The entry is read, changed and stored back, so the change reaches the list
+                    ' even if entries are value types.
+                    Dim tempForwarder = newhsrp.GLBP_Hello.Forwarders(cnt)
+                    tempForwarder.nextAVG = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG_State.AVG_EnumNum
+                    newhsrp.GLBP_Hello.Forwarders(cnt) = tempForwarder
+                End If
+            Next
+        End If
+        newhsrp.GLBP_Hello.InterfaceMacAddress = Router.interface(intInterfaceNum).mac_address
+        If Router.interface(intInterfaceNum).layer2_protocol = "FRAME-RELAY" Then newhsrp.layer2_protocol = "FRAME-RELAY"
+
+
+        ' Nothing is sent unless the interface is up. The same packet is reused and only
+        ' layer2_address changes per send.
+        If Router.interface(intInterfaceNum).protocol_state = "up" Then
+            For Each member In hsrpGroupList
+                newhsrp.layer2_address = member
+                ' Router is matched without regard to case, but Switch must match case exactly.
+                ' Any other device type sends nothing.
+                If Router.Device_Type.ToLower = "router" Then
+                    Send_Packet_Out_Interface_To_Network(newhsrp, intInterfaceNum)
+                ElseIf Left(Router.Device_Type, 6) = "Switch" Then
+                    If IsDeviceSwitchingOnInterface(Router, intInterfaceNum) Then
+                        Forward_Packet_from_Vlan_Int(intInterfaceNum, newhsrp, Router.interface(intInterfaceNum).vlan)
+                    Else
+                        Send_Packet_Out_Interface_To_Network(newhsrp, intInterfaceNum)
+                    End If
+                End If
+            Next
+        End If
+
+    End Sub
+
+    'triggered state change because received something better
+    Friend Sub Process_GLBP_Hello(ByRef pPacket As packet_type, ByVal int_Num As Short)
+
+        Dim newHSRP As packet_type = pPacket
+        If String.IsNullOrEmpty(Router.interface(int_Num).ip_Address) Then Exit Sub
+        ' Send_GLBP_Hello sends one copy of each hello to the sender's own MAC and one to each
+        ' virtual MAC. Dropping the copies under the 0007.b400. prefix means each hello is
+        ' processed once, through the copy sent to the real interface MAC.
+        If newHSRP.layer2_address.StartsWith("0007.b400.") Then Exit Sub
+
+        Dim ipFoundInForwardTable As Boolean = False
+        If Router.interface(int_Num).hsrp_vrrp_groups_joined_num > 0 Then
+            ' Groups are numbered from 1 to hsrp_vrrp_groups_joined_num.
+            For counter = 1 To Router.interface(int_Num).hsrp_vrrp_groups_joined_num
+                If Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum = newHSRP.GLBP_Hello.group_num Then
+                    ' A hello applies to a group only when both the group number and the password
+                    ' match.
+                    If newHSRP.GLBP_Hello.auth_password = Router.interface(int_Num).hsrp_vrrp_group(counter).auth_password Then
+                        If Router.interface(int_Num).calculate_master_hold_time > Krang_Time - 7 Then GoTo nextGroup
+                        If String.IsNullOrEmpty(Router.interface(int_Num).hsrp_vrrp_group(counter).ip) Then GoTo nextGroup
+                        If String.IsNullOrEmpty(Router.interface(int_Num).hsrp_vrrp_group(counter).ip) Then GoTo nextGroup
+                        If Router.interface(int_Num).hsrp_vrrp_group(counter).State = "INIT" Then GoTo nextGroup
+
+                        ' A non-master that hears from the master logs forwarder ownership changes
+                        ' and then adopts the master's forwarder table.
+                        If newHSRP.GLBP_Hello.group_master = True And Router.interface(int_Num).hsrp_vrrp_group(counter).State <> "MASTER" Then
+                            For Each nextNewForwMac In newHSRP.GLBP_Hello.Forwarders
+                                Dim IsForwFoundInMyEntry = False
+                                For Each nextForwEntry In Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders
+                                    ' Forwarders are matched by forwarder number, and Remark holds
+                                    ' the owning MAC.
+                                    If nextForwEntry.nextForwNum = nextNewForwMac.nextForwNum Then
+                                        IsForwFoundInMyEntry = True
+                                        If nextForwEntry.Remark <> nextNewForwMac.Remark Then
+                                            If nextNewForwMac.Remark = Router.interface(int_Num).mac_address Then
+                                                Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.nextForwNum)
+                                            ElseIf nextForwEntry.Remark = Router.interface(int_Num).mac_address Then
+                                                Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.nextForwNum)
+                                            ElseIf (nextForwEntry.Remark <> "" AndAlso nextNewForwMac.Remark <> "") AndAlso (nextForwEntry.Address2 <> nextNewForwMac.Remark) Then
+                                                If Router.interface(int_Num).hsrp_vrrp_group(counter).State <> "INIT" Then
+                                                    Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.nextForwNum)
+                                                    Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.nextForwNum)
+                                                End If
+                                            End If
+                                        End If
+                                    End If
+                                Next
+                                ' A forwarder number that is new to this table and assigned to
+                                ' this interface starts Active.
+                                If Not IsForwFoundInMyEntry = True AndAlso nextNewForwMac.Remark = Router.interface(int_Num).mac_address Then
+                                    Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextNewForwMac.nextForwNum)
+                                End If
+                            Next
+                            ' The comparison and logging above must run before this clear, because
+                            ' they read the old table. The master's list then replaces the local
+                            ' table in full.
+                            Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders.Clear()
+                            For Each nextForwEntry In newHSRP.GLBP_Hello.Forwarders
+                                Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders.Add(nextForwEntry)
+                            Next
+                        ElseIf Router.interface(int_Num).hsrp_vrrp_group(counter).State = "MASTER" Then
+                            For cnt = 0 To Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders.Count - 1
+                                Dim tempForwarder = Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt)
+                                If Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt).Remark = newHSRP.GLBP_Hello.InterfaceMacAddress Then
+                                    ipFoundInForwardTable = True
+                                    tempForwarder.Description2 = newHSRP.ip_source_address
+                                    tempForwarder.nextAVG = newHSRP.GLBP_Hello.group_AVG_enumNum
+                                ElseIf Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt).Address2 = newHSRP.GLBP_Hello.InterfaceMacAddress Then
+                                    ipFoundInForwardTable = True
+                                    'Mac Address is new, add it and check which one goes active
+                                    If Not newHSRP.GLBP_Hello.group_AVG_enumNum.IsShort Then
+                                        tempForwarder.Description2 = newHSRP.ip_source_address
+                                        tempForwarder.Remark = newHSRP.GLBP_Hello.InterfaceMacAddress
+                                        'forwarder num - if matches my mac switch to listen
+                                        If Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt).Remark = Router.interface(int_Num).mac_address Then
+                                            Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, tempForwarder.nextForwNum)
+                                        End If
+                                    End If
+                                End If
+                                ' Every entry is written back, changed or not.
+                                Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt) = tempForwarder
+                            Next
+                            ' A sender MAC found in no entry gets a new forwarder in the Short
+                            ' state.
+                            If Not ipFoundInForwardTable Then
+                                Dim newForwarder = New ConfigEntry
+                                newForwarder.Remark = newHSRP.GLBP_Hello.InterfaceMacAddress
+                                ' counter is the group's array index, which is what the function
+                                ' indexes by.
+                                newForwarder.nextForwNum = CreateNewGlbpForwarderNumber(counter, int_Num)
+                                ' The virtual MAC is the prefix, the group number as two hex
+                                ' digits and the forwarder number as two digits. For example,
+                                ' group 10 with forwarder 3 gives 0007.b400.0a03.
+                                newForwarder.nextVmac = "0007.b400." & String.Format("{0:x2}", CInt(Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum)) & newForwarder.nextForwNum.ToString("00")
+
+                                newForwarder.State = ScopeKind.Short
+                                newForwarder.Description2 = newHSRP.ip_source_address
+                                newForwarder.nextAVG = newHSRP.GLBP_Hello.group_AVG_enumNum
+                                Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders.Add(newForwarder)
+                            End If
+                        End If
+
+                    End If
+                End If
+nextGroup:
+            Next
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' This returns the highest existing forwarder number plus one, and 1 for an empty table. Gaps
+    ''' left by removed numbers are never reused.
+    ''' </summary>
+    Private Function CreateNewGlbpForwarderNumber(ByVal glbpGroupNum As Integer, ByVal interfaceNum As Integer) As String
+
+        Dim myNum = 0
+        For Each nextForwarder In Router.interface(interfaceNum).hsrp_vrrp_group(glbpGroupNum).GLBP.fowarders
+            If nextForwarder.nextForwNum > myNum Then myNum = nextForwarder.nextForwNum
+        Next
+        Return myNum + 1
+    End Function
+
+    Public Sub Send_Hsrp_Vrrp_hello(ByRef int_num As Short, ByRef instance As Short)
+
+        Dim newHSRP As New packet_type
+        newHSRP.Initialize()
+        Dim hsrpGroupList As New List(Of String)
+        If String.IsNullOrEmpty(Router.interface(int_num).ip_Address) Then Exit Sub
+        If Router.interface(int_num).calculate_master_hold_time > Krang_Time - 7 Then Exit Sub
+        'Only send hello if interface is up
+
+        newHSRP.ip_dest_address = "224.0.0.2"
+        newHSRP.layer3_protocol = "IP"
+        newHSRP.layer4_protocol = "HSRP-VRRP-HELLO"
+        newHSRP.port_num = "1985"
+        newHSRP.layer2_dest_mac = "FFFF.FFFF.FFFF"
+        Dim interfaceNum = int_num
+        newHSRP.ip_source_address = Trim$(Router.interface(interfaceNum).ip_Address)
+        newHSRP.source_interface = Router.interface(interfaceNum).interface_name_pretty
+
+        If Router.interface(interfaceNum).layer2_protocol = "FRAME-RELAY" Then newHSRP.layer2_protocol = "FRAME-RELAY"
+        ' glbpShowAuthDebug is set only on ticks that are multiples of 5, such as 0, 5 and 10.
+        If Krang_Time Mod 5 = 0 Then
+            newHSRP.glbpShowAuthDebug = True
+        End If
+        Dim tempInterfaceNum = interfaceNum
+        newHSRP.layer2_address = Router.interface(tempInterfaceNum).mac_address
+        ' With no joined groups, nothing is sent.
+        If Router.interface(tempInterfaceNum).hsrp_vrrp_groups_joined_num > 0 Then
+
+            ' ReDim gives indices 0 to joined_num, matching the 1-based group numbering.
+            ReDim newHSRP.hsrp_vrrp_group(Router.interface(tempInterfaceNum).hsrp_vrrp_groups_joined_num)
+            Array.Copy(Router.interface(tempInterfaceNum).hsrp_vrrp_group, newHSRP.hsrp_vrrp_group, Router.interface(tempInterfaceNum).hsrp_vrrp_group.Count)
+            newHSRP.hsrp_vrrp_groups_joined_num = Router.interface(tempInterfaceNum).hsrp_vrrp_groups_joined_num
+            Dim tempInstance As Short
+            For tempInstance = 1 To Router.interface(tempInterfaceNum).hsrp_vrrp_groups_joined_num
+                ' Each group's priority in the hello is the value Return_HSRP_VRRP_Priority gives
+                ' at send time.
+                newHSRP.hsrp_vrrp_group(tempInstance).priority = Return_HSRP_VRRP_Priority(Router, tempInterfaceNum, tempInstance)
+            Next
+
+            If Router.Device_Type.ToLower = "router" Then
+                ' Only the router path checks protocol_state, and the switch path sends
+                ' regardless.
+                If Router.interface(tempInterfaceNum).protocol_state = "up" Then
+                    Send_Packet_Out_Interface_To_Network(newHSRP, tempInterfaceNum)
+                End If
+            ElseIf Left(Router.Device_Type, 6) = "Switch" Then
+                If IsDeviceSwitchingOnInterface(Router, tempInterfaceNum) Then
+                    Forward_Packet_from_Vlan_Int(tempInterfaceNum, newHSRP, Router.interface(tempInterfaceNum).vlan)
+                Else 'in no switching then is probably a remote switch port
+                    Send_Packet_Out_Interface_To_Network(newHSRP, tempInterfaceNum)
+                End If
+            End If
+        End If
+
+
+    End Sub
+
+End Class
+End Namespace
