@@ -184,7 +184,7 @@ Partial Public Class LabGrader
         ' DisplayMode is changed only when this setting is on. Otherwise the value already
         ' held by mDisplaySettings is kept.
         If Common.MyUserSettings.GradeShowOnlyMissing Then
-            mDisplaySettings.DisplayMode = LabResultsParameters.DisplayModeEnum.MissingOnly
+            mDisplaySettings.DisplayMode = DisplayParameters.DisplayModeEnum.OnlyMissing
         End If
     End Sub 'InitializeDisplaySettings()
 

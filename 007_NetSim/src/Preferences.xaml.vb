@@ -122,7 +122,7 @@ Partial Public Class Preferences
         Me.GradeShowOnlyMissing.IsChecked = Me.mUserSettings.GradeShowOnlyMissing
         Me.GradeHighlightExtra.IsChecked = Me.mUserSettings.GradeHighlightExtra
         Me.GradeHighlightMissing.IsChecked = Me.mUserSettings.GradeHighlightMissing
-        If Me.mUserSettings.GradeResultsViewer = LabResultsParameters.ResultsViewerEnum.Browser Then
+        If Me.mUserSettings.GradeResultsViewer = LabResultsParameters.ResultsViewerEnum.UnifiedPane Then
             Me.LabResultsViewerType.SelectedIndex = 0
         Else
             Me.LabResultsViewerType.SelectedIndex = 1
@@ -195,7 +195,7 @@ Partial Public Class Preferences
         Me.mUserSettings.GradeHighlightExtra = Me.GradeHighlightExtra.IsChecked
         Me.mUserSettings.GradeHighlightMissing = Me.GradeHighlightMissing.IsChecked
         If Me.LabResultsViewerType.SelectedIndex = 0 Then
-            Me.mUserSettings.GradeResultsViewer = LabResultsParameters.ResultsViewerEnum.Browser
+            Me.mUserSettings.GradeResultsViewer = LabResultsParameters.ResultsViewerEnum.UnifiedPane
         Else
             Me.mUserSettings.GradeResultsViewer = LabResultsParameters.ResultsViewerEnum.SplitPane
         End If
