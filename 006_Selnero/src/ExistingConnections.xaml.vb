@@ -217,8 +217,8 @@ Partial Public Class ExistingConnections
 				Select Case oConnection.ConnectorType.ToLower
 					Case ConnectorTypes.Serial.ToString.ToLower
 						'Set the interface choices
-						Dim objLocalSerial As SerialInterface = CType(oLocalDevice.Item(Me.m_SelectedLocalInterface.Caption), SerialInterface)
-						Dim objRemoteSerial As SerialInterface = CType(oRemoteDevice.Item(Me.m_SelectedRemoteInterface.Caption), SerialInterface)
+						Dim objLocalSerial As SerialInterface = CType(oLocalDevice.GetThisInterface(Me.m_SelectedLocalInterface.Caption), SerialInterface)
+						Dim objRemoteSerial As SerialInterface = CType(oRemoteDevice.GetThisInterface(Me.m_SelectedRemoteInterface.Caption), SerialInterface)
 
 						' IsChecked is a nullable Boolean; when it is Nothing, neither branch
 						' runs and no DCE commands are recorded.
@@ -243,14 +243,14 @@ Partial Public Class ExistingConnections
 
 					Case ConnectorTypes.ISDN.ToString.ToLower
 						'Set the local device's data
-						Dim objLocalBri As BriInterface = CType(oLocalDevice.Item(Me.m_SelectedLocalInterface.Caption), BriInterface)
+						Dim objLocalBri As BriInterface = CType(oLocalDevice.GetThisInterface(Me.m_SelectedLocalInterface.Caption), BriInterface)
 						' SelectedValue must not be Nothing here, or ToString throws; this
 						' happens when no switch type is selected.
 						Dim cmdSetLocalBri As New Command_SetInterfaceISDNSettings(objLocalBri, Me.txtDialerString_Node1.Text, Me.txtSPID1_Node1.Text, Me.txtSPID2_Node1.Text, Me.cboISDNSwitchType.SelectedValue.ToString, False)
 						.InsertCommand(cmdSetLocalBri)
 
 						'Set the remote device's data
-						Dim objRemoteBri As BriInterface = CType(oRemoteDevice.Item(Me.m_SelectedRemoteInterface.Caption), BriInterface)
+						Dim objRemoteBri As BriInterface = CType(oRemoteDevice.GetThisInterface(Me.m_SelectedRemoteInterface.Caption), BriInterface)
 						Dim cmdSetRemoteBri As New Command_SetInterfaceISDNSettings(objRemoteBri, Me.txtDialerString_Node2.Text, Me.txtSPID1_Node2.Text, Me.txtSPID2_Node2.Text, Me.cboISDNSwitchType.SelectedValue.ToString, False)
 						.InsertCommand(cmdSetRemoteBri)
 				End Select

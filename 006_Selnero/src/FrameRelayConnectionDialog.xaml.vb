@@ -107,7 +107,7 @@ Partial Public Class FrameRelayConnectionDialog : Inherits Window
             ' Setting the router here raises SelectionChanged, which rebuilds this node's
             ' interface list from the free serial interfaces only. The node's own interface is
             ' connected, so the loop below has to add it before it can be selected.
-            GetSourceRouterComboBox(N).SelectedValue = _Cloud.Item(N).Caption
+            GetSourceRouterComboBox(N).SelectedValue = _Cloud.Node(N).Caption
             ' A cloud of n nodes holds n - 1 DLCIs per node, one for each other node.
             For D As Integer = 1 To _Cloud.NumberOfNodes - 1
                 GetDLCITextBox(N, D).Text = _Cloud.DLCI(N, D)

@@ -13,7 +13,7 @@ Namespace NetworkDesigner.Connectors
 ''' inner canvas holds the bolt and is rotated to follow the first axis.
 ''' </summary>
 Public Class SerialLink
-    Inherits Canvas
+    Inherits Link
 
     Private m_ID As Integer
     Public ReadOnly Property ID() As Integer

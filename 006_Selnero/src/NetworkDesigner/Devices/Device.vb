@@ -564,7 +564,7 @@ Namespace NetworkDesigner.Devices
                 If Not ConnectorData Is Nothing Then
                     ConnectorData.Delete()
                 End If
-                If DeviceType.ToString.ToString = DeviceTypes.Cloud.ToString.ToLower Then
+                If DeviceType.ToString.ToLower = DeviceTypes.Cloud.ToString.ToLower Then
                     m_ParentTopology.DeleteFrameRelayConnector(m_ID)
                 End If
             Next

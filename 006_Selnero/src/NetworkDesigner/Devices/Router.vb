@@ -52,9 +52,9 @@ Public Class Router
             ' so a count of 0 installs nothing.
             For loopIndex = m_InitialPortNumber To upperRange - m_IndexOffset
                 Select Case _InterfaceType
-                    Case Interfaces.InterfaceTypes.BRI
+                    Case NetworkDesigner.Interfaces.InterfaceTypes.BRI
                         tempDeviceInterface = New Interfaces.BriInterface(Me, -1, slot, loopIndex)
-                    Case Interfaces.InterfaceTypes.FastEthernet
+                    Case NetworkDesigner.Interfaces.InterfaceTypes.FastEthernet
                         Select Case Series
                             Case "2600", "2800"
                                 ' 2600 and 2800 FastEthernet ports always get a slot. A bare count
@@ -64,7 +64,7 @@ Public Class Router
                                 End If
                         End Select
                         tempDeviceInterface = New Interfaces.FastEthernetInterface(Me, -1, slot, loopIndex)
-                    Case Interfaces.InterfaceTypes.Serial
+                    Case NetworkDesigner.Interfaces.InterfaceTypes.Serial
                         Select Case Series
                             Case "2600"
                                 '2600 Series devices have one module per slot.
@@ -80,11 +80,11 @@ Public Class Router
                         ' Only serial interfaces receive the parsed module. Every other type
                         ' passes -1.
                         tempDeviceInterface = New Interfaces.SerialInterface(Me, module_Renamed, slot, loopIndex)
-                    Case Interfaces.InterfaceTypes.GigabitEthernet
+                    Case NetworkDesigner.Interfaces.InterfaceTypes.GigabitEthernet
                         tempDeviceInterface = New Interfaces.GigabitEthernetInterface(Me, -1, slot, loopIndex)
-                    Case Interfaces.InterfaceTypes.Ethernet
+                    Case NetworkDesigner.Interfaces.InterfaceTypes.Ethernet
                         tempDeviceInterface = New Interfaces.EthernetInterface(Me, -1, slot, loopIndex)
-                    Case Interfaces.InterfaceTypes.Console
+                    Case NetworkDesigner.Interfaces.InterfaceTypes.Console
                         ' Console ports ignore any parsed slot.
                         tempDeviceInterface = New Interfaces.ConsoleInterface(Me, -1, -1, loopIndex)
                 End Select
@@ -138,12 +138,12 @@ Public Class Router
         End Select
 
         SetCoordinates(Me, New Point(_XPos, _Ypos))
-        InstallRouterInterfaces(Interfaces.InterfaceTypes.BRI, Bri)
-        InstallRouterInterfaces(Interfaces.InterfaceTypes.FastEthernet, _FastEthernet)
-        InstallRouterInterfaces(Interfaces.InterfaceTypes.Serial, _Serial)
-        InstallRouterInterfaces(Interfaces.InterfaceTypes.Ethernet, _Ethernet)
-        InstallRouterInterfaces(Interfaces.InterfaceTypes.GigabitEthernet, _GigabitEthernet)
-        InstallRouterInterfaces(Interfaces.InterfaceTypes.Console, _Console)
+        InstallRouterInterfaces(NetworkDesigner.Interfaces.InterfaceTypes.BRI, Bri)
+        InstallRouterInterfaces(NetworkDesigner.Interfaces.InterfaceTypes.FastEthernet, _FastEthernet)
+        InstallRouterInterfaces(NetworkDesigner.Interfaces.InterfaceTypes.Serial, _Serial)
+        InstallRouterInterfaces(NetworkDesigner.Interfaces.InterfaceTypes.Ethernet, _Ethernet)
+        InstallRouterInterfaces(NetworkDesigner.Interfaces.InterfaceTypes.GigabitEthernet, _GigabitEthernet)
+        InstallRouterInterfaces(NetworkDesigner.Interfaces.InterfaceTypes.Console, _Console)
 
         ' DCE is applied only after the serial ports exist, because SetDCE finds them by name.
         ' "-1" and "" both mean no DCE ports.
@@ -242,7 +242,7 @@ Public Class Router
             module_Renamed = -1
             slot = -1
             portNumber = -1
-            lookupString = Interfaces.InterfaceTypes.Serial.ToString
+            lookupString = NetworkDesigner.Interfaces.InterfaceTypes.Serial.ToString
             'The last value represents the port numbers that we want to install.
             portNumber = CInt(rangeObjects(UBound(rangeObjects)))
 

@@ -45,23 +45,23 @@ Public Class [Switch]
             Dim rawGigabitEthernetInterfaces As String() = Split(m_GigabitEthernet, ",")
             Dim rawEthernetInterfaces As String() = Split(m_Ethernet, ",")
             For loopIndex As Integer = 0 To rawFastEthernetInterfaces.Length - 1
-                InstallSwitchInterfaces(Interfaces.InterfaceTypes.FastEthernet, rawFastEthernetInterfaces(loopIndex))
+                InstallSwitchInterfaces(NetworkDesigner.Interfaces.InterfaceTypes.FastEthernet, rawFastEthernetInterfaces(loopIndex))
                 If loopIndex < rawEthernetInterfaces.Length Then
-                    InstallSwitchInterfaces(Interfaces.InterfaceTypes.Ethernet, rawEthernetInterfaces(loopIndex))
+                    InstallSwitchInterfaces(NetworkDesigner.Interfaces.InterfaceTypes.Ethernet, rawEthernetInterfaces(loopIndex))
                 End If
                 If loopIndex < rawGigabitEthernetInterfaces.Length Then
-                    InstallSwitchInterfaces(Interfaces.InterfaceTypes.GigabitEthernet, rawGigabitEthernetInterfaces(loopIndex))
+                    InstallSwitchInterfaces(NetworkDesigner.Interfaces.InterfaceTypes.GigabitEthernet, rawGigabitEthernetInterfaces(loopIndex))
                 End If
             Next
         Else
-            InstallSwitchInterfaces(Interfaces.InterfaceTypes.FastEthernet, _FastEthernet)
-            InstallSwitchInterfaces(Interfaces.InterfaceTypes.Ethernet, _Ethernet)
-            InstallSwitchInterfaces(Interfaces.InterfaceTypes.GigabitEthernet, _GigabitEthernet)
+            InstallSwitchInterfaces(NetworkDesigner.Interfaces.InterfaceTypes.FastEthernet, _FastEthernet)
+            InstallSwitchInterfaces(NetworkDesigner.Interfaces.InterfaceTypes.Ethernet, _Ethernet)
+            InstallSwitchInterfaces(NetworkDesigner.Interfaces.InterfaceTypes.GigabitEthernet, _GigabitEthernet)
         End If
 
         ' Console is installed after the data ports. Its start index stays 0, so a count of 1
         ' gives console port 0.
-        InstallSwitchInterfaces(Interfaces.InterfaceTypes.Console, _Console)
+        InstallSwitchInterfaces(NetworkDesigner.Interfaces.InterfaceTypes.Console, _Console)
         GenerateContextMenu()
         m_ID = m_ParentTopology.AddChild(Me)
         m_txbSeries.Text = "Series: " + Series
@@ -96,19 +96,19 @@ Public Class [Switch]
         ' including Console, starts at 0. FastEthernet on model 1912 starts at 26, so "2" gives
         ' ports 26 and 27.
         Select Case _InterfaceType
-            Case Interfaces.InterfaceTypes.FastEthernet
+            Case NetworkDesigner.Interfaces.InterfaceTypes.FastEthernet
                 Select Case Model
                     Case "1912"
                         startIndex = 26
                     Case Else
                         startIndex = m_InitialPortNumber
                 End Select
-            Case Interfaces.InterfaceTypes.Ethernet
+            Case NetworkDesigner.Interfaces.InterfaceTypes.Ethernet
                 Select Case Model
                     Case "7961"
                         startIndex = m_InitialPortNumber
                 End Select
-            Case Interfaces.InterfaceTypes.GigabitEthernet
+            Case NetworkDesigner.Interfaces.InterfaceTypes.GigabitEthernet
                 Select Case Series
                     Case "2900", "3500", "3700"
                         startIndex = m_InitialPortNumber
@@ -148,22 +148,22 @@ Public Class [Switch]
                 lastIndex = startIndex + upperRange - 1
                 For loopIndex = startIndex To lastIndex
                     Select Case _InterfaceType
-                        Case Interfaces.InterfaceTypes.FastEthernet
+                        Case NetworkDesigner.Interfaces.InterfaceTypes.FastEthernet
                             Select Case Series
                                 Case "3700"
                                     If slot = -1 Then slot = 0
                             End Select
                             Dim tempInterface As New Interfaces.FastEthernetInterface(Me, module_Renamed, slot, loopIndex)
-                        Case Interfaces.InterfaceTypes.GigabitEthernet
+                        Case NetworkDesigner.Interfaces.InterfaceTypes.GigabitEthernet
                             Select Case Series
                                 Case "3700"
                                     If slot = -1 Then slot = 0
                             End Select
                             Dim tempInterface As New Interfaces.GigabitEthernetInterface(Me, module_Renamed, slot, loopIndex)
-                        Case Interfaces.InterfaceTypes.Ethernet
+                        Case NetworkDesigner.Interfaces.InterfaceTypes.Ethernet
                             ' Ethernet ports never get a module, even when the entry supplies one.
                             Dim tempInterface As New Interfaces.EthernetInterface(Me, -1, slot, loopIndex)
-                        Case Interfaces.InterfaceTypes.Console
+                        Case NetworkDesigner.Interfaces.InterfaceTypes.Console
                             Dim tempInterface As New Interfaces.ConsoleInterface(Me, -1, -1, loopIndex)
                     End Select
                 Next loopIndex
@@ -176,13 +176,13 @@ Public Class [Switch]
             lastIndex = startIndex + upperRange - 1
             For loopIndex = startIndex To lastIndex
                 Select Case _InterfaceType
-                    Case Interfaces.InterfaceTypes.FastEthernet
+                    Case NetworkDesigner.Interfaces.InterfaceTypes.FastEthernet
                         Dim tempInterface As New Interfaces.FastEthernetInterface(Me, -1, slot, loopIndex)
-                    Case Interfaces.InterfaceTypes.GigabitEthernet
+                    Case NetworkDesigner.Interfaces.InterfaceTypes.GigabitEthernet
                         Dim tempInterface As New Interfaces.GigabitEthernetInterface(Me, -1, slot, loopIndex)
-                    Case Interfaces.InterfaceTypes.Ethernet
+                    Case NetworkDesigner.Interfaces.InterfaceTypes.Ethernet
                         Dim tempInterface As New Interfaces.EthernetInterface(Me, -1, slot, loopIndex)
-                    Case Interfaces.InterfaceTypes.Console
+                    Case NetworkDesigner.Interfaces.InterfaceTypes.Console
                         Dim tempInterface As New Interfaces.ConsoleInterface(Me, -1, -1, loopIndex)
                 End Select
             Next loopIndex

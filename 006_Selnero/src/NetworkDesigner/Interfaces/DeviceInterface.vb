@@ -46,7 +46,7 @@ Namespace NetworkDesigner.Interfaces
             End If
         End Sub
 
-        Default Public Property ActiveConnectorData(Optional ByVal _EnableConnector As Boolean = False) As ConnectorData
+        Default Public Property ActiveConnectorData(ByVal _EnableConnector As Boolean) As ConnectorData
             Get
                 Return m_CurrentActiveConnectorData
             End Get

@@ -31,8 +31,8 @@ Namespace NetworkDesigner.Miscellaneous
         ''' Single instances shared by every caller, created with the class's shared fields rather
         ''' than once per use.
         ''' </summary>
-        Public Shared NewConnectionsDialog As New NewConnectionsDialog
-        Public Shared ExistingConnectionsDialog As New ExistingConnectionsDialog
+        Public Shared NewConnectionsDialog As New NewConnections
+        Public Shared ExistingConnectionsDialog As New ExistingConnections
         Public Shared FrameRelayConnectionsDialog As New FrameRelayConnectionDialog
 #End Region
 

@@ -437,7 +437,7 @@ Namespace NetworkDesigner.TopologyManagement
                                         End If
                                     Next
                                     For index As Integer = 1 To .NumOfDevices
-                                        _listOfOutputStuff.Add("dev" & CStr(index) & "name=" & GetDeviceID(l_ListOfAllNameIdPairs, .Item(index).Caption))
+                                        _listOfOutputStuff.Add("dev" & CStr(index) & "name=" & GetDeviceID(l_ListOfAllNameIdPairs, .Node(index).Caption))
                                         _listOfOutputStuff.Add("dev" & CStr(index) & "interface=" & .InterfaceOnThisNode(index).Caption)
                                     Next
                                     Dim l_LineIndex As Integer = 1

@@ -1,0 +1,56 @@
+Imports System.IO
+Imports System.Xml.Serialization
+Imports Selnero
+Imports Selnero.NetworkDesigner.Miscellaneous
+
+Public Class DeviceCatalogueTests
+
+    <Fact>
+    Public Sub DeviceSeriesComparer_PutsNumbersFirstInNumericOrder()
+        Dim series As New List(Of String) From {"generic", "2600", "IP Phone", "800", "10", "Generic2"}
+        series.Sort(New DeviceSeriesComparer)
+        Assert.Equal({"10", "800", "2600", "generic", "Generic2", "IP Phone"}, series.ToArray)
+        Assert.Equal(0, New DeviceSeriesComparer().Compare("ip phone", "IP PHONE"))
+    End Sub
+
+    <Fact>
+    Public Sub NVDataTable_IsOneCatalogueWithTheIsdnSwitchTypes()
+        Dim catalogue As NVDataTable = NVDataTable.GetInstance
+        Assert.Same(catalogue, NVDataTable.GetInstance)
+        ' The query the connection dialogs fill their ISDN switch type lists with.
+        Dim switchTypes = From row As NVDataRow In catalogue Where row.Series = "ISDN" Select row.Model
+        Assert.Contains("basic-5ess", switchTypes)
+        Assert.Equal(8, switchTypes.Count)
+        Dim router As NVDataRow = catalogue.Single(Function(r) r.Model = "2620")
+        Assert.Equal({"2600", "Router"}, {router.Series, router.DeviceType})
+        Assert.Equal({1, 1, 2, 3, 2, 1}, {router.DefaultFastEthernetInterfaces, router.DefaultConsoleInterfaces, router.Slots,
+                                          router.NumberOfOptions, router.SerialInterfacesOnOptionOne, router.BriInterfacesOnOptionTwo})
+        Assert.True(router.CiscoModel)
+    End Sub
+
+    <Fact>
+    Public Sub CreateDataSet_ListsEachSeriesInOrderWithItsModels()
+        Dim ds As DataSet = DeviceDataProvider.CreateDataSet
+        Dim series As DataTable = ds.Tables("Series")
+        Dim names = series.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Name"))).ToList
+        Assert.Equal({"1900 Series", "2600 Series", "2800 Series", "2900 Series", "3500 Series", "3700 Series", "WinPC", "IP Phone"}, names.ToArray)
+        Dim series2600 As DataRow = series.Rows.Cast(Of DataRow).Single(Function(r) CStr(r("Name")) = "2600 Series")
+        Assert.Equal("Router", CStr(series2600("DeviceTypeID")))
+        Dim models = series2600.GetChildRows("SeriesToDevices").Select(Function(r) CStr(r("Name"))).ToArray
+        Assert.Equal({"2620", "2621"}, models)
+    End Sub
+
+    <Fact>
+    Public Sub RecentDevice_KeepsItsDeviceSelectionThroughXml()
+        Dim device As New RecentDevice With {.Name = "2620", .DeviceType = "Router",
+            .DeviceData = New DeviceSelection With {.Device = "2620", .NumberOfOptions = 2, .SelectedOptions = New List(Of String) From {"0", "1"}}}
+        Dim serializer As New XmlSerializer(GetType(List(Of RecentDevice)))
+        Dim writer As New StringWriter
+        serializer.Serialize(writer, New List(Of RecentDevice) From {device})
+        Dim copy As RecentDevice = CType(serializer.Deserialize(New StringReader(writer.ToString)), List(Of RecentDevice))(0)
+        Assert.Equal("Router", copy.DeviceType)
+        Assert.Equal(2, copy.DeviceData.NumberOfOptions)
+        Assert.Equal({"0", "1"}, copy.DeviceData.SelectedOptions.ToArray)
+    End Sub
+
+End Class
