@@ -27,6 +27,9 @@ Public Class DataManagement
     Public Enum RDBMS_Enum
         SQLCE
         SQL_SERVER
+        ' Names the callers use for the SQL CE setup (its stand-in keeps the data in SQLite).
+        SqlServerCE35 = SQLCE
+        SQLite = SQLCE
     End Enum
 
     ' Use context to test connection to database
@@ -148,27 +151,27 @@ Public Class DataManagement
         ' changes they make to it are seen by every later caller.
         If mMinimumProductSkus Is Nothing Then
             mMinimumProductSkus = New List(Of String)
-            mMinimumProductSkus.AddRange(GetStandardSkus())
-            mMinimumProductSkus.AddRange(GetCoursewareSkus())
+            mMinimumProductSkus.AddRange(GetStandardTreeSkus())
+            mMinimumProductSkus.AddRange(GetCoursewareTreeSkus())
         End If
 
         Return mMinimumProductSkus
 
     End Function
 
-    Public Shared Function GetStandardSkus() As List(Of String)
+    Public Shared Function GetStandardTreeSkus() As List(Of String)
 
         Return New List(Of String)(New String() {"CIS-NS-DEMO", "CIS-NS-100101-02", "CIS-NS-200120-02", "CIS-NS-CCNP-06"})
 
     End Function
 
-    Public Shared Function GetCoursewareSkus() As List(Of String)
+    Public Shared Function GetCoursewareTreeSkus() As List(Of String)
 
         Return New List(Of String)(New String() {"CIS-NS-LP-CW-100101-01", "CIS-NS-LP-CW-200101-01"})
 
     End Function
 
-    Public Shared Function GetExpansionSkus() As List(Of String)
+    Public Shared Function GetExpansionTreeSkus() As List(Of String)
 
         Return New List(Of String)(New String() {"CIS-NS-MH-100101-01", "CIS-NS-MH-200101-01", "CIS-NS-MH-200120-01"})
 
@@ -864,6 +867,21 @@ Public Class DataManagement
         Return lReturn
 
     End Function
+
+    ''' <summary>
+    ''' The simulation of each lab in the database, as GetSimByLabID builds it, with DBLabID set
+    ''' to the lab's ID. Each one is built when the enumeration reaches it.
+    ''' </summary>
+    Public ReadOnly Property Sim_DB As IEnumerable(Of Sim)
+        Get
+            Return mContext.Labs.Select(Function(l) l.ID).ToList.Select(
+                Function(id)
+                    Dim lSim As Sim = GetSimByLabID(id)
+                    lSim.DBLabID = id
+                    Return lSim
+                End Function)
+        End Get
+    End Property
 
     Public Function GetLabPackByID(pLabPackID As Guid) As LabPack
 

@@ -325,6 +325,14 @@ Public Class Lab
         End If
     End Sub
 
+    ''' <summary>
+    ''' A lab as placed in a section: the link carries its lock state and its ordinal there.
+    ''' </summary>
+    Friend Sub New(ByRef pSectionLab As Entities.SectionLab)
+        Me.New(pSectionLab.Lab, True)
+        mLabToSectionEntity = pSectionLab
+    End Sub
+
 #End Region
 
 #Region "Methods"
