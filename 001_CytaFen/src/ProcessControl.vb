@@ -143,10 +143,6 @@ Public Class ProcessControl
         Try
 
             If LaunchableProcessRunning = False Then
-                If LaunchableProcess Is Nothing Then
-                    LaunchableProcess = New Process
-
-                End If
                 processStartupInfo = New ProcessStartInfo()
                 processStartupInfo.WindowStyle = windowStyle
 

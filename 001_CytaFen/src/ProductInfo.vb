@@ -28,6 +28,7 @@ Public Class ProductInfo
         _name = name
         _activated = activated
         _responseCode = responseCode
+        _description = description
     End Sub
 
     ''' <summary>
@@ -80,10 +81,12 @@ Public Class ProductInfo
     End Property
 
     ''' <summary>
-    ''' Members start at 1, so an unset value of 0 matches neither.
+    ''' Members start at 1, so an unset value of 0 matches neither. LicensedAccessPrivledge is the
+    ''' engine's name for APPLICATION.
     ''' </summary>
     Public Enum ProductTypeEnum
         APPLICATION = 1
         CONTENT = 2
+        LicensedAccessPrivledge = APPLICATION
     End Enum
 End Class

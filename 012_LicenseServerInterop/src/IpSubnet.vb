@@ -1,7 +1,6 @@
 Imports System.Runtime.InteropServices
 
 <ComClass(IpSubnet.ClassId, IpSubnet.InterfaceId, IpSubnet.EventsId)> _
-<ClassInterface(ClassInterfaceType.None)> _
 Public Class IpSubnet
 #Region "COM GUIDs"
     Public Const ClassId As String = "7402A158-2EF0-4C2B-8BC9-04A6BC0056E7"

@@ -5,7 +5,6 @@ Imports System.Runtime.Serialization
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports System.Runtime.InteropServices
 
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass(LicenseServerReporting.ClassId, LicenseServerReporting.InterfaceId, LicenseServerReporting.EventsId)> _
 Public Class LicenseServerReporting
 #Region "COM GUIDs"
@@ -24,7 +23,7 @@ Public Class LicenseServerReporting
             Return False
         End If
         Try
-            Dim ls As New netsimReporting.NetsimReporting()
+            Dim ls As New netsimReportingLocal.NetsimReporting()
             Dim reportBytes() As Byte
             Dim MyByteArray(2048) As Byte
             Dim bytesread As Integer = 0
@@ -209,7 +208,7 @@ Public Class LicenseServerReporting
 
         Try
             Dim shutdownStatus As Integer
-            Dim ls As New netsimReporting.NetsimReporting()
+            Dim ls As New netsimReportingLocal.NetsimReporting()
             shutdownStatus = ls.shutdownLicenseServer(username, password, corpcode)
             log.debug("webservice.shutdownLicenseServer = " & shutdownStatus)
             If shutdownStatus = 6 Then
@@ -227,7 +226,7 @@ Public Class LicenseServerReporting
 
     Public Function retrieveUserLicenseFile(ByVal pathToFile As String, ByVal corpCode As String, ByVal userName As String, ByVal password As String) As Boolean
         Dim licenseFile() As Byte
-        Dim ls As New netsimReporting.NetsimReporting()
+        Dim ls As New netsimReportingLocal.NetsimReporting()
         Try
             log.debug("username = " & userName & ", corpcode = " & corpCode)
             licenseFile = ls.retrieveUserLicenseFile(userName, password, corpCode)
@@ -258,7 +257,7 @@ Public Class LicenseServerReporting
         End If
 
         Try
-            Dim ls As New netsimReporting.NetsimReporting()
+            Dim ls As New netsimReportingLocal.NetsimReporting()
             Dim s As New System.IO.FileStream(pathToFile, System.IO.FileMode.Open)
             Dim reportBytes() As Byte
             Dim MyByteArray(2048) As Byte
@@ -294,7 +293,7 @@ Public Class LicenseServerReporting
     End Function
 
     Public Function customerPurchasedProduct(ByVal productID As String, ByVal userName As String, ByVal password As String) As Integer
-        Dim u As New netsimAccess.NetsimAccess
+        Dim u As New netsimAccessLocal.NetsimAccess
         Try
             Dim result As Integer = u.customerPurchasedProduct(productID, userName, password)
             If result = -1 Then

@@ -5,7 +5,6 @@ Imports System.Runtime.InteropServices
 
 
 
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass(ProxyClass.ClassId, ProxyClass.InterfaceId, ProxyClass.EventsId)> _
 Public Class ProxyClass
 #Region "COM GUIDs"

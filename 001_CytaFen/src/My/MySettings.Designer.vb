@@ -46,7 +46,7 @@ Namespace My
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("http://services.example/test/helpers.asmx")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8731/helpers.asmx")>  _
         Public ReadOnly Property CytaFen_Helpers_Helpers() As String
             Get
                 Return CType(Me("CytaFen_Helpers_Helpers"),String)
@@ -56,7 +56,7 @@ Namespace My
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("http://services.example/test/netsimaccess.asmx")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8731/netsimaccess.asmx")>  _
         Public ReadOnly Property CytaFen_NetsimAccess_NetsimAccess() As String
             Get
                 Return CType(Me("CytaFen_NetsimAccess_NetsimAccess"),String)

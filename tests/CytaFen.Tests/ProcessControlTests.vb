@@ -1,0 +1,35 @@
+Imports System.IO
+Imports System.Threading
+Imports CytaFen
+
+Public Class ProcessControlTests
+
+    ''' <summary>
+    ''' Starts a process, then stops it by name and hears ProcessExited. The program is a copy of
+    ''' sleep under a name of its own, so StopProcess meets no other process.
+    ''' </summary>
+    <Fact>
+    Public Sub StartsAndStopsAProcess()
+        Dim name As String = "nsps" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim exe As String = Path.Combine(Path.GetTempPath(), name)
+        File.Copy("/bin/sleep", exe)
+        Try
+            Dim pc As New ProcessControl
+            Dim exited As New ManualResetEvent(False)
+            AddHandler pc.ProcessExited, Sub() exited.Set()
+            pc.StartProcess(exe, "60")
+            Assert.NotNull(pc.ProcessID)
+            pc.StopProcess(name)
+            Assert.True(exited.WaitOne(10000))
+        Finally
+            File.Delete(exe)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MissingProgramIsNotStarted()
+        Dim pc As New ProcessControl
+        pc.StartProcess(Path.Combine(Path.GetTempPath(), "no-such-program-" & Guid.NewGuid().ToString("N")))
+        Assert.Null(pc.ProcessID)
+    End Sub
+End Class
