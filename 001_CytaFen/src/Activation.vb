@@ -388,9 +388,7 @@ Public Class Activation
 
     ''' <summary>Identifies this machine to the service.</summary>
     Private Shared Function UniqueKey() As Byte()
-        Using sha As SHA1 = SHA1.Create()
-            Return sha.ComputeHash(Text.Encoding.UTF8.GetBytes(Environment.MachineName))
-        End Using
+        Return NativeMethods.getUniqueKey()
     End Function
 
     Private Shared Function Failed(ByVal ex As Exception, ByVal showMessage As Boolean) As Boolean

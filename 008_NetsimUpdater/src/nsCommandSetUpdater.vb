@@ -17,7 +17,7 @@ Public Class nsCommandSetUpdater
     Private Shared ReadOnly log As ILog = LogManager.GetLogger(GetType(nsCommandSetUpdater))
 
 #Region "Members"
-    Private _nsws As New NetsimUpdater.netsimaccess.NetsimAccess
+    Private _nsws As New CytaFen.NetsimAccess.NetsimAccess
     Private _proxy As nsProxy
     Private _activationCredentials As New nsActivationCredentials
     Private _pathToCommandSet As String
@@ -184,7 +184,7 @@ Public Class nsCommandSetUpdater
         Try
             ' Any validation exception counts as "new set available", so a local copy that
             ' cannot be read is downloaded again.
-            Return _act.validateCommandSet(pathToCommandSet, pathToCommandSetLicense, productSku, HashAlgoEnum.SHA1)
+            Return Not _act.validateCommandSet(pathToCommandSet, pathToCommandSetLicense, productSku, HashAlgoEnum.SHA1)
 
 
         Catch ex As Exception

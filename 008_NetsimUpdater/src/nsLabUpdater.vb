@@ -296,7 +296,7 @@ End Class
 ''' base class returns an HttpWebRequest.
 ''' </summary>
 Public Class NetsimWebServiceCustom
-    Inherits LabAccess
+    Inherits labAccessTest.LabAccess
     Protected Overrides Function GetWebRequest(uri As System.Uri) As System.Net.WebRequest
 
         Dim HTTPReq As HttpWebRequest

@@ -9,7 +9,7 @@ Public Class LicenseServerReportingTests
     Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "lsi-" & Guid.NewGuid().ToString("N"))
 
     Public Sub New(ByVal server As LicenseServerFixture)
-        LicenseServerFixture.UseTestConfiguration()
+        UseTestConfiguration()
         Directory.CreateDirectory(_dir)
     End Sub
 

@@ -105,7 +105,7 @@ Namespace My
         
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("http://services.vendor.example/test/netsim11services/applicationupdates.asmx"),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8732/ApplicationUpdates.asmx"),  _
          Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl)>  _
         Public ReadOnly Property Updates_Core_applicationupdates_ApplicationUpdates() As String
             Get
