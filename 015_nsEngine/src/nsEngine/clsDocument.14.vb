@@ -7,7 +7,6 @@ Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text.RegularExpressions
 Imports BV.Common.Config
-Imports VpnDeviceInternal = System.Collections.Generic.List(Of Netsim.Compatibility.VpnDevice.VpnDevice)
 Imports NetSim.Common
 Imports vpn = Netsim.Compatibility.VpnConfig
 Imports BV.Common.Algorithms
@@ -26,7 +25,6 @@ Imports Dns
 
 Namespace nsEngine
     Partial Public Class clsDocument
-        Inherits AccessLists.DeviceBase
 
         Friend Sub process_hsrp_vrrp_updates(ByRef pPacket As packet_type, ByRef int_num As Short)
             Dim make_change As Boolean
