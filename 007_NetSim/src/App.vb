@@ -137,7 +137,7 @@ Class Application
             MainWindow.Activate()
 
             'Load previously set-up lab or netfile, if necessary
-            Dim lLauncher As NetSimMainWindow = NetSimMainWindow.GetSingleton
+            Dim lLauncher As Global.NetSim.MainWindow = Global.NetSim.MainWindow.GetSingleton
             ' A lab GUID takes precedence over a file path.
             If mStartupArgs.IsLabToLoad Then
                 lLauncher.LaunchLabFromCommandLineArgument(mStartupArgs.LabToLoadID)
@@ -187,20 +187,20 @@ Class Application
     ''' </summary>
     Public Shared Sub DoEvents()
         ' Start a new DispatcherFrame which we'll push to process its messages
-        Dim lExitFrame As New Windows.Threading.DispatcherFrame
+        Dim lExitFrame As New System.Windows.Threading.DispatcherFrame
 
         ' Begin invoking this DispatcherFrame with background priority, meaning it'll only
         ' proceed once all other events have been processed
-        Dim lDispatcherOperation As Windows.Threading.DispatcherOperation = Windows.Threading.Dispatcher.CurrentDispatcher.BeginInvoke( _
-            Windows.Threading.DispatcherPriority.Background, exitFrameCallback, lExitFrame)
+        Dim lDispatcherOperation As System.Windows.Threading.DispatcherOperation = System.Windows.Threading.Dispatcher.CurrentDispatcher.BeginInvoke( _
+            System.Windows.Threading.DispatcherPriority.Background, exitFrameCallback, lExitFrame)
 
         ' Push the event queue to be processed
-        Windows.Threading.Dispatcher.PushFrame(lExitFrame)
+        System.Windows.Threading.Dispatcher.PushFrame(lExitFrame)
 
         ' At this point, all other events queued before the exitFrameCallback invocation
         ' above will have been processed. If it's not yet complete, abort it because
         ' continuing to process it would lead to unwanted reentrancy.
-        If lDispatcherOperation.Status <> Windows.Threading.DispatcherOperationStatus.Completed Then lDispatcherOperation.Abort()
+        If lDispatcherOperation.Status <> System.Windows.Threading.DispatcherOperationStatus.Completed Then lDispatcherOperation.Abort()
     End Sub
 
     ''' <summary>

@@ -22,7 +22,7 @@ End Structure
 ''' contains information about a specific searched for file, and what commands should be appended to its context menu
 ''' </summary>
 ''' <remarks></remarks>
-Friend Structure FileType
+Friend Structure SearchFileType
     ''' <summary>
     ''' A collection of commands that should appear on this files context menu
     ''' </summary>

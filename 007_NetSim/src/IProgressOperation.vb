@@ -16,4 +16,6 @@ Public Interface IProgressOperation
     Event ErrorOccured(ByVal pError As String)
 
     Property CurrentTask As String
+    Property Current As Integer
+    Property Total As Integer
 End Interface

@@ -11,6 +11,11 @@ Public Interface IThreadedOperation
     Delegate Sub CompleteEventHandler()
 
     ''' <summary>
+    ''' raised once when the operation has finished
+    ''' </summary>
+    Event Complete As CompleteEventHandler
+
+    ''' <summary>
     ''' starts the operation and creates the appropriate thread/task
     ''' </summary>
     ''' <remarks></remarks>

@@ -15,7 +15,7 @@ Public Class LSStartupProcess
     Private mRunningProcessesCount As Integer
     Private mProcesses As New List(Of IThreadedOperation)
     Private mSystemManager As nsEngine.SystemManager
-    Private mSplash As Splash
+    Private mSplash As SplashWindow
     Private mUser As User
     Private mActivationWizardFlag As Boolean
     Private mContinueDemoPromptFlag As Boolean
@@ -26,7 +26,7 @@ Public Class LSStartupProcess
 
         Application.Logger.Info("License Mode: LS Client")
 
-        mSplash = New Splash
+        mSplash = New SplashWindow
         mSplash.SetSplashImageSource(New System.Windows.Media.Imaging.BitmapImage(New Uri("pack://application:,,,/Images/splash2017.png")))
         mSplash.UpdateProgress("Loading License Server client")
         ' Must exist before the agreement check below, which reads ProductVersion from it.
@@ -103,7 +103,7 @@ Public Class LSStartupProcess
         mRunningProcessesCount -= 1
 
         If (mRunningProcessesCount = 0) Then 'all processes finished
-            Dim Data As NetSimMainWindow.StartupData
+            Dim Data As MainWindow.StartupData
             Data.ActivationWizardFlag = mActivationWizardFlag
             Data.ContinueDemoPromptFlag = mContinueDemoPromptFlag
             Data.SystemManager = mSystemManager
@@ -114,7 +114,7 @@ Public Class LSStartupProcess
             Data.RecentDevices = mRecentLoader.RecentDevices
             Data.SavedTopologies = mRecentLoader.SavedTopologies
 
-            Dim lMainWindow As NetSimMainWindow = NetSimMainWindow.GetSingleton(Data)
+            Dim lMainWindow As MainWindow = MainWindow.GetSingleton(Data)
 
             'Configure the main window's size and display position based on the current screen resolution.
             Try

@@ -294,10 +294,10 @@ Public Partial Class LabCompiler
                 ' rejected above.
                 If Not vCompleted.Nwc Is Nothing Then
                     Dim vCompletedNwc As LabFile = Me.DataContext.GetNewFileForLab(Me.mEditLabTarget.ID, vCompleted.Nwc)
-                    vCompletedNwc.Type = FileType.ConfigOut
+                    vCompletedNwc.Type = FileType.GradingNWC
                     Dim vCompletedRouterConfigs As List(Of LabFile) = Me.DataContext.GetNewFileCollectionForLab(Me.mEditLabTarget.ID, vCompleted.Rtrs)
                     For Each vFile As LabFile In vCompletedRouterConfigs
-                        vFile.Type = FileType.RouterConfigOut
+                        vFile.Type = FileType.GradingRTR
                     Next
                     Me.mEditLabTarget.SetCompletedNetworkConfigurations(vCompletedNwc, vCompletedRouterConfigs)
                 End If
@@ -307,10 +307,10 @@ Public Partial Class LabCompiler
                 ' vLoading is set here, because a changed, non-empty loading path was loaded above
                 ' or Save returned False.
                 Dim vLoadingNwc As LabFile = Me.DataContext.GetNewFileForLab(Me.mEditLabTarget.ID, vLoading.Nwc)
-                vLoadingNwc.Type = FileType.ConfigIn
+                vLoadingNwc.Type = FileType.LoadingNWC
                 Dim vLoadingRouterConfigs As List(Of LabFile) = Me.DataContext.GetNewFileCollectionForLab(Me.mEditLabTarget.ID, vLoading.Rtrs)
                 For Each vFile As LabFile In vLoadingRouterConfigs
-                    vFile.Type = FileType.RouterConfigIn
+                    vFile.Type = FileType.LoadingRTR
                 Next
                 Me.mEditLabTarget.SetLoadingNetworkConfigurations(vLoadingNwc, vLoadingRouterConfigs)
             End If

@@ -197,7 +197,7 @@ Partial Public Class LabGrader
     ''' here, because the window is only shown after GradeLab assigns it.
     ''' </summary>
     Private Sub SettingsButtonClicked()
-        Dim SettingsWindow As New DisplaySettings()
+        Dim SettingsWindow As New Preferences()
         SettingsWindow.Owner = Me
         SettingsWindow.ShowDialog("LabGrader")
 

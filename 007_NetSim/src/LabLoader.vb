@@ -34,7 +34,7 @@ Public Class LabLoader : Implements IProgressOperation
     Private WithEvents mWorker As System.ComponentModel.BackgroundWorker
 
 
-    Public Property Current As Integer
+    Public Property Current As Integer Implements IProgressOperation.Current
         Get
             Return mCurrent
         End Get
@@ -45,7 +45,7 @@ Public Class LabLoader : Implements IProgressOperation
     End Property
     Private mCurrent As Integer
 
-    Public Property Total As Integer
+    Public Property Total As Integer Implements IProgressOperation.Total
         Get
             Return mTotal
         End Get

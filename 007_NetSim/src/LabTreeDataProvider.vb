@@ -1,10 +1,10 @@
-Imports NetSim.Data
+Imports NetSim.LabTreeData
 Imports System.ComponentModel
 
 ''' <summary>
 ''' Field-only types used to build the design-time sample tree. Nothing here reads the database.
 ''' </summary>
-Module LabTreeData
+Public NotInheritable Class LabTreeData
 
     Public Class Lab
         Public ID As Integer
@@ -48,7 +48,7 @@ Module LabTreeData
         End Sub
     End Class
 
-End Module
+End Class
 
 ''' <summary>
 ''' Supplies the lab hierarchy as a DataSet, filtered by the activated and minimum product SKU
@@ -57,7 +57,7 @@ End Module
 Public Class LabTreeDataProvider
     Implements ILabTreeDataProvider
 
-    Private mDataManager As DataManagement
+    Private mDataManager As Data.DataManagement
     Private mActivatedSkus As List(Of String)
     Private mMinimumSkus As List(Of String)
 
@@ -65,10 +65,10 @@ Public Class LabTreeDataProvider
     ''' The activated list is also used as the minimum list, so both fields start as the same List
     ''' instance. SetActivatedSkus later replaces only the activated one.
     ''' </summary>
-    Public Sub New(dataManager As DataManagement, activatedSkus As List(Of String))
+    Public Sub New(dataManager As Data.DataManagement, activatedSkus As List(Of String))
         Me.New(dataManager, activatedSkus, activatedSkus)
     End Sub
-    Public Sub New(dataManager As DataManagement, activatedSkus As List(Of String), minimumSkus As List(Of String))
+    Public Sub New(dataManager As Data.DataManagement, activatedSkus As List(Of String), minimumSkus As List(Of String))
 
         ' All three lists are required, but an empty list passes these checks.
         If dataManager Is Nothing Then Throw New ArgumentNullException("dataManager")

@@ -172,7 +172,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub ProxySettings_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
-        Dim proxySettingsWindow As New SettingsWindow
+        Dim proxySettingsWindow As New Preferences
         proxySettingsWindow.Owner = Me
         ' Settings are reread whether the dialog was accepted or cancelled.
         proxySettingsWindow.ShowDialog("ProxySettings")
@@ -185,7 +185,7 @@ Partial Public Class MainWindow
             Case "Manual"
                 method = ProxyMethodEnum.Manual
             Case "Auto"
-                method = ProxyMethodEnum.Autodetect
+                method = ProxyMethodEnum.Auto
 
                 ' Auto uses the system proxy with the logged-on user's credentials. Direct clears
                 ' the default proxy, and Manual leaves it unchanged.
@@ -205,7 +205,7 @@ Partial Public Class MainWindow
 
         ' Snapshot taken before the dialog so a change can be detected afterwards.
         Dim oldCachingValue As Boolean = Common.MyUserSettings().DataCachingEnabled
-        Dim preferencesDlg As New SettingsWindow
+        Dim preferencesDlg As New Preferences
         preferencesDlg.Owner = Me
 
         preferencesDlg.ShowDialog()
@@ -238,7 +238,7 @@ Partial Public Class MainWindow
 
 
     Private Sub SettingsButton2_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles SettingsButton2.Click
-        Dim showSettings As New SettingsWindow
+        Dim showSettings As New Preferences
         showSettings.Owner = Me
         showSettings.ShowDialog("Console")
     End Sub
@@ -390,7 +390,7 @@ Partial Public Class MainWindow
             If mUser.Version = nsEngine.Activation.ProductVersionType.Standard Then
                 mVersionChanged = True
             End If
-            mUser = New User(mSystemManager.Activation.userName, mSystemManager.Activation.userEmail, mSystemManager.ProductVersion)
+            mUser = New User(mSystemManager.Activation.GetUserEmail(), mSystemManager.Activation.GetUserPwd(), mSystemManager.ProductVersion)
             NotifyPropertyChanged("IsUserAuthenticated")
             CheckForUpdates()
             If mVersionChanged Then
@@ -424,7 +424,7 @@ Partial Public Class MainWindow
         ' If the wizard did not finish, the app shows a message and closes.
         If mActivationWizardVM.IsFinished Then
             'Re-initialize the user object
-            mUser = New User(mSystemManager.Activation.userName, mSystemManager.Activation.userEmail, mSystemManager.ProductVersion)
+            mUser = New User(mSystemManager.Activation.GetUserEmail(), mSystemManager.Activation.GetUserPwd(), mSystemManager.ProductVersion)
             NotifyPropertyChanged("IsUserAuthenticated")
 
             Common.MyUserSettings.IsFirstRun = False
@@ -520,7 +520,7 @@ Partial Public Class MainWindow
 
             'Read the network configurations for the topology
             If Not String.IsNullOrEmpty(importWizard.NetworkConfigLocation) Then
-                Dim networkConfig As SimFile = Common.ReturnNewFile(importWizard.NetworkConfigLocation, FileType.NetworkConfig)
+                Dim networkConfig As SimFile = Common.ReturnNewFile(importWizard.NetworkConfigLocation, FileType.LoadingNWC)
                 Dim rtrFiles As List(Of SimFile) = New List(Of SimFile)
 
 
@@ -534,7 +534,7 @@ Partial Public Class MainWindow
                     'ex2: C:\Selnero NetSim 8.0 User Files\Completed Networks\Network Config 1, 5, and 6\Network Config -1, 5, and 61.rtr
                     Dim newFile As String = Path.GetDirectoryName(importWizard.NetworkConfigLocation) & "\" & Path.GetFileNameWithoutExtension(importWizard.NetworkConfigLocation) & i & ".rtr"
                     If File.Exists(newFile) Then
-                        Dim fileToAdd As SimFile = Common.ReturnNewFile(newFile, FileType.RouterConfig)
+                        Dim fileToAdd As SimFile = Common.ReturnNewFile(newFile, FileType.LoadingRTR)
                         ' Ordinals are zero-based while the file suffixes start at 1.
                         fileToAdd.Ordinal = i - 1
                         rtrFiles.Add(fileToAdd)
@@ -635,6 +635,13 @@ Partial Public Class MainWindow
         newsItemsControl.ItemsSource = IIf(pNewsFeed Is Nothing, NewsLoader.GetNewsFeed(mUser), pNewsFeed)
     End Sub
 
+    ''' <summary>
+    ''' The default news text shows only while the feed has no items to show over it.
+    ''' </summary>
+    Private Sub CheckNewsFeed()
+        txbDefaultNews.Visibility = If(newsItemsControl.HasItems, Visibility.Collapsed, Visibility.Visible)
+    End Sub
+
 
     Private Sub newsLinkTextBlock_MouseLeftButtonUp(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
 
@@ -672,6 +679,9 @@ Partial Public Class MainWindow
         UnHideLabViewTab(LabViewTab.LabDocument)
         mXpsViewer = Nothing
     End Sub
+
+    Private _RecentLabs As LimitedObservableCollection(Of RecentLabItem), _RecentDevices As LimitedObservableCollection(Of RecentDevice)
+    Private _SavedLabs, _SavedTopologies As LimitedObservableCollection(Of SavedFileItem)
 
     Public Property RecentLabs As LimitedObservableCollection(Of RecentLabItem)
         Get

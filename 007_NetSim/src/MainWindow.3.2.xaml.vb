@@ -29,7 +29,7 @@ Partial Public Class MainWindow
 #Region "Methods"
 #Region "Command Execution"
 
-    Private Sub Compiler_LaunchWizardClicked()
+    Private Sub Compiler_LaunchWizardClicked() Handles Compiler.LaunchWizardClicked
         Dim lvNewWizard As New LabCompilerWizard
         lvNewWizard.Owner = Me
 
@@ -225,6 +225,8 @@ Partial Public Class MainWindow
             Dispatcher.Invoke(New Action(Of Integer, String)(AddressOf AddConsole), pDeviceIndex, pDeviceName)
         End If
     End Sub
+
+    Private Delegate Function TestGetTextout(pDeviceIndex As Integer) As nsEngine.ThreadSafeTextbox
 
     Public Function GetTextIn(ByVal pDeviceIndex As Integer) As nsEngine.ThreadSafeTextbox Implements nsEngine.IUIDeviceHandler.GetTextIn
         ' This marshals to the UI thread like AddConsole; pDeviceIndex is 1-based.
@@ -484,7 +486,7 @@ Partial Public Class MainWindow
 
 #End Region
 
-    Private Sub NetMap_ConfigureDevice(deviceID As Integer)
+    Private Sub NetMap_ConfigureDevice(deviceID As Integer) Handles NetMap.ConfigureDeviceClicked
         ' NetMap device IDs are 1-based and ConfigureDevice takes a 0-based index, e.g. device 3
         ' becomes 2.
         ConfigureDevice(deviceID - 1)

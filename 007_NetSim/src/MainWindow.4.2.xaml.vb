@@ -455,7 +455,7 @@ Partial Public Class MainWindow
         End If
 
         If mSystemManager.IsDalnoDexRestricted Then
-            Prompt.Show("You may not run custom topologies in this version of NetSim.")
+            UpgradeWindow.Show("You may not run custom topologies in this version of NetSim.")
             Exit Sub
         End If
 
@@ -504,7 +504,7 @@ Partial Public Class MainWindow
         mTopologyIsRunning = True
         ' mTopologyIsRunning is set before this point, so the open-all command sees the running
         ' state.
-        If MyUserSettings.AutoOpenDeviceConsoles Then
+        If MyUserSettings.AutoOpenConsoles Then
             OpenAllDevicesCommand.Execute(Nothing)
         End If
     End Sub
@@ -579,7 +579,7 @@ Partial Public Class MainWindow
         ' The restriction check runs before the file dialog, so a restricted edition never sees
         ' it.
         If mSystemManager.IsDalnoDexRestricted Then
-            Prompt.Show("You may not import custom labs in this version of NetSim.")
+            UpgradeWindow.Show("You may not import custom labs in this version of NetSim.")
             Exit Sub
         End If
         myOpenFileDialog.Title = "Import Lab"
@@ -608,7 +608,7 @@ Partial Public Class MainWindow
         Dim myOpenFileDialog As New Forms.OpenFileDialog
         Dim newLabPack As NetSim.Data.LabPack
         If mSystemManager.IsDalnoDexRestricted Then
-            Prompt.Show("You may not import custom lab packs in this version of NetSim.")
+            UpgradeWindow.Show("You may not import custom lab packs in this version of NetSim.")
             Exit Sub
         End If
         myOpenFileDialog.Title = "Import Lab Pack"
@@ -635,7 +635,7 @@ Partial Public Class MainWindow
         Dim myOpenFileDialog As New Forms.SaveFileDialog
         Dim selectedLab As NetSim.Data.Lab
         If mSystemManager.IsDalnoDexRestricted Then
-            Prompt.Show("You may not export custom labs in this version of NetSim.")
+            UpgradeWindow.Show("You may not export custom labs in this version of NetSim.")
             Exit Sub
         End If
         myOpenFileDialog.Title = "Export Lab"
@@ -660,7 +660,7 @@ Partial Public Class MainWindow
         Dim myOpenFileDialog As New Forms.SaveFileDialog
         Dim selectedLabPack As NetSim.Data.LabPack
         If mSystemManager.IsDalnoDexRestricted Then
-            Prompt.Show("You may not export custom lab packs in this version of NetSim.")
+            UpgradeWindow.Show("You may not export custom lab packs in this version of NetSim.")
             Exit Sub
         End If
         myOpenFileDialog.Title = "Export Lab Pack"

@@ -23,25 +23,6 @@ Partial Public Class MainWindow
 	Inherits System.Windows.Window
 	Implements IConsoleEventHandler, INotifyPropertyChanged, IComponentConnector, IStyleConnector, nsEngine.IUIDeviceHandler, IConfigureProxyHandler
 
-	Friend WithEvents MainWindow As Global.NetSim.MainWindow
-	Friend WithEvents NewCommand As System.Windows.Input.CommandBinding
-	Friend WithEvents SaveCommand As System.Windows.Input.CommandBinding
-	Friend WithEvents SaveAsCommand As System.Windows.Input.CommandBinding
-	Friend WithEvents OpenCommand As System.Windows.Input.CommandBinding
-	Friend WithEvents GradeCommand As System.Windows.Input.CommandBinding
-	Friend WithEvents LoadCommand As System.Windows.Input.CommandBinding
-	Friend WithEvents PackageCommand As System.Windows.Input.CommandBinding
-	Friend WithEvents SearchCommand As System.Windows.Input.CommandBinding
-	Friend WithEvents ClearCommand As System.Windows.Input.CommandBinding
-	Friend WithEvents CloseCommand As System.Windows.Input.CommandBinding
-	Friend WithEvents HelpCommand As System.Windows.Input.CommandBinding
-	Friend WithEvents LayoutRoot As System.Windows.Controls.Grid
-	Friend WithEvents Overlay As System.Windows.Controls.Grid
-	Friend WithEvents MainStatusBar As System.Windows.Controls.Primitives.StatusBar
-	Friend WithEvents ActivationAlertButton As System.Windows.Controls.Button
-	Friend WithEvents MainMenuBar As System.Windows.Controls.Menu
-	Friend WithEvents TestScriptMenuItem As System.Windows.Controls.MenuItem
-
 #Region "Event Handlers"
 
 #Region "Menu"
@@ -112,31 +93,31 @@ Partial Public Class MainWindow
 
 	Private Sub mEngine_SelneroEditorLaunched(ByVal e As nsEngine.clsMain.SelneroEditorLaunchedEventArgs) Handles mEngine.SelneroEditorLaunched
 
-		Dim selneroEditor = New SelneroEditorWindow(e.HostFilePath, e.DevicePort, e.DeviceIndex)
-		AddHandler selneroEditor.WindowClosing, New SelneroEditorWindow.WindowClosingEventHandler(AddressOf SelneroEditor_CloseWindow)
-		AddHandler selneroEditor.SaveContent, New SelneroEditorWindow.SaveContentEventHandler(AddressOf SelneroEditor_SaveContent)
-		AddHandler selneroEditor.RefreshContent, New SelneroEditorWindow.RefreshContentEventHandler(AddressOf SelneroEditor_RefreshContent)
+		Dim selneroEditor = New SelneroTextEditor(e.HostFilePath, e.DevicePort, e.DeviceIndex)
+		AddHandler selneroEditor.WindowClosing, New SelneroTextEditor.WindowClosingEventHandler(AddressOf SelneroEditor_CloseWindow)
+		AddHandler selneroEditor.SaveContent, New SelneroTextEditor.SaveContentEventHandler(AddressOf SelneroEditor_SaveContent)
+		AddHandler selneroEditor.RefreshContent, New SelneroTextEditor.RefreshContentEventHandler(AddressOf SelneroEditor_RefreshContent)
 		selneroEditor.Show()
 	End Sub
 
-	Private Sub SelneroEditor_RefreshContent(ByVal sender As SelneroEditorWindow)
+	Private Sub SelneroEditor_RefreshContent(ByVal sender As SelneroTextEditor)
 		' The contents are read fresh from the engine for the device that this editor was opened
 		' for.
 		sender.RefreshContents(mEngine.GetHostsFileContent(sender.DeviceIndex))
 	End Sub
 
-	Private Sub SelneroEditor_SaveContent(ByVal sender As SelneroEditorWindow)
+	Private Sub SelneroEditor_SaveContent(ByVal sender As SelneroTextEditor)
 		' The save writes to the device index held by the window that raised the event, so each
 		' open editor saves only its own device.
 		mEngine.SaveHostsFile(sender.FileContents, sender.DeviceIndex)
 	End Sub
 
-	Private Sub SelneroEditor_CloseWindow(sender As SelneroEditorWindow)
+	Private Sub SelneroEditor_CloseWindow(sender As SelneroTextEditor)
 		' A new delegate for the same method on Me compares equal to the one added, so each
 		' RemoveHandler detaches the handler added when the editor opened.
-		RemoveHandler sender.WindowClosing, New SelneroEditorWindow.WindowClosingEventHandler(AddressOf SelneroEditor_CloseWindow)
-		RemoveHandler sender.SaveContent, New SelneroEditorWindow.SaveContentEventHandler(AddressOf SelneroEditor_SaveContent)
-		RemoveHandler sender.RefreshContent, New SelneroEditorWindow.RefreshContentEventHandler(AddressOf SelneroEditor_RefreshContent)
+		RemoveHandler sender.WindowClosing, New SelneroTextEditor.WindowClosingEventHandler(AddressOf SelneroEditor_CloseWindow)
+		RemoveHandler sender.SaveContent, New SelneroTextEditor.SaveContentEventHandler(AddressOf SelneroEditor_SaveContent)
+		RemoveHandler sender.RefreshContent, New SelneroTextEditor.RefreshContentEventHandler(AddressOf SelneroEditor_RefreshContent)
 	End Sub
 
 	Private Sub RecentDevicesLB_PreviewKeyDown(sender As System.Object, e As System.Windows.Input.KeyEventArgs) Handles RecentDevicesLB.PreviewKeyDown, DeviceTreeView.PreviewKeyDown
@@ -184,13 +165,13 @@ Partial Public Class MainWindow
 		' shown at most once per window, and never once its "don't display" setting is true.
 		If ComponentSelect.SelectedIndex = 2 AndAlso Not mAlreadyPromptedDesigner AndAlso Not MyUserSettings.DontDisplayEvaluateDesigner Then
 			Dim message = "You may only evaluate Network Designer in the current version of NetSim. You can build a topology, but you may not run it in the simulator. You must upgrade to a full version of NetSim to run custom topologies."
-			EvaluationMessageWindow.Show(message, MyUserSettings.DontDisplayEvaluateDesigner)
+			UpgradeWindow.Show(message, MyUserSettings.DontDisplayEvaluateDesigner)
 			mAlreadyPromptedDesigner = True
 		End If
 
 		If ComponentSelect.SelectedIndex = 3 AndAlso Not mAlreadyPromptedCompiler AndAlso Not MyUserSettings.DontDisplayEvaluateCompiler Then
 			Dim message = "You may only evaluate Lab Compiler in the current version of NetSim. You can compile custom labs, but changes will not be saved after you close NetSim. You must upgrade to a full version of NetSim to save compiled labs."
-			EvaluationMessageWindow.Show(message, MyUserSettings.DontDisplayEvaluateCompiler)
+			UpgradeWindow.Show(message, MyUserSettings.DontDisplayEvaluateCompiler)
 			mAlreadyPromptedCompiler = True
 		End If
 	End Sub

@@ -141,7 +141,7 @@ Partial Public Class MainWindow
         End If
 
         'Set up a timer to periodically re-authenticate user account. Again, once per hour
-        mAuthenticationTimer = New Timers.Timer
+        mAuthenticationTimer = New System.Timers.Timer
         mAuthenticationTimer.AutoReset = True
         ' Interval is in milliseconds: 3.6 × 10^6 = 3,600,000 ms, which is one hour. With
         ' AutoReset on, Elapsed fires every hour until the timer is stopped. No
@@ -239,7 +239,7 @@ Partial Public Class MainWindow
     Private mIsUpdateClosing As Boolean
     Private mIsActivationAlert As Boolean
     Private mIsUpdateAvailable As Boolean
-    Private WithEvents mAuthenticationTimer As Timers.Timer
+    Private WithEvents mAuthenticationTimer As System.Timers.Timer
     Private mRecorderActive As Boolean
 
     Private mUpdateCheckWorker As UpdateCheckWorker
@@ -298,72 +298,6 @@ Partial Public Class MainWindow
     Private mTipWindow As TipWindowView
     Private mTipWindowVM As TipWindowViewModel
     Private mIsInitialTipService As Boolean
-
-    Friend WithEvents SavedTopologyMI As MenuItem
-    Friend WithEvents SavedMI As MenuItem
-    Friend WithEvents RecentMI As MenuItem
-    Friend WithEvents BeginnerModeMI As MenuItem
-    Friend WithEvents AdvancedModeMI As MenuItem
-    Friend WithEvents MenuItem1 As MenuItem
-    Friend WithEvents GradeLabButton As Button
-    Friend WithEvents NewDeviceButton As Button
-    Friend WithEvents ClearTopologyButton As Button
-    Friend WithEvents RunButton As Button
-    Friend WithEvents MoveUpButton As Button
-    Friend WithEvents MainContentLeftColumn As ColumnDefinition
-    Friend WithEvents MainContentSplitterColumn As ColumnDefinition
-    Friend WithEvents MainContentRightColumn As ColumnDefinition
-    Friend WithEvents ComponentSelect As ListBox
-    Friend WithEvents LabsLBItem As ListBoxItem
-    Friend WithEvents DesignerLBItem As ListBoxItem
-    Friend WithEvents CompilerLBItem As ListBoxItem
-    Friend WithEvents SavedTopologiesList As ListBox
-    Friend WithEvents SavedLabsList As ListBox
-    Friend WithEvents RecentLabsList As ListBox
-    Friend WithEvents SelectLabTree As ComboBox
-    Friend WithEvents RecentDevicesText As TextBlock
-    Friend WithEvents RecentDevicesLB As ListBox
-    Friend WithEvents DeviceTreeView As TreeView
-    Friend WithEvents CompilerLabTree As ContentControl
-    Friend WithEvents ComponentPanel As TabControl
-    Friend WithEvents HomeComponentTab As TabItem
-    Friend WithEvents LabButton As Button
-    Friend WithEvents TextBlock1 As TextBlock
-    Friend WithEvents DemoButton As Button
-    Friend WithEvents TextBlock2 As TextBlock
-    Friend WithEvents CreateTopologyButton As Button
-    Friend WithEvents TextBlock4 As TextBlock
-    Friend WithEvents CompileLabButton As Button
-    Friend WithEvents TextBlock6 As TextBlock
-    Friend WithEvents GetStartedButton As Button
-    Friend WithEvents TextBlock8 As TextBlock
-    Friend WithEvents OpenManualButton As Button
-    Friend WithEvents TextBlock10 As TextBlock
-    Friend WithEvents WatchVideoButton As Button
-    Friend WithEvents TextBlock12 As TextBlock
-    Friend WithEvents ExitButton2 As Button
-    Friend WithEvents TextBlock14 As TextBlock
-    Friend WithEvents newsItemsControl As ItemsControl
-    Friend WithEvents txbDefaultNews As TextBox
-    Friend WithEvents LabComponentTab As TabItem
-    Friend WithEvents LabGrid As Grid
-    Friend WithEvents LabView As TabControl
-    Friend WithEvents PopoutInstructionsButton As Button
-    Friend WithEvents DocumentViewer1 As LabTextViewer
-    Friend WithEvents PopoutNetMapButton As Button
-    Friend WithEvents NetMap As Selnero.NetMap
-    Friend WithEvents ConsolesToggleButton As ToggleButton
-    Friend WithEvents BlankConsole As Border
-    Friend WithEvents txtSelneroText As TextBlock
-    Friend WithEvents ConsolePanel As DockPanel
-    Friend WithEvents SettingsButton2 As Button
-    Friend WithEvents LaunchSdmButton As Button
-    Friend WithEvents DevicesList As ComboBox
-    Friend WithEvents Consoles As TabControl
-    Friend WithEvents DesignerComponentTab As TabItem
-    Friend WithEvents NetDesigner As Selnero.NetMap
-    Friend WithEvents CompilerComponentTab As TabItem
-    Friend WithEvents Compiler As LabCompiler
 
     Public Property RecorderActive As Boolean
         Get

@@ -135,7 +135,7 @@ Partial Public Class MainWindow
                 restoreLab = Common.MyUserSettings().RestoreLabDecision
 
             Else
-                Dim result As MessageBoxResult = CType(RestoreSavedLab.Show(), MessageBoxResult)
+                Dim result As MessageBoxResult = CType(RestoreSavedLabDialog.Show(), MessageBoxResult)
                 If result = MessageBoxResult.Cancel Then
                     Return
                 Else
@@ -234,7 +234,7 @@ Partial Public Class MainWindow
         If mSystemManager.IsDalnoDexRestricted = True Then
 
             If Not String.IsNullOrEmpty(mCustomDM.GetLabNameByID(labToLoad)) Then
-                DalnoDexMessageBox.Show("You may not load custom labs in this version of NetSim.")
+                UpgradeWindow.Show("You may not load custom labs in this version of NetSim.")
                 Return
             End If
 
@@ -276,7 +276,7 @@ Partial Public Class MainWindow
             mNetMapViewer.Show(pContext.GetSimByLabID(labToLoad).Topology.Data)
         End If
 
-        If Common.MyUserSettings().AutoOpenDeviceConsoles Then
+        If Common.MyUserSettings().AutoOpenConsoles Then
             OpenAllDevicesCommand.Execute(Nothing)
         End If
 
@@ -337,7 +337,7 @@ Partial Public Class MainWindow
                     If mSystemManager.IsDalnoDexRestricted = True Then
 
                         If Not String.IsNullOrEmpty(mCustomDM.GetLabNameByID(lab_obj.DBLabID)) Then
-                            DalnoDexMessageBox.Show("You may not load custom labs in this version of NetSim.")
+                            UpgradeWindow.Show("You may not load custom labs in this version of NetSim.")
                             Return False
                         End If
                     End If
@@ -428,7 +428,7 @@ Partial Public Class MainWindow
                 mCurrentLabID = Guid.Empty
             End If
 
-            If Common.MyUserSettings().AutoOpenDeviceConsoles Then
+            If Common.MyUserSettings().AutoOpenConsoles Then
                 OpenAllDevicesCommand.Execute(Nothing)
             End If
 
@@ -790,7 +790,7 @@ Partial Public Class MainWindow
     End Function
 #End Region
 #Region "Network Designer"
-    Private Sub NetDesigner_DeviceAdded(ByVal pData As Selnero.DeviceSelection, ByVal pName As String, ByVal pDeviceType As String)
+    Private Sub NetDesigner_DeviceAdded(ByVal pData As Selnero.DeviceSelection, ByVal pName As String, ByVal pDeviceType As String) Handles NetDesigner.DeviceAdded
         Dim newDevice As New Miscellaneous.RecentDevice
         ' Every recent device gets ID 0.
         newDevice.ID = 0
@@ -803,7 +803,7 @@ Partial Public Class MainWindow
     Private Sub NetDesigner_ClearDeviceClicked() Handles NetDesigner.ClearDeviceClicked
         ExecuteClearCommand()
     End Sub
-    Private Sub NetDesigner_CurrentTopologyChanged()
+    Private Sub NetDesigner_CurrentTopologyChanged() Handles NetDesigner.CurrentTopologyChanged
         NotifyPropertyChanged("IsCurrentTopologyRunning")
     End Sub
     Private Sub NetDesigner_CloseTopologyClicked(ByRef pTopology As Topology) Handles NetDesigner.CloseTopologyClicked

@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 Imports System.Text
 
 ''' <summary>
-''' Holds Win32 keyboard imports. The private constructor keeps the class from being instantiated.
+''' Holds Win32 keyboard and window placement imports. The private constructor keeps the class from being instantiated.
 ''' </summary>
 Friend NotInheritable Class NativeMethods
 
@@ -17,6 +17,17 @@ Friend NotInheritable Class NativeMethods
     <DllImport("User32.dll", EntryPoint:="MapVirtualKey", CharSet:=CharSet.Auto, CallingConvention:=CallingConvention.StdCall)>
     Public Shared Function MapVirtualKey(ByVal uCode As UInteger, ByVal uMapType As MapVirtualKeyMapTypes) As UInteger
     End Function
+
+    <DllImport("User32.dll", EntryPoint:="GetWindowPlacement")>
+    Public Shared Function GetWindowPlacement(ByVal hWnd As IntPtr, ByRef lpwndpl As WindowExtensions.WINDOWPLACEMENT) As Boolean
+    End Function
+
+    <DllImport("User32.dll", EntryPoint:="SetWindowPlacement")>
+    Public Shared Function SetWindowPlacement(ByVal hWnd As IntPtr, ByRef lpwndpl As WindowExtensions.WINDOWPLACEMENT) As Boolean
+    End Function
+
+    Public Const SW_SHOWNORMAL As Integer = 1
+    Public Const SW_SHOWMINIMIZED As Integer = 2
 
     Private Sub New()
     End Sub

@@ -87,10 +87,15 @@ Public NotInheritable Class NetSimMessageBox
                                 ByVal pDefaultResult As MessageBoxResult) As MessageBoxResult
 
 
-        Dim lWindow As New NetSimMessageBoxWindow(pOwner, pText, pCaption, pButtons, pIcon, pDefaultResult, pIsChecked, pAreYouSure)
+        Dim lWindow As New NetSimMessageBoxWindow(pOwner, pText, pCaption, pButtons, pIcon, pDefaultResult)
+        ' The check box shows only with a setting to keep its answer in.
+        lWindow.IsCheckboxVisible = pIsChecked IsNot Nothing
+        lWindow.CheckboxText = pAreYouSure
+        lWindow.IsChecked = pIsChecked IsNot Nothing AndAlso pIsChecked.Value
         ' ShowDialog blocks the caller until the window closes, so Result is read only after the
         ' user has answered.
         lWindow.ShowDialog()
+        If pIsChecked IsNot Nothing Then pIsChecked.Value = lWindow.IsChecked
         Return lWindow.Result()
     End Function
 

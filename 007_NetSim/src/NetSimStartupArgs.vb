@@ -10,6 +10,11 @@ Imports System.Windows
 Public Class NetSimStartupArgs
 
 #Region "Private members"
+    ''' <summary>
+    ''' The program's logger (Application.Logger), reached by name so that this class needs no
+    ''' WPF type.
+    ''' </summary>
+    Private Shared ReadOnly Log As log4net.ILog = log4net.LogManager.GetLogger("NetSim.UI.Logger")
     Private mStartupMode As StartupModeEnum
     Private mLabToLoadID As Guid
     Private mFileToLoad As String
@@ -85,21 +90,23 @@ Public Class NetSimStartupArgs
 
                 'process /lic switch
                 If (Not mFirstEvaluation AndAlso mStartupMode = StartupModeEnum.SingleUser) Then
-                    Application.Logger.Warn("User attempted to launch NetSim in License Server mode after a Single User instance was already running.")
+                    Log.Warn("User attempted to launch NetSim in License Server mode after a Single User instance was already running.")
                     Exit Sub
                 End If
                 mStartupMode = StartupModeEnum.LicenseServer
 
             ElseIf (Guid.TryParse(StartupArgs(0), mLabToLoadID)) Then
                 If (Not mFirstEvaluation AndAlso mStartupMode = StartupModeEnum.LicenseServer) Then
-                    Application.Logger.Warn("User attempted to launch NetSim in Single User mode after a License Server instance was already running.")
+                    Log.Warn("User attempted to launch NetSim in Single User mode after a License Server instance was already running.")
+                    mLabToLoadID = Guid.Empty
                     Exit Sub
                 End If
                 mStartupMode = StartupModeEnum.SingleUser
 
             ElseIf (StartupArgs(0).Contains("netsim:\\") AndAlso Guid.TryParse(StartupArgs(0).Substring(9, StartupArgs(0).Length - 9), mLabToLoadID)) Then
                 If (Not mFirstEvaluation AndAlso mStartupMode = StartupModeEnum.LicenseServer) Then
-                    Application.Logger.Warn("User attempted to launch NetSim in Single User mode after a License Server instance was already running.")
+                    Log.Warn("User attempted to launch NetSim in Single User mode after a License Server instance was already running.")
+                    mLabToLoadID = Guid.Empty
                     Exit Sub
                 End If
                 mStartupMode = StartupModeEnum.SingleUser
@@ -107,14 +114,14 @@ Public Class NetSimStartupArgs
             ElseIf IO.File.Exists(StartupArgs(0)) Then
                 'User opened a file of known extension from the windows explorer
                 If (Not mFirstEvaluation AndAlso mStartupMode = StartupModeEnum.LicenseServer) Then
-                    Application.Logger.Warn("User attempted to launch NetSim in Single User mode after a License Server instance was already running.")
+                    Log.Warn("User attempted to launch NetSim in Single User mode after a License Server instance was already running.")
                     Exit Sub
                 End If
                 mFileToLoad = StartupArgs(0)
                 mStartupMode = StartupModeEnum.SingleUser
 
             Else
-                Application.Logger.Warn(String.Format("Unrecognized command line argument; '{0}'", StartupArgs(0)))
+                Log.Warn(String.Format("Unrecognized command line argument; '{0}'", StartupArgs(0)))
             End If
 
         ElseIf (AppDomain.CurrentDomain.SetupInformation.ActivationArguments IsNot Nothing AndAlso _
@@ -129,7 +136,7 @@ Public Class NetSimStartupArgs
                     Dim path As String = lUri.LocalPath
                     mFileToLoad = path
                 Else
-                    Application.Logger.Warn("Unrecognized double-click parameter.")
+                    Log.Warn("Unrecognized double-click parameter.")
                 End If
             End If
         Else

@@ -47,7 +47,7 @@ Public Class ParserLoader
 #Region "IProgressOperation"
     Private mCurrentTaskNumber As Integer
 
-    Public Property Current As Integer
+    Public Property Current As Integer Implements IProgressOperation.Current
         Get
             Return mCurrentTaskNumber
         End Get
@@ -76,7 +76,7 @@ Public Class ParserLoader
     ''' <summary>
     ''' Always 2, matching the two steps reported in DoWork. Assignments are ignored.
     ''' </summary>
-    Public Property Total As Integer
+    Public Property Total As Integer Implements IProgressOperation.Total
         Get
             Return 2
         End Get

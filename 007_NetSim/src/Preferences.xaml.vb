@@ -23,9 +23,9 @@ Partial Public Class Preferences
     Private mGradeExtraColor As Color
     Private mGradeMissingColor As Color
 
-    Private mUserSettings As UserSettings
+    Private mUserSettings As Settings
 
-    Public ReadOnly Property UserSettings() As UserSettings
+    Public ReadOnly Property UserSettings() As Settings
         Get
             Return Me.mUserSettings
         End Get
@@ -105,13 +105,13 @@ Partial Public Class Preferences
     End Property
 
     Public Sub LoadSettings()
-        Me.mUserSettings = UserSettings.GetUserSettings
+        Me.mUserSettings = Settings.Default
 
         ' Load user settings here
         ' Console tab settings
         Me.ConsoleFont = Me.mUserSettings.ConsoleFont
-        Me.ConsoleForeColor = Me.mUserSettings.ConsoleForeground
-        Me.ConsoleBackColor = Me.mUserSettings.ConsoleBackground
+        Me.ConsoleForeColor = Me.mUserSettings.ConsoleForecolor
+        Me.ConsoleBackColor = Me.mUserSettings.ConsoleBackcolor
         Me.ConsoleFontSize = Me.mUserSettings.ConsoleFontSize
         Me.ConsoleFontWeight = Me.mUserSettings.ConsoleFontWeight
         Me.UseFixedWidthFonts.IsChecked = Me.mUserSettings.FixedWidthFonts
@@ -144,7 +144,7 @@ Partial Public Class Preferences
         ' Dialogs tab settings
         Me.AutoCloseProgress.IsChecked = Me.mUserSettings.AutoCloseProgress
         Me.AutoLoadExternalViewer.IsChecked = Me.mUserSettings.AutoLoadExternalViewer
-        Me.AutoOpenConsoles.IsChecked = Me.mUserSettings.AutoOpenDeviceConsoles
+        Me.AutoOpenConsoles.IsChecked = Me.mUserSettings.AutoOpenConsoles
 
         'Privacy Settings
         'Data Caching enabled
@@ -180,8 +180,8 @@ Partial Public Class Preferences
 
     Public Sub SaveSettings()
         Me.mUserSettings.ConsoleFont = Me.ConsoleFont
-        Me.mUserSettings.ConsoleForeground = Me.ConsoleForeColor
-        Me.mUserSettings.ConsoleBackground = Me.ConsoleBackColor
+        Me.mUserSettings.ConsoleForecolor = Me.ConsoleForeColor
+        Me.mUserSettings.ConsoleBackcolor = Me.ConsoleBackColor
         Me.mUserSettings.ConsoleFontSize = Me.ConsoleFontSize
         Me.mUserSettings.ConsoleFontWeight = Me.ConsoleFontWeight
         Me.mUserSettings.FixedWidthFonts = Me.UseFixedWidthFonts.IsChecked
@@ -216,7 +216,7 @@ Partial Public Class Preferences
 
         Me.mUserSettings.AutoCloseProgress = Me.AutoCloseProgress.IsChecked
         Me.mUserSettings.AutoLoadExternalViewer = Me.AutoLoadExternalViewer.IsChecked
-        Me.mUserSettings.AutoOpenDeviceConsoles = Me.AutoOpenConsoles.IsChecked
+        Me.mUserSettings.AutoOpenConsoles = Me.AutoOpenConsoles.IsChecked
 
         'Privacy Settings
         'Data Caching

@@ -9,6 +9,11 @@ Public Class RecentLabItem
     Implements IEquatable(Of RecentLabItem)
 
     Private _ID As Guid
+    ''' <summary>
+    ''' The program's logger (Application.Logger), reached by name so that this class needs no
+    ''' WPF type.
+    ''' </summary>
+    Private Shared ReadOnly Log As log4net.ILog = log4net.LogManager.GetLogger("NetSim.UI.Logger")
     Private _Name As String
 
     Public Property ID() As System.Guid
@@ -58,10 +63,10 @@ Public Class RecentLabItem
                     reader.Close()
                 End Using
             Catch ex As Exception
-                Application.Logger.Warn(String.Format("There was an error opening the xml file '{0}'; {1}", pFilePath, ex.ToString()))
+                Log.Warn(String.Format("There was an error opening the xml file '{0}'; {1}", pFilePath, ex.ToString()))
             End Try
         Else
-            Application.Logger.Warn(String.Format("Path for Recent Lab item does not exist; {0}", pFilePath))
+            Log.Warn(String.Format("Path for Recent Lab item does not exist; {0}", pFilePath))
         End If
 
         Return RecentLabItems

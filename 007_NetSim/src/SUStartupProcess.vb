@@ -14,7 +14,7 @@ Public Class SUStartupProcess
     Private mProcesses As New List(Of IThreadedOperation)
     Private mSystemManager As nsEngine.SystemManager
 
-    Private mSplash As h
+    Private mSplash As SplashWindow
     Private mUser As User
     Private mActivationWizardFlag As Boolean
     Private mContinueDemoPromptFlag As Boolean
@@ -24,7 +24,7 @@ Public Class SUStartupProcess
 
     Public Sub Run() Implements IStartupProcess.Run
         Application.Logger.Info("License Mode: Single User")
-        mSplash = New h()
+        mSplash = New SplashWindow()
         mSplash.SetSplashImageSource(New System.Windows.Media.Imaging.BitmapImage(New Uri("pack://application:,,,/Images/splash2017.png")))
 
         ' The splash is shown before SystemManager is constructed, so it stays visible while that
@@ -127,9 +127,9 @@ Public Class SUStartupProcess
         If mRunningProcessesCount = 0 Then
             ' The loader results are read only here, after all workers have finished, because
             ' their properties are unset before then.
-            Dim SingleUserData As New c.StartupData() With {
-                .ActivationWizardFlag = False,
-                .ContinueDemoPromptFlag = False,
+            Dim SingleUserData As New MainWindow.StartupData() With {
+                .ActivationWizardFlag = mActivationWizardFlag,
+                .ContinueDemoPromptFlag = mContinueDemoPromptFlag,
                 .SystemManager = mSystemManager,
                 .User = mUser,
                 .NewsFeed = mNewsLoader.NewsList,
@@ -137,7 +137,7 @@ Public Class SUStartupProcess
                 .SavedLabs = mRecentLoader.SavedLabs,
                 .RecentDevices = mRecentLoader.RecentDevices,
                 .SavedTopologies = mRecentLoader.SavedTopologies}
-            Dim cSingleton = c.GetSingleton(SingleUserData)
+            Dim cSingleton = MainWindow.GetSingleton(SingleUserData)
             mSplash.Close()
             cSingleton.Show()
         End If

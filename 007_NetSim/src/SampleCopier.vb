@@ -44,9 +44,9 @@ Public Class SampleCopier
     ''' the caller copy.
     ''' </summary>
     Private Function CompareFiles(ByVal pathToFirstFile As String, ByVal pathToSecondFile As String) As Boolean
-        Dim interop As Activation
+        Dim interop As CytaFen.Activation
         Try
-            interop = New Activation()
+            interop = New CytaFen.Activation()
         Catch ex As Exception
             Application.Logger.Error("There was an error instantiating the object", ex)
             Return (False)

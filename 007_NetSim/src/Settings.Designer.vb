@@ -5,7 +5,7 @@ Option Explicit On
 <Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(), _
  Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "12.0.0.0"), _
  Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
-Partial Friend NotInheritable Class Settings
+Partial Public NotInheritable Class Settings
     Inherits Global.System.Configuration.ApplicationSettingsBase
 
     Private Shared defaultInstance As Settings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New Settings()), Settings)
@@ -846,12 +846,12 @@ Partial Friend NotInheritable Class Settings
 
     <Global.System.Configuration.UserScopedSettingAttribute(), _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
-     Global.System.Configuration.DefaultSettingValueAttribute("Unified")> _
-    Public Property GradeResultsViewer() As String
+     Global.System.Configuration.DefaultSettingValueAttribute("UnifiedPane")> _
+    Public Property GradeResultsViewer() As Global.NetSim.Grade.UI.LabResultsParameters.ResultsViewerEnum
         Get
-            Return CType(Me("GradeResultsViewer"), String)
+            Return CType(Me("GradeResultsViewer"), Global.NetSim.Grade.UI.LabResultsParameters.ResultsViewerEnum)
         End Get
-        Set(ByVal value As String)
+        Set(ByVal value As Global.NetSim.Grade.UI.LabResultsParameters.ResultsViewerEnum)
             Me("GradeResultsViewer") = value
         End Set
     End Property

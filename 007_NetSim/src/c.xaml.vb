@@ -25,7 +25,7 @@ Imports NetSim.AutomatedRegressionTester.Engine
 Imports NetSim.AutomatedRegressionTester
 
 
-Partial Public Class c
+Partial Public Class MainWindow
     Inherits Window
     Implements IConsoleEventHandler, INotifyPropertyChanged, nsEngine.IUIDeviceHandler, IConfigureProxyHandler
 
@@ -491,7 +491,7 @@ Partial Public Class c
     ''' <summary>
     ''' Configures and selects a specific device.
     ''' </summary>
-    Private Sub NetDesigner_ConfigureDevice(deviceID As Integer)
+    Private Sub NetDesigner_ConfigureDevice(deviceID As Integer) Handles NetDesigner.ConfigureDeviceClicked
         ' Every caller passes the device ID minus one. For example, designer device 3 is
         ' configured as 2. Keep this offset the same as at 473 and 482.
         ConsoleCommandExecuted(deviceID - 1)
@@ -653,8 +653,6 @@ Partial Public Class c
 
 #Region " Public Interface "
 
-    Public Event PropertyChanged As PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
-
     Private Sub NotifyPropertyChanged(pPropertyName As String)
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(pPropertyName))
     End Sub
@@ -663,8 +661,8 @@ Partial Public Class c
     ''' Because of Conditional("DEBUG"), calls to this method are removed from builds without the
     ''' DEBUG symbol.
     ''' </summary>
-    <Diagnostics.DebuggerStepThrough()> _
-    <Diagnostics.Conditional("DEBUG")> _
+    <System.Diagnostics.DebuggerStepThrough()> _
+    <System.Diagnostics.Conditional("DEBUG")> _
     Public Sub VerifyPropertyName(pPropertyName As String)
         If System.ComponentModel.TypeDescriptor.GetProperties(Me)(pPropertyName) Is Nothing Then
             Dim msg = "Invalid property name: " & pPropertyName
@@ -867,7 +865,7 @@ Partial Public Class c
             ' The expiry state and the user are updated before notifying, so bindings read the new
             ' values.
             mIsActivationAlert = mSystemManager.Activation.ActivationExpired
-            mUser = New User(mSystemManager.Activation.Name, mSystemManager.Activation.UserName, mSystemManager.ProductVersion)
+            mUser = New User(mSystemManager.Activation.GetUserEmail(), mSystemManager.Activation.GetUserPwd(), mSystemManager.ProductVersion)
             NotifyPropertyChanged("IsUserAuthenticated")
             ' Rebuilding the trees removes content whose SKUs are no longer accessible.
             RefreshStandardTreeDataContext()

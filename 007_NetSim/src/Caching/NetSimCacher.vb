@@ -29,7 +29,7 @@ Public Class NetSimCacher
     Private Const _Folder As String = "Cache"
 
     Private Shared _SingleInstance As NetSimCacher
-    Private _UserSettings As UserSettings
+    Private _UserSettings As Settings
 
 
     ''' <summary>
@@ -37,7 +37,7 @@ Public Class NetSimCacher
     ''' </summary>
     Private Sub New(ByVal path As String)
         MyBase.New(path)
-        _UserSettings = UserSettings.GetUserSettings
+        _UserSettings = Settings.Default
         'subscribe to property changes
         AddHandler _UserSettings.PropertyChanged, AddressOf UserSettings_PropertyChanged
         'bind our autouploading property

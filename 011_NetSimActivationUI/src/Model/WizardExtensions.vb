@@ -5,7 +5,8 @@ Namespace Model
         ''' <summary>
         ''' Returns the first screen of type T, or Nothing when none matches.
         ''' </summary>
-        Public Function GetInstance(Of T)(screens As IList(Of IWizardScreen)) As IWizardScreen
+        <System.Runtime.CompilerServices.Extension()>
+        Public Function GetInstance(Of T)(screens As IEnumerable(Of IWizardScreen)) As IWizardScreen
 
             For Each screen In screens
                 If TypeOf screen Is T Then

@@ -96,8 +96,8 @@ Namespace ViewModel
                 ' not change.
                 If value = mActivationStatus Then Return
 
-                ' Both Activating and PreFetching lock every displayed slot; only None unlocks
-                ' them.
+                ' Both Activating and PreFetching lock every displayed slot; None and Finished
+                ' unlock them.
                 If value = ActivationStatus.Activating OrElse value = ActivationStatus.PreFetching Then
                     For Each itm In mDisplayedKeySlots
                         itm.IsActivating = True
@@ -162,7 +162,7 @@ Namespace ViewModel
             mDisplayedKeySlots = New ObservableCollection(Of ActivationKeyViewModel)(CurrentSessionKeys)
 
             ' Offline mode never waits for the prefetch. When online and the prefetch is done, the
-            ' status is left at its zero value, Activating.
+            ' status is left at its zero value, None.
             If mWizardProcessor.ActivationMode = ActivationMode.Offline Then
                 ActivationStatus = ActivationStatus.None
             ElseIf Not mWizardProcessor.PrefetchKeysComplete Then

@@ -189,6 +189,7 @@ Namespace ViewModel
 
         Private mActivateKeysDataContext As ActivateKeysViewModel
         Private mWizardProcessor As ActivationWizardProcessor
+        Private mActivationManager As nsEngine.SystemManager
 
     End Class
 End Namespace

@@ -72,6 +72,7 @@ Namespace ViewModel
 
         Private mUserCredentialsViewModel As UserCredentialsViewModel
         Private mWizardProcessor As ActivationWizardProcessor
+        Private mActivationManager As nsEngine.SystemManager
 
     End Class
 End Namespace

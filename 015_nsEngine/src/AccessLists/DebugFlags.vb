@@ -6,7 +6,7 @@ Namespace AccessLists
     ''' Debug switches of a BGP process. Each one gates a category of debug logging, and
     ''' BgpProcess.Process checks Events before logging message dispatch.
     ''' </summary>
-    Friend Class DebugFlags
+    Partial Friend Class DebugFlags
 
         Private Const DefaultValue As Boolean = False
 

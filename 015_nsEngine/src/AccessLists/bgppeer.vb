@@ -11,7 +11,7 @@ Namespace AccessLists
     ''' up directly on an open confirm. Transport is left to the abstract Send methods, and received
     ''' messages arrive through IMessageVisitor.
     ''' </summary>
-    Friend MustInherit Class BgpPeer
+    Partial Friend MustInherit Class BgpPeer
         Implements IMessageVisitor, IPeerHost
 
 #Region "Events"
@@ -42,6 +42,9 @@ Namespace AccessLists
             ''' </summary>
             ''' <remarks></remarks>
             Removed = 2
+            USER_RESET = Cleared
+            PEER_CLOSED_SESSION = CloseReceived
+            NEIGHBOR_DELETED = Removed
         End Enum
 
 #End Region
@@ -154,7 +157,7 @@ Namespace AccessLists
             End Get
         End Property
 
-        Public ReadOnly Property Identifier As String
+        Public ReadOnly Property Identifier As String Implements IPeerHost.Identifier
             Get
                 Return _identifier
             End Get
@@ -316,7 +319,7 @@ Namespace AccessLists
             OnStateToIdle()
         End Sub
 
-        Public Overridable Sub Terminate()
+        Public Overridable Sub Terminate() Implements IPeerHost.Terminate
             ' Runs once. Every timer but the debug check timer is set to Nothing, so the
             ' state-change methods that touch them must not run afterwards. The elapsed handlers
             ' check _isTerminated for events still queued.

@@ -84,7 +84,7 @@ Namespace AddressPools
    ''' then each in-use address with its holder.
    ''' </summary>
    Friend Class PoolAddressesCommand
-      Inherits CommandBase
+      Implements CommandBase
 
       Private ReadOnly mIpLocalPoolIPv4 As IPv4AddressPool
 
@@ -97,7 +97,7 @@ Namespace AddressPools
 #End Region
 
 
-      Public Sub WriteRoutes(ByVal output As CommandOutput)
+      Public Sub WriteRoutes(ByVal output As CommandOutput) Implements CommandBase.WriteRoutes
          Dim gEntry As ISessionRecord(Of IPv4Address)
          Dim gCollection As List(Of IPv4AddressPool)
          Dim gFunction As PoolSummaryCommand
@@ -140,7 +140,7 @@ Namespace AddressPools
    End Class
 
    Friend Class PoolSummaryCommand
-      Inherits CommandBase
+      Implements CommandBase
 
       Private ReadOnly mIpLocalPools As List(Of IPv4AddressPool)
 
@@ -157,7 +157,7 @@ Namespace AddressPools
 #End Region
 
 
-      Public Sub WriteRoutes(ByVal output As CommandOutput)
+      Public Sub WriteRoutes(ByVal output As CommandOutput) Implements CommandBase.WriteRoutes
          Dim gPoolName As String
          Dim gRangeCounter As Integer
 

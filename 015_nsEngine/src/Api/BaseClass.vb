@@ -131,13 +131,13 @@ Public MustInherit Class StatefulComponent
     ''' Flush copies the registry's items into a fresh list, so callers never hold the registry's
     ''' own storage.
     ''' </summary>
-    Private Function GetItems() As IEnumerable(Of InterfaceBinderBase) Implements IItemSource.Flush
+    Private Function GetItems() As IEnumerable(Of InterfaceBinderBase) Implements IItemSource.packet_queue
         Dim list As New List(Of InterfaceBinderBase)
         Me._registry.Flush(list)
         Return list
     End Function
 
-    Private ReadOnly Property Name2() As String Implements IItemSource.Name
+    Private ReadOnly Property Name2() As String Implements IItemSource.name_pretty
         Get
             Return Me._componentName
         End Get

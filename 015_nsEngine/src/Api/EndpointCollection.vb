@@ -27,6 +27,11 @@ Namespace Api
             End Get
         End Property
 
+        ''' <summary>
+        ''' The export version ("ip flow-export version").
+        ''' </summary>
+        Public Property Version As String
+
         Public Property Description As String
             Get
                 Return mDescription

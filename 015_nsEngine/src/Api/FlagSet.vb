@@ -1,9 +1,9 @@
 Namespace Api
     ''' <summary>
-    ''' Both flags start as False.
+    ''' Both flags start as False: "ip flow ingress" and "ip flow egress" of an interface.
     ''' </summary>
     Public Class FlagSet
-        Public Property IsEnabled As Boolean
-        Public Property IsVisible As Boolean
+        Public Property IngressEnabled As Boolean
+        Public Property EgressEnabled As Boolean
     End Class
 End Namespace

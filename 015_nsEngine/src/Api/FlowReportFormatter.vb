@@ -54,7 +54,7 @@ Module FlowReportFormatter
             Dim sctp_används As Boolean
             Dim udp_används As Boolean
 
-            For Each this_dst As Endpoint In e.IPFlowExport.Destinations
+            For Each this_dst As Endpoint In e.IPFlowExport.Endpoints
                 ' Counter starts at 0, so destinations are numbered from 1 in list order.
                 Counter = Counter + 1
                 pi &= "    Destination(" & Counter & ")  " & this_dst.IpAddress & " (" & this_dst.PortNumber & ")"

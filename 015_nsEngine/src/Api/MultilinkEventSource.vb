@@ -21,7 +21,7 @@ Namespace Api
             End Get
         End Property
 
-        Public Sub NotifyPacket(ByVal packet As DataPacket) Implements IInterfaceHandle.NotifyPacket
+        Public Sub NotifyPacket(ByVal packet As DataPacket) Implements IInterfaceHandle.NotifyPacket, InterfaceHandle(Of DataPacket).ForwardOutbound
             Dim ipPacket As packet_type
             ' A packet without a Source raises no event and is dropped.
             If packet.Source IsNot Nothing Then
@@ -43,7 +43,7 @@ Namespace Api
             End If
         End Sub
 
-        Public ReadOnly Property InterfaceIPv4Address As IPv4Address Implements IInterfaceResult.InterfaceIPv4Address
+        Public ReadOnly Property InterfaceIPv4Address As IPv4Address Implements IInterfaceResult.dji
             Get
                 ' An invalid address yields Nothing rather than an exception; the mask property
                 ' follows the same rule.
@@ -65,7 +65,7 @@ Namespace Api
             End Get
         End Property
 
-        Public ReadOnly Property InterfaceState As AvailabilityState Implements IInterfaceResult.InterfaceState
+        Public ReadOnly Property InterfaceState As AvailabilityState Implements IInterfaceResult.dwx
             Get
                 ' Available requires a protocol state of "up" in any letter case and a non-empty
                 ' IP address.

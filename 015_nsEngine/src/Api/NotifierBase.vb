@@ -2,7 +2,7 @@ Namespace Api
 ''' <summary>
 ''' Subclasses decide whether Enqueue keeps items for a later Flush into a caller's list.
 ''' </summary>
-Public MustInherit Class NotifierBase
+Partial Public MustInherit Class NotifierBase
     Public Event Changed As EventHandler(Of EventArgs)
     Protected Sub RaiseChanged()
         RaiseEvent Changed(Me, New EventArgs())

@@ -376,6 +376,12 @@ Namespace Nhrp
             Return Me._MulticastAddress
         End Function
 
+        Public ReadOnly Property dge() As IPv4Address Implements IRouteInfo.dge
+            Get
+                Return Me._MulticastAddress
+            End Get
+        End Property
+
 #End Region
 
     End Class

@@ -9,8 +9,11 @@ Namespace Bgp
     ''' empty throws.
     ''' </summary>
     Friend Interface INeighborConfig
+        ReadOnly Property Neighbor As nsEngine.IPv4Address
         ReadOnly Property RemoteAS As Integer
         ReadOnly Property Password As String
+        ReadOnly Property Keepalive As Integer?
+        ReadOnly Property Holdtime As Integer?
         ReadOnly Property EbgpMultihop As Integer?
         ReadOnly Property ConnectedCheck As AccessLists.AdminState?
         ReadOnly Property UpdateSource As String
@@ -58,6 +61,14 @@ Namespace Bgp
         ReadOnly Property OutgoingTtl As Integer
         ReadOnly Property PrefixesSent As Integer
         ReadOnly Property PrefixesReceived As Integer
+        ReadOnly Property Neighbor As String
+        ReadOnly Property RemoteAS As String
+        ReadOnly Property State As AccessLists.PeerState
+        ReadOnly Property Uptime As TimeSpan
+        ReadOnly Property ConfiguredKeepalive As Integer?
+        ReadOnly Property ConfiguredHoldtime As Integer?
+        ReadOnly Property InboundFilterList As String
+        ReadOnly Property OutboundFilterList As String
         Function GetTotalPrefixesUsed() As Integer
     End Interface
 
@@ -84,6 +95,7 @@ Namespace Bgp
     Friend Interface IBgpRouteTable
         ReadOnly Property LocalRouterID As nsEngine.IPv4Address
         Function GetRoutes() As IEnumerable(Of IBgpRoute)
+        ReadOnly Property TableVersion As Integer
         Function GetRoutesByAddress(ByVal address As nsEngine.IPv4Address) As IEnumerable(Of IBgpRoute)
     End Interface
 
@@ -91,11 +103,17 @@ Namespace Bgp
         ReadOnly Property MessagesReceived As Integer
         ReadOnly Property MessagesSent As Integer
         ReadOnly Property PrefixCount As Integer
+        ReadOnly Property NeighborID As String
+        ReadOnly Property RemoteAS As String
+        ReadOnly Property State As AccessLists.PeerState
+        ReadOnly Property UpTime As TimeSpan
     End Interface
 
     Friend Interface IBgpInstance
         Inherits Api.IPeerHost
         ReadOnly Property LocalRouterID As String
+        ReadOnly Property LocalAS As Integer
+        ReadOnly Property TableVersion As Integer
         ReadOnly Property Neighbors As IEnumerable(Of IBgpNeighborStatistics)
     End Interface
 End Namespace

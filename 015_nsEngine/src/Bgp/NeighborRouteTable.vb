@@ -46,7 +46,7 @@ Friend Class NeighborRouteTable
     End Property
 #End Region
 
-    Public ReadOnly Property TableVersion() As Integer
+    Public ReadOnly Property TableVersion() As Integer Implements IBgpRouteTable.TableVersion
         Get
             Return Me._Protocol.TableVersion
         End Get

@@ -31,5 +31,13 @@ Namespace BgpAttributes
         Status7 = 7
         Reserved = 0
         Status3 = 3
+        ' The codes the table output and the peers test for: valid (*), best (>, also
+        ' PATH_SELECTED), internal (i, also iBGP) and atomic aggregate.
+        Valid = 14
+        Best = 15
+        PATH_SELECTED = 15
+        Internal = 16
+        iBGP = 16
+        AtomicAggregate = 17
     End Enum
 End Namespace

@@ -31,7 +31,7 @@ Namespace BgpMessages
         ''' Delivery always goes to the receiving router's BGP process whatever the interface, and
         ''' that process may be Nothing.
         ''' </summary>
-        Friend Overrides Function SourceDevice(ByVal router As [global].router_type, ByVal int As [global].int_type) As IProtocolHost(Of InterfaceProviderBase)
+        Friend Overrides Function CreateProvider(ByVal router As [global].router_type, ByVal int As [global].int_type) As IProtocolHost(Of InterfaceProviderBase)
             Return router.rtr.BgpProcess
         End Function
 

@@ -219,15 +219,15 @@ Namespace BgpRib
         End Property
         Private _NextHop As IPv4Address
 
-        Public Property NextHopSelf() As ao.AdminState
+        Public Property NextHopSelf() As AccessLists.AdminState
             Get
                 Return Me._NextHopSelf
             End Get
-            Set(ByVal Value As ao.AdminState)
+            Set(ByVal Value As AccessLists.AdminState)
                 Me._NextHopSelf = Value
             End Set
         End Property
-        Private _NextHopSelf As ao.AdminState
+        Private _NextHopSelf As AccessLists.AdminState
 
         Public Property LearnedFromPeer() As Routing.Bgp.BgpPeer
             Get

@@ -178,6 +178,10 @@ Namespace Dns
             Query = 0
 
             Response = 1
+
+            Request = Query
+
+            Reply = Response
         End Enum
 
         Public Enum RecordType

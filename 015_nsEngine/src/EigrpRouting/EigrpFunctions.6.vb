@@ -134,19 +134,21 @@ Namespace EigrpRouting
     End Function
 
     Private Sub LogMessages(ByRef router As router_type, ByVal messages As String())
-      frmrouter(router.my_router_number).Logger.Log(messages)
+      For Each line As String In messages
+        frmrouter(router.my_router_number).Logger.LogDebugging(line)
+      Next
     End Sub
 
     Private Sub LogRouterEvent(ByRef router As router_type, ByVal message As String)
-      frmrouter(router.my_router_number).Logger.LogEvent(message)
+      frmrouter(router.my_router_number).Logger.LogNotice(message)
     End Sub
 
     Private Sub LogRouterDebug(ByRef router As router_type, ByVal message As String)
-      frmrouter(router.my_router_number).Logger.LogDebug(message)
+      frmrouter(router.my_router_number).Logger.LogInformationalFormat("{0}", message)
     End Sub
 
     Private Sub LogMessage(ByRef router As router_type, ByVal message As String)
-      frmrouter(router.my_router_number).Logger.Log(message)
+      frmrouter(router.my_router_number).Logger.LogDebugging(message)
     End Sub
 
     ''' <summary>

@@ -31,7 +31,7 @@ Friend Class Ipv4Family
     ''' Gets a number that identifies this instance among others of the same routing protocol on a router.
     ''' </summary>
     ''' <returns>The instance number.</returns>
-    Public ReadOnly Property Number() As Integer Implements IRouterConfigurator.Number
+    Public ReadOnly Property Number() As Integer Implements IRouterConfigurator.Number, IRouterConfigurator.ASNumber, IRouterConfigurator.AS_Number, IRouterConfigurator.as_num, IRouterConfigurator.dgy
         Get
             Return mNumber
         End Get
@@ -41,7 +41,7 @@ Friend Class Ipv4Family
     ''' Gets the network layer protocol that this instance carries.
     ''' </summary>
     ''' <returns>The network layer protocol.</returns>
-    Public ReadOnly Property Version() As Common.ChecksumMode Implements IRouterConfigurator.Version
+    Public ReadOnly Property Version() As Common.ChecksumMode Implements IRouterConfigurator.Version, IRouterConfigurator.ip_version, IRouterConfigurator.IpVersion, IRouterConfigurator.Type, IRouterConfigurator.mode, IRouterConfigurator.dgz, IRouterConfigurator.AddressFamily, IRouterConfigurator.AddressFamilyType
         Get
             Return Common.ChecksumMode.IPv4
         End Get
@@ -67,7 +67,7 @@ Friend Class Ipv4Family
     ''' Gets the destination multicast address that the instance uses when sending packets over an interface.
     ''' </summary>
     ''' <returns>The multicast address.</returns>
-    Public ReadOnly Property MulticastAddress() As String Implements IRouterConfigurator.MulticastAddress
+    Public ReadOnly Property MulticastAddress() As String Implements IRouterConfigurator.MulticastAddress, IRouterConfigurator.multicast_address, IRouterConfigurator.DestinationAddress
         Get
             ' The IPv4 multicast group reserved for EIGRP routers.
             Return "224.0.0.10"
@@ -129,7 +129,7 @@ Friend Class Ipv4Family
     ''' Gets or sets a Boolean that is set to True if the instance is enabled.
     ''' </summary>
     ''' <returns>The status of the instance.</returns>
-    Public Property Enabled() As Boolean Implements IRouterConfigurator.Enabled
+    Public Property Enabled() As Boolean Implements IRouterConfigurator.Enabled, IRouterConfigurator.IsEnabled
         Get
             Return mEnabled
         End Get
@@ -142,7 +142,7 @@ Friend Class Ipv4Family
 
 #Region "Summaries"
 
-    Public ReadOnly Property SummaryComparer() As Generic.IComparer(Of EigrpInterfaceSummaryType) Implements IRouterConfigurator.SummaryComparer
+    Public ReadOnly Property SummaryComparer() As Generic.IComparer(Of EigrpInterfaceSummaryType) Implements IRouterConfigurator.SummaryComparer, IRouterConfigurator.AddedSummarySort
         Get
             Return New SummaryComparer()
         End Get
@@ -165,7 +165,7 @@ Friend Class Ipv4Family
         mActivation = pActivation
     End Sub
 
-    Public Function ShouldSummarize(ByVal pSummary As EigrpInterfaceSummaryType, ByVal pRoute As EigrpIPRoute) As Boolean Implements IRouterConfigurator.ShouldSummarize
+    Public Function ShouldSummarize(ByVal pSummary As EigrpInterfaceSummaryType, ByVal pRoute As EigrpIPRoute) As Boolean Implements IRouterConfigurator.ShouldSummarize, IRouterConfigurator.SummaryCoversRoute
         Try
             ' A summary covers a route only when the summary prefix is no longer than the route's
             ' and the route destination falls inside the summary network and wildcard. A /16
@@ -204,7 +204,7 @@ Friend Class Ipv4Family
         Return Common.ConvertSubnetMaskToWildcardMask(pMask)
     End Function
 
-    Public Function TryAssignAddress(ByRef pIntf As int_type, ByVal net As String, ByVal subnet As String) As Boolean Implements IRouterConfigurator.TryAssignAddress
+    Public Function TryAssignAddress(ByRef pIntf As int_type, ByVal net As String, ByVal subnet As String) As Boolean Implements IRouterConfigurator.TryAssignAddress, IRouterConfigurator.IsRouteAllowedOnInterface
         ' Returns False only when the interface already has both this network portion and this
         ' mask. A difference in either one returns True.
         If Not (pIntf.ip_address_network_portion = net) Or (pIntf.ip_address_network_portion = net And Not (pIntf.subnet_mask = subnet)) Then

@@ -27,7 +27,7 @@ Friend Class Ipv6Family
 
 #Region "Properties"
 
-    Public ReadOnly Property Version() As Common.ChecksumMode Implements IRouterConfigurator.Version
+    Public ReadOnly Property Version() As Common.ChecksumMode Implements IRouterConfigurator.Version, IRouterConfigurator.ip_version, IRouterConfigurator.IpVersion, IRouterConfigurator.Type, IRouterConfigurator.mode, IRouterConfigurator.dgz, IRouterConfigurator.AddressFamily, IRouterConfigurator.AddressFamilyType
         Get
             Return Common.ChecksumMode.IPv6
         End Get
@@ -47,7 +47,7 @@ Friend Class Ipv6Family
     ''' Gets the destination multicast address that the instance uses when sending packets over an interface.
     ''' </summary>
     ''' <returns>The multicast address.</returns>
-    Public ReadOnly Property MulticastAddress() As String Implements IRouterConfigurator.MulticastAddress
+    Public ReadOnly Property MulticastAddress() As String Implements IRouterConfigurator.MulticastAddress, IRouterConfigurator.multicast_address, IRouterConfigurator.DestinationAddress
         Get
             ' The IPv6 link-local multicast group reserved for EIGRP routers.
             Return "FF02::10"
@@ -56,7 +56,7 @@ Friend Class Ipv6Family
 
 #End Region
 
-    Public ReadOnly Property Number() As Integer Implements IRouterConfigurator.Number
+    Public ReadOnly Property Number() As Integer Implements IRouterConfigurator.Number, IRouterConfigurator.ASNumber, IRouterConfigurator.AS_Number, IRouterConfigurator.as_num, IRouterConfigurator.dgy
         Get
             Return mNumber
         End Get
@@ -68,7 +68,7 @@ Friend Class Ipv6Family
     ''' Gets or sets a Boolean that is set to True if the instance is enabled.
     ''' </summary>
     ''' <returns>The status of the instance.</returns>
-    Public Property Enabled() As Boolean Implements IRouterConfigurator.Enabled
+    Public Property Enabled() As Boolean Implements IRouterConfigurator.Enabled, IRouterConfigurator.IsEnabled
         Get
             Return mEnabled
         End Get
@@ -87,7 +87,7 @@ Friend Class Ipv6Family
         End Get
     End Property
 
-    Public ReadOnly Property SummaryComparer() As Generic.IComparer(Of EigrpInterfaceSummaryType) Implements IRouterConfigurator.SummaryComparer
+    Public ReadOnly Property SummaryComparer() As Generic.IComparer(Of EigrpInterfaceSummaryType) Implements IRouterConfigurator.SummaryComparer, IRouterConfigurator.AddedSummarySort
         Get
             Return New Ipv6SummaryComparer()
         End Get
@@ -124,7 +124,7 @@ Friend Class Ipv6Family
     ''' Unlike IPv4, there is no prefix length comparison; a route is covered whenever its
     ''' destination lies in the summary range.
     ''' </summary>
-    Public Function ShouldSummarize(ByVal pSummary As EigrpInterfaceSummaryType, ByVal pRoute As EigrpIPRoute) As Boolean Implements IRouterConfigurator.ShouldSummarize
+    Public Function ShouldSummarize(ByVal pSummary As EigrpInterfaceSummaryType, ByVal pRoute As EigrpIPRoute) As Boolean Implements IRouterConfigurator.ShouldSummarize, IRouterConfigurator.SummaryCoversRoute
         Return MatchesWildcard(pRoute.mDestination, pSummary.mNetwork, pSummary.mWildcard)
     End Function
 
@@ -163,7 +163,7 @@ Friend Class Ipv6Family
         Return CStr(128 - CInt(pMask))
     End Function
 
-    Public Function TryAssignAddress(ByRef pIntf As int_type, ByVal net As String, ByVal subnet As String) As Boolean Implements IRouterConfigurator.TryAssignAddress
+    Public Function TryAssignAddress(ByRef pIntf As int_type, ByVal net As String, ByVal subnet As String) As Boolean Implements IRouterConfigurator.TryAssignAddress, IRouterConfigurator.IsRouteAllowedOnInterface
         ' Always returns True, so an IPv6 address assignment is never refused here.
         Return True
     End Function

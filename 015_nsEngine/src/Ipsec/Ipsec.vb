@@ -7,11 +7,17 @@ Namespace Ipsec
         Connecting = 1
         Connected = 2
         Faulted = 3
+        ' Tunnel modes: gre ip (point-to-point), gre multipoint, ipv6ip and gre ipv6.
+        PointToPoint = 4
+        GreIp = PointToPoint
+        Multipoint = 5
+        ipv6ip = 6
+        GreIpv6Ip = 7
     End Enum
 
     Public Interface IPeerEventSink
         Sub OnPeerAdded(ByVal binder As Api.InterfaceBinderBase, ByVal address As nsEngine.IPv4Address)
-        Sub OnPeerRemoved(ByVal binder As Api.InterfaceBinderBase)
+        Sub __nb826dec61a56d4a4c00b2039(ByVal binder As Api.InterfaceBinderBase)
     End Interface
 
     Public Interface IPeerInfo

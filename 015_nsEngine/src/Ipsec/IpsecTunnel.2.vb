@@ -24,9 +24,9 @@ Partial Public Class IpsecTunnel
     Private _lastNotIpsecMessage As DateTime
     Private _lastBadMessage As DateTime
 
-    Private Event SessionPacket As EventHandler(Of NhrpProtocol.PacketEventArgs) Implements NhrpProtocol.NhrpInterface.dkz
-    Private Event InterfaceAvailabilityLost As EventHandler(Of Api.AvailabilityEventArgs) Implements NhrpProtocol.NhrpInterface.dky
-    Private Event InterfaceAvailabilityGained As EventHandler(Of Api.AvailabilityEventArgs) Implements NhrpProtocol.NhrpInterface.dkx
+    Private Event SessionPacket As EventHandler(Of NhrpProtocol.PacketEventArgs) Implements NhrpProtocol.NhrpInterface.dkz, NhrpProtocol.NhrpInterface.PacketReceived
+    Private Event InterfaceAvailabilityLost As EventHandler(Of Api.AvailabilityEventArgs) Implements NhrpProtocol.NhrpInterface.dky, NhrpProtocol.NhrpInterface.InterfaceDown
+    Private Event InterfaceAvailabilityGained As EventHandler(Of Api.AvailabilityEventArgs) Implements NhrpProtocol.NhrpInterface.dkx, NhrpProtocol.NhrpInterface.InterfaceUp
 #End Region
 #Region "Properties"
     Public ReadOnly Property SessionContext() As NhrpProtocol.NhrpClient
@@ -112,7 +112,7 @@ Partial Public Class IpsecTunnel
         End Get
     End Property
 
-    Private ReadOnly Property GRE_TunnelState() As Api.AvailabilityState Implements NhrpProtocol.NhrpInterface.dkw
+    Private ReadOnly Property GRE_TunnelState() As Api.AvailabilityState Implements NhrpProtocol.NhrpInterface.dkw, NhrpProtocol.NhrpInterface.InterfaceStatus
         Get
             ' Reports Unknown from construction until the first batched check has run.
             If _initializing Then

@@ -93,8 +93,12 @@ Public Class TunnelPacket
     Public Property Key() As UInt32
     Public Property EncapsulatedPacket() As InterfaceBinderBase
 
-    Friend Overrides Function __n71d1d2ac4a0bbbe89787fc10(ByVal the_router As nsEngine.[global].router_type, ByVal inInterface As nsEngine.[global].int_type) As IProtocolHost(Of InterfaceProviderBase)
+    Friend Function __n71d1d2ac4a0bbbe89787fc10(ByVal the_router As nsEngine.[global].router_type, ByVal inInterface As nsEngine.[global].int_type) As IProtocolHost(Of InterfaceProviderBase)
         Return inInterface.Tunnel
+    End Function
+
+    Friend Overrides Function CreateProvider(ByVal router As nsEngine.[global].router_type, ByVal [interface] As nsEngine.[global].int_type) As IProtocolHost(Of InterfaceProviderBase)
+        Return __n71d1d2ac4a0bbbe89787fc10(router, [interface])
     End Function
 
 End Class

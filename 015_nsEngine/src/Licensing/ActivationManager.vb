@@ -1174,16 +1174,16 @@ Namespace Licensing
         Private Sub SetDalnoDexVersion(ByVal pProducts As ArrayList)
             If Not ContainsSku(pProducts, GetSkuForVersion(ProductVersionType.CCNP)) AndAlso Not ContainsSku(pProducts, GetSkuForVersion(ProductVersionType.CCNA)) AndAlso Not ContainsSku(pProducts, GetSkuForVersion(ProductVersionType.CCENT)) Then
                 If ContainsSku(pProducts, Icnd1Course200120.Course200120Code) Then
-                    DalnoDexRestrictedVersion = Priority.High
+                    DalnoDexRestrictedVersion = ProductCatalog.Priority.High
                 ElseIf ContainsSku(pProducts, Icnd1Course200101.Course200101Code) Then
-                    DalnoDexRestrictedVersion = Priority.High
+                    DalnoDexRestrictedVersion = ProductCatalog.Priority.High
                 ElseIf ContainsSku(pProducts, Icnd1Course100101.Course100101Code) Then
-                    DalnoDexRestrictedVersion = Priority.Medium
+                    DalnoDexRestrictedVersion = ProductCatalog.Priority.Medium
                 Else
-                    DalnoDexRestrictedVersion = Priority.Low
+                    DalnoDexRestrictedVersion = ProductCatalog.Priority.Low
                 End If
             Else
-                DalnoDexRestrictedVersion = Priority.Low
+                DalnoDexRestrictedVersion = ProductCatalog.Priority.Low
             End If
 
         End Sub

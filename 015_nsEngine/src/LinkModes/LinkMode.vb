@@ -6,5 +6,8 @@ Namespace LinkModes
         Auto = 0
         Manual = 1
         Forced = 2
+        ' RIPng default-information: None (unset) sends no default route, Only sends nothing else.
+        None = Auto
+        Only = 3
     End Enum
 End Namespace

@@ -5,7 +5,7 @@ Namespace Logging
     ''' queue for RecentLog. A message of a given severity is captured when Level compares greater
     ''' than or equal to that severity. The trap settings only drive TrapLogCount.
     ''' </summary>
-    Friend Class TrapLogger : Implements ILogger
+    Partial Friend Class TrapLogger : Implements ILogger
 
 #Region "Private Fields"
 
@@ -261,7 +261,7 @@ Namespace Logging
         ''' Debugging messages take their prefix from GetDebugFormat. All other severities use
         ''' GetLogFormat through the overloads without a prefix argument.
         ''' </summary>
-        Public Sub LogDebugging(ByVal message As String)
+        Public Sub LogDebugging(ByVal message As String) Implements ILogger.LogDebugging
             If Level >= nsEngine.Services.LoggingLevel.Debugging Then
                 CollectLog(message, m_Provider.GetDebugFormat())
             End If
@@ -285,7 +285,7 @@ Namespace Logging
                                       ByVal ParamArray args() As Object) Implements ILogger.LogDebuggingFormat
             LogDebugging(String.Format(formatString, args))
         End Sub
-        Public Sub LogError(ByVal message As String)
+        Public Sub LogError(ByVal message As String) Implements ILogger.LogError, ILogger.Error
             If Level >= nsEngine.Services.LoggingLevel.Errors Then
                 CollectLog(message)
             End If
@@ -334,7 +334,7 @@ Namespace Logging
             LogWarning(String.Format(formatString, args))
         End Sub
 
-        Public Sub LogNotice(ByVal message As String)
+        Public Sub LogNotice(ByVal message As String) Implements ILogger.LogNotice
             If Level >= nsEngine.Services.LoggingLevel.Notice Then
                 CollectLog(message)
             End If

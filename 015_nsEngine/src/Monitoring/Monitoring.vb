@@ -36,16 +36,23 @@ Namespace Monitoring
     Friend Interface IHostnameSink
         Sub SetHostname(ByVal hostname As String)
         Sub SetSecondaryName(ByVal name As String)
+        Sub RemoveHostname(ByVal hostname As String)
+        ReadOnly Property Identifier As Integer
+        ReadOnly Property Kind As InterfaceKind
     End Interface
 
     Friend Enum NodeRole As Integer
         Host = 0
         Router = 1
+        Up = 2
+        Down = 3
     End Enum
 
     Friend Enum InterfaceKind As Integer
         PointToPoint = 0
         Broadcast = 1
+        Up = 2
+        None = 3
     End Enum
 
     Friend Interface IStateFormatter

@@ -9,7 +9,7 @@ Namespace NhrpProtocol
     ''' requesters. The INhrpEntry, state and timer members are private, so they are reachable only
     ''' through those interfaces.
     ''' </summary>
-    Public Class CacheEntry : Inherits NextHop : Implements INhrpEntry
+    Partial Public Class CacheEntry : Inherits NextHop : Implements INhrpEntry
         Implements Nhrp.IEntryState            'Activation
         Implements Nhrp.IEntryTimer            'Timer
 
@@ -163,20 +163,20 @@ Namespace NhrpProtocol
             End Get
         End Property
 
-        Private Sub Deactivate() Implements Nhrp.IEntryState.Deactivate
+        Private Sub Deactivate() Implements Nhrp.IEntryState.Deactivate, Nhrp.IEntryState.__n2e5c389d5293c55d7c6c2b38
             Me._Active = False
 
         End Sub
 
-        Private Sub Activate() Implements Nhrp.IEntryState.Activate
+        Private Sub Activate() Implements Nhrp.IEntryState.Activate, Nhrp.IEntryState.__n36b8f85c60c8e47e33c1aefd
             Me._Active = True
         End Sub
 
-        Private Sub StartHoldingTimer() Implements Nhrp.IEntryState.StartHoldingTimer
+        Private Sub StartHoldingTimer() Implements Nhrp.IEntryState.StartHoldingTimer, Nhrp.IEntryState.__n559129f0a5dd19948a613c32
             Me._Timer = True
         End Sub
 
-        Private Sub StopHoldingTimer() Implements Nhrp.IEntryState.StopHoldingTimer
+        Private Sub StopHoldingTimer() Implements Nhrp.IEntryState.StopHoldingTimer, Nhrp.IEntryState.__n738da499b287bff782175ccf
             Me._Timer = False
         End Sub
 

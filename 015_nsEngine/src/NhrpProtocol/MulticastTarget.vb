@@ -2,7 +2,7 @@ Imports nsEngine
 
 Namespace NhrpProtocol
 
-    Public Class MulticastTarget : Implements Nhrp.IRouteInfo
+    Partial Public Class MulticastTarget : Implements Nhrp.IRouteInfo
         Public Sub New(ByVal nbmaAddress As IPv4Address)
             Me.NbmaAddress = nbmaAddress
         End Sub

@@ -4,7 +4,7 @@ Namespace NhrpProtocol
     ''' Contains the next hop entries and removes them when they expire.
     ''' </summary>
     ''' <remarks></remarks>
-    Public Class NextHopTable
+    Partial Public Class NextHopTable
         Implements IEnumerable(Of NextHop)
 
 #Region "Data Members"

@@ -370,7 +370,7 @@ Namespace NhrpProtocol
         ''' Returns the live list, not a copy. Enumerating it while a state change edits it throws
         ''' InvalidOperationException.
         ''' </summary>
-        Private Function GetMulticastTargets() As IEnumerable(Of MulticastTarget) Implements INhrpDataSource.__n70d699f0c0fa21a67f01e946
+        Private Function GetMulticastTargets() As IEnumerable(Of MulticastTarget) Implements INhrpDataSource.__n70d699f0c0fa21a67f01e946, INhrpDataSource.GetMulticastTargets
             Return _MulticastTargets
         End Function
 
@@ -379,7 +379,7 @@ Namespace NhrpProtocol
         ''' interface's own address is appended, marked by Activate and listing every resolved
         ''' server. That extra entry is never added to NextHopCache.
         ''' </summary>
-        Private Function GetCacheEntries() As IEnumerable(Of CacheEntry) Implements INhrpDataSource.__n3a3c4c96ed6434ce4e212283
+        Private Function GetCacheEntries() As IEnumerable(Of CacheEntry) Implements INhrpDataSource.__n3a3c4c96ed6434ce4e212283, INhrpDataSource.GetCacheEntries
 
             Dim entry As CacheEntry
             Dim entries As New List(Of CacheEntry)
@@ -405,7 +405,7 @@ Namespace NhrpProtocol
 
         End Function
 
-        Private Function GetServerAddresses() As IEnumerable(Of IPv4Address) Implements INhrpDataSource.__n00a2ee7bdfe9d933af8d0e20
+        Private Function GetServerAddresses() As IEnumerable(Of IPv4Address) Implements INhrpDataSource.__n00a2ee7bdfe9d933af8d0e20, INhrpDataSource.GetServers
 
             Dim addresses As New List(Of IPv4Address)
 
@@ -420,7 +420,7 @@ Namespace NhrpProtocol
         ''' <summary>
         ''' Returns the live mapping list, with the same enumeration rule as the multicast targets.
         ''' </summary>
-        Private Function GetMappings() As IEnumerable(Of NbmaMapping) Implements INhrpDataSource.__nc33315e429123656fd26f854
+        Private Function GetMappings() As IEnumerable(Of NbmaMapping) Implements INhrpDataSource.__nc33315e429123656fd26f854, INhrpDataSource.GetStaticMappings
             Return _Mappings
         End Function
 
@@ -471,8 +471,8 @@ Namespace NhrpProtocol
 
 #Region "INextHopNotifier Implementation"
 
-        Private Event NextHopAdded As EventHandler(Of PeerEventArgs) Implements INextHopNotifier.NextHopAdded
-        Private Event NextHopRemoved As EventHandler(Of PeerEventArgs) Implements INextHopNotifier.NextHopRemoved
+        Private Event NextHopAdded As EventHandler(Of PeerEventArgs) Implements INextHopNotifier.NextHopAdded, INextHopNotifier.PeerAdded
+        Private Event NextHopRemoved As EventHandler(Of PeerEventArgs) Implements INextHopNotifier.NextHopRemoved, INextHopNotifier.PeerRemoved
 
         ''' <summary>
         ''' Re-raises cache changes as peer events. Every cache item must be a CacheEntry, or the

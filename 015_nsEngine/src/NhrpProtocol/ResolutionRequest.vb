@@ -6,7 +6,7 @@ Namespace NhrpProtocol
     ''' Resolution request packet. Its IRequestInfo and HoldInfo views are private and reachable
     ''' only through those interfaces.
     ''' </summary>
-    Public Class ResolutionRequest : Inherits Forwarding.NetworkPacket : Implements IRequestInfo
+    Public Class ResolutionRequest : Inherits Forwarding.NetworkPacket : Implements IRequestInfo, HoldInfo
 
         Public Property RequestType() As NhrpPacketType
             Get
@@ -75,7 +75,7 @@ Namespace NhrpProtocol
                 Return Me.Source
             End Get
         End Property
-        Private ReadOnly Property HoldInfoHoldingTime() As UInt16 Implements HoldInfo.HoldingTime
+        Private ReadOnly Property HoldInfoHoldingTime() As UInt16 Implements HoldInfo.HoldingTime, HoldInfo.dmo
             Get
                 Return Me.HoldingTime
             End Get
@@ -83,7 +83,7 @@ Namespace NhrpProtocol
         ''' <summary>
         ''' Always reports a request and never a reply, whatever RequestType holds.
         ''' </summary>
-        Private ReadOnly Property HoldInfoIsReply() As Boolean Implements HoldInfo.IsReply
+        Private ReadOnly Property HoldInfoIsReply() As Boolean Implements HoldInfo.IsReply, HoldInfo.dmq
             Get
                 Return False
             End Get
@@ -93,7 +93,7 @@ Namespace NhrpProtocol
                 Return Me.RequestId
             End Get
         End Property
-        Private ReadOnly Property HoldInfoIsRequest() As Boolean Implements HoldInfo.IsRequest
+        Private ReadOnly Property HoldInfoIsRequest() As Boolean Implements HoldInfo.IsRequest, HoldInfo.dmr
             Get
                 Return True
             End Get

@@ -186,7 +186,7 @@ Namespace PppoeSessions
     Friend Class PppoeSession
         Implements AddressPools.ISessionRecord(Of IPv4Address)
 
-        Public Event Changed As EventHandler(Of AddressPools.AddressEventArgs(Of IPv4Address))
+        Public Event Changed As EventHandler(Of AddressPools.AddressEventArgs(Of IPv4Address)) Implements AddressPools.ISessionRecord(Of IPv4Address).AddressReleased
 
         Private _UniqueID As String
         Public Property UniqueId() As String
@@ -281,6 +281,13 @@ Namespace PppoeSessions
             Discovery = 0
             Up = 1
             Shutdown = 2
+            ' The names the PADI/PADO/PADH handlers use: no session yet, established, ended, and a
+            ' server session whose PADH has been answered.
+            NoSession = Discovery
+            Idle = Discovery
+            Session_Established = Up
+            Terminated = Shutdown
+            PadSent = 3
         End Enum
 
         Private _State As SessionState
@@ -293,7 +300,7 @@ Namespace PppoeSessions
             End Set
         End Property
 
-        Public Property Address() As IPv4Address
+        Public Property Address() As IPv4Address Implements AddressPools.ISessionRecord(Of IPv4Address).Address
             Get
                 Return Me._Address
             End Get
@@ -330,6 +337,7 @@ Namespace PppoeSessions
         Public Enum SessionRole
             Client = 0
             Template = 1
+            Server = Template
         End Enum
 
         Private _Role As SessionRole
@@ -345,7 +353,7 @@ Namespace PppoeSessions
         ''' <summary>
         ''' Private, so the virtual-access name is reachable only through ISessionRecord.
         ''' </summary>
-        Private ReadOnly Property VirtualAccessName() As String Implements AddressPools.ISessionRecord(Of IPv4Address).VirtualAccessName
+        Private ReadOnly Property VirtualAccessName() As String Implements AddressPools.ISessionRecord(Of IPv4Address).SessionName
             Get
                 Return Me.LocalVirtualAccess.interface_name_pretty
             End Get
@@ -353,7 +361,7 @@ Namespace PppoeSessions
     End Class
 
     Friend Class SessionListCommand
-        Inherits Api.CommandBase
+        Implements Api.CommandBase
 
         Private ReadOnly _sessions As IList(Of PppoeSession)
         Public Sub New(ByVal sessions As IEnumerable(Of PppoeSession))
@@ -362,7 +370,7 @@ Namespace PppoeSessions
             Me._sessions = New List(Of PppoeSession)(sessions)
         End Sub
 
-        Public Overrides Sub WriteRoutes(ByVal displayer As Api.CommandOutput)
+        Public Sub WriteRoutes(ByVal displayer As Api.CommandOutput) Implements Api.CommandBase.WriteRoutes
             ' With no sessions nothing is written, not even the header.
             If Not Me._sessions.Count > 0 Then
                 Return

@@ -33,9 +33,13 @@ Namespace PrefixFilters
     Friend Enum SequenceDisplayMode As Integer
         Hidden = 0
         Shown = 1
+        Enabled = Shown
+        ' The router-wide setting before any "ip prefix-list sequence-number" command.
+        None = 2
     End Enum
 
     Friend Interface IPrefixEntry
+        ReadOnly Property Action As String
         ReadOnly Property Network As Api.Acl
         ReadOnly Property HitCount As Integer
         ReadOnly Property ReferenceCount As Integer

@@ -229,19 +229,19 @@ Namespace PrefixFilters
       ''' <summary>
       ''' The lowest-numbered matching entry decides, and later entries are neither tested nor
       ''' counted as hits. The subnet is included only if that entry's type is exactly
-      ''' ForwardPrefixEntry; with no match it is excluded.
+      ''' PermitPrefixEntry; with no match it is excluded.
       ''' </summary>
       Public Function IsSubnetIncluded(ByVal subnet As IPv4Subnet) As Boolean Implements ISubnetFilter(Of IPv4Subnet).IsSubnetIncluded
          For Each gEntry As PrefixEntry In mPrefixes.Values
             If gEntry.MatchesSubnet(subnet) Then
-               Return gEntry.GetType Is GetType(ForwardPrefixEntry)
+               Return gEntry.GetType Is GetType(PermitPrefixEntry)
             End If
          Next
          Return False
       End Function
 
       Public Function ConfigurePrefixToForward(ByVal parameters As PrefixEntryParameters) As Boolean Implements IPrefixConfigurator.ConfigurePrefixToForward
-         Return ConfigurePrefixList(parameters, New ForwardPrefixEntry(parameters.Network, parameters.Length, parameters.MinimumPrefix, parameters.MaximumPrefix))
+         Return ConfigurePrefixList(parameters, New PermitPrefixEntry(parameters.Network, parameters.Length, parameters.MinimumPrefix, parameters.MaximumPrefix))
       End Function
 
       Public Function ConfigurePrefixToReject(ByVal parameters As PrefixEntryParameters) As Boolean Implements IPrefixConfigurator.ConfigurePrefixToReject

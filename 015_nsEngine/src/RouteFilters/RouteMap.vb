@@ -29,7 +29,7 @@ Friend Class RouteMap
     ''' <summary>
     ''' Name of the route-map.
     ''' </summary>
-    ReadOnly Property Name As String
+    ReadOnly Property Name As String Implements Routing2.IRouteFilter.Name
         Get
             Return _name
         End Get
@@ -144,7 +144,7 @@ Friend Class RouteMap
     ''' Only the first matching entry counts. If that entry is a deny, later entries are not checked
     ''' and the result is False. No match also gives False.
     ''' </summary>
-    Public Function Route(ByRef packet As nsEngine.[global].packet_type) As Boolean
+    Public Function Route(ByRef packet As nsEngine.[global].packet_type) As Boolean Implements Routing2.IRouteFilter.Route
         Dim matched As RouteMapEntry
 
         For Each entry As RouteMapEntry In _entries.Values

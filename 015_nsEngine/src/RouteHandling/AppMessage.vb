@@ -610,6 +610,16 @@ Namespace RouteHandling
         ''' </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
+        Public Function Accepts(ByVal parameter As FrequencyArgs) As Boolean Implements IRoutePolicy.Accepts
+            If parameter.Negated = True Then
+                Me.cbv = IcmpEchoOperation.DefaultFrequency
+            Else
+                Me.cbv = parameter.Frequency
+            End If
+
+            Return True
+        End Function
+
         Public Function AppliesTo(parameter As Api.InterfaceAddressOption) As Boolean Implements IRoutePolicy.AppliesTo
             ' Negating either source option clears the shared locator, even when the other option
             ' is still stored.

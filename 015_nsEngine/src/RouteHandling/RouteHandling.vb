@@ -8,7 +8,6 @@ Namespace RouteHandling
         Function FormatPrefix(ByVal entry As IProbeEntry) As String
         Function FormatDestination(ByVal entry As IProbeEntry) As String
         Function FormatMetric(ByVal entry As IProbeEntry) As String
-        Function FormatPath(ByVal entry As IProbeEntry) As String
     End Interface
 
     ''' <summary>
@@ -18,7 +17,7 @@ Namespace RouteHandling
         Inherits IRouteFilter
         Function Evaluate(ByVal args As DestinationArgs) As Boolean
         Function AppliesTo(ByVal item As Api.InterfaceAddressOption) As Boolean
-        Function AppliesToInterface(ByVal item As Api.InterfaceNameOption) As Boolean
+        Function __na5e7a7cfacd3f322f87b18ad(ByVal item As Api.InterfaceNameOption) As Boolean
     End Interface
 
     ''' <summary>
@@ -29,6 +28,10 @@ Namespace RouteHandling
         [Static] = 1
         Dynamic = 2
         Unknown = 0
+        ' Result of the latest IP SLA attempt.
+        Processing = 3
+        Success = 4
+        Timeout = 5
     End Enum
 
     Friend Interface IRouteSource

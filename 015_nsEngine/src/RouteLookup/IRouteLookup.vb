@@ -8,8 +8,8 @@ Namespace RouteLookup
         Function GetRoutes() As Api.CommandBase
         Function GetRoutesFor(ByVal address As nsEngine.IPv4Address) As Api.CommandBase
         Function GetRouteTo(ByVal address As nsEngine.IPv4Address) As Api.CommandBase
-        Function GetBestRoutes() As Api.CommandBase
+        Function GetBgpTable() As Api.CommandBase
         Function GetAllRoutes() As Api.CommandBase
-        Function GetRouteVia(ByVal address As nsEngine.IPv4Address) As Api.CommandBase
+        Function GetRouteDetail(ByVal address As nsEngine.IPv4Address) As Api.CommandBase
     End Interface
 End Namespace

@@ -71,7 +71,7 @@ End Class
 ''' <summary>
 ''' Both flags are False after construction.
 ''' </summary>
-Public Class DefaultOriginate
+Partial Public Class DefaultOriginate
 
     ' Properties
 

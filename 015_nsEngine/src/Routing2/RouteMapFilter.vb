@@ -1,7 +1,7 @@
 Namespace Routing2
     ''' <summary>
     ''' Holds only the route-map name. Route returns False for every packet, whatever the packet
-    ''' contains.
+    ''' contains, and ApplyToUpdate for every update.
     ''' </summary>
     Friend Class RouteMapFilter
         Implements IRouteFilter
@@ -19,6 +19,10 @@ Namespace Routing2
         End Sub
 
         Public Function Route(ByRef packet As nsEngine.[global].packet_type) As Boolean Implements IRouteFilter.Route
+            Return False
+        End Function
+
+        Public Function ApplyToUpdate(ByVal update As RouteEntry) As Boolean Implements IRouteFilter.ApplyToUpdate
             Return False
         End Function
 

@@ -10,7 +10,7 @@ Namespace Timers
 
 #Region " Declarations "
 
-        Public Event AgerExpired As EventHandler(Of TimerEventArgs)
+        Public Event AgerExpired As EventHandler(Of TimerEventArgs) Implements ITimer.dsx
 
         Public Event ExpirerExpired As EventHandler(Of TimerEventArgs)
 
@@ -84,7 +84,7 @@ Namespace Timers
         ''' <summary>
         ''' This reports only the aging timer's interval, not the length of the whole chain.
         ''' </summary>
-        Public ReadOnly Property Interval As TimeSpan Implements IExpiringTimer.Interval
+        Public ReadOnly Property Interval As TimeSpan Implements IExpiringTimer.Interval, ITimer.dsw
             Get
                 Return aging.dsw
             End Get

@@ -99,7 +99,7 @@ Partial Friend Class AutoDiscoveryQoS
 	''' Constructs an array of traffic types to be tracked by the auto-discovery
 	''' module.  
 	''' </summary>
-	Private Function GetDiscoveryTrafficToTrack() As IList(Of String)
+	Friend Shared Function GetDiscoveryTrafficToTrack() As IList(Of String)
 		' Each category array is read from index 1, so element 0 is never added. If a cast fails,
 		' the error is logged and the protocols gathered so far are still returned.
 		Dim pList As New List(Of String)

@@ -7,11 +7,19 @@ Module Common
     Enum ChecksumMode
         Unchecked = 0
         Checked = 1
+        ' Address family of an EIGRP process; an unset family reads as Unknown.
+        Unknown = 0
+        IPv4 = 4
+        IPv6 = 6
+        EIGRP = IPv4
+        eigrp_ipv6 = IPv6
     End Enum
     Public Const LONGMAX As Integer = 2147483468
 #End Region
 
-    Private Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
+    Private Sub Sleep(ByVal dwMilliseconds As Integer)
+        Threading.Thread.Sleep(dwMilliseconds)
+    End Sub
     'The risk with logging here is that everything goes into the app's event logs, which will get too big
     'Instead, I will log the errors to a local logfile
     Public Const NetSimLogPath As String = "Logs\NetSim.log"

@@ -1,5 +1,5 @@
 Namespace nsEngine
-Module CommonMath
+Partial Module CommonMath
 
 
     'Boolean AND.  Performs a bit by bit AND.

@@ -102,7 +102,7 @@ Public Class IPv4Address
     ''' value of the protected _address member.
     ''' </summary>
     ''' <returns>A string representing this address.</returns>
-    Public Function ToString_Renamed() As String
+    Public Function ToString_Renamed() As String Implements IIPAddress.ToString_Renamed
         ToString_Renamed = _Address
     End Function
 
@@ -185,7 +185,7 @@ Public Class IPv4Address
     '''  This function will return the decimal representation of this Address object.
     '''</summary>
     ''' <returns>The decimal version of this address.</returns>
-    Public Function ToDecimal() As Double
+    Public Function ToDecimal() As Double Implements IIPAddress.ToDecimal
         ' Relies on the constructor having validated _Address.
         ToDecimal = IPv4Address.CalculateDecimal(Me._Address)
     End Function

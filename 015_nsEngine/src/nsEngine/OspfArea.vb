@@ -1594,8 +1594,8 @@ Namespace nsEngine
             For liIndex1 = 0 To lCnt
 
                 lCandidate = pCandidates(liIndex1 + 1)
-                lCandidateEdge = lCandidate.Edges.Clone()
-                pNode(liIndex1).mEdgeData = lCandidateEdge.Clone()
+                lCandidateEdge = lCandidate.Edges
+                pNode(liIndex1).mEdgeData = lCandidateEdge
 
                 If lCandidateEdge Is Nothing Then
                     pNode(liIndex1).mEdgesCount = 0
@@ -2228,7 +2228,7 @@ Namespace nsEngine
         ''' link-local address. The index reaching Count means no such neighbor exists, and an
         ''' interface with no neighbors gives False.
         ''' </summary>
-        Public Function DuplicateRouterIDDetected(ByVal pPacket As OspfHello, ByVal receiveInterface As IOspfInterface) As Boolean
+        Public Function DuplicateRouterIDDetected(ByVal pPacket As OspfHello, ByVal receiveInterface As IOspfInterface) As Boolean Implements IOspfInterfaceEventHandler.DuplicateRouterIDDetected
 
             'Router Dead Interval. If a Neighbor has an IPv6 Link-local address as an Interface Address, 
             '   this neighbor will also be kept alive (i.e., will not be incorrectly marked 'down' by the 
@@ -2276,7 +2276,7 @@ Namespace nsEngine
         ' <remarks>
         ' Added for defect #1563
         ' </remarks>
-        Public Property LastDupeRouterIDInAreaMsg As Integer
+        Public Property LastDupeRouterIDInAreaMsg As Integer Implements IOspfInterfaceEventHandler.LastDupeRouterIDInAreaMsg
 
         ''' <summary>
         ''' One display row for the intra-area-prefix listing.

@@ -10,7 +10,7 @@ Namespace nsEngine
 ''' those routers, and it yields at most one route.
 ''' </summary>
 <ProgId("OspfNetworkLsa_NET.OspfNetworkLsa")> _
-Friend Class OspfNetworkLsa
+Partial Friend Class OspfNetworkLsa
 
     '=======================================================================
     '= Implements IComparable

@@ -2575,7 +2575,7 @@ Namespace nsEngine
             GetMyNssaLsaForRedistributedRoute = lLsa
         End Function
 
-        Public Function GetExternalLsas(pArea As OspfArea) As OrderedList
+        Public Function GetExternalLsas(pArea As OspfArea) As OrderedList Implements IOspfAreaEventHandler.GetExternalLsas
             ' Any stub type, NSSA included, gets Nothing instead of the external database.
             If (pArea.StubType = OspfArea.AreaStubType.emNone) Then
                 GetExternalLsas = mExternalLSAs

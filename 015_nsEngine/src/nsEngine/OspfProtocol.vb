@@ -1239,7 +1239,7 @@ Friend Class OspfProtocol
     ''' Every listed interface that is down and has an address is brought up on the given process,
     ''' with the new router ID.
     ''' </summary>
-    Public Sub ProcessRouterIDChanged(ByVal process As OspfProcess, ByVal routerID As IPv4Address)
+    Public Sub ProcessRouterIDChanged(ByVal process As OspfProcess, ByVal routerID As IPv4Address) Implements IOspfProcessEventHandler.ProcessRouterIDChanged
         Dim i As Integer
         Dim oIface As IOspfInterface
 

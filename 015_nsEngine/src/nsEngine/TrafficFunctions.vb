@@ -23,15 +23,15 @@ Module TrafficFunctions
         Try
             Select Case UCase(Left(pRouter.interface(pInterfaceID).interface_name_pretty, 1))
                 Case "S"
-                    Return IIf(pRouter.Modelname.ToLower.Contains("cisco"), 1544, 1544)
+                    Return IIf(pRouter.Model.ToLower.Contains("cisco"), 1544, 1544)
                 Case "E"
-                    Return IIf(pRouter.Modelname.ToLower.Contains("cisco"), 10000, 10000)
+                    Return IIf(pRouter.Model.ToLower.Contains("cisco"), 10000, 10000)
                 Case "F"
-                    Return IIf(pRouter.Modelname.ToLower.Contains("cisco"), 100000, 100000)
+                    Return IIf(pRouter.Model.ToLower.Contains("cisco"), 100000, 100000)
                 Case "G"
-                    Return IIf(pRouter.Modelname.ToLower.Contains("cisco"), 1000000, 1000000)
+                    Return IIf(pRouter.Model.ToLower.Contains("cisco"), 1000000, 1000000)
                 Case "L"
-                    Return IIf(pRouter.Modelname.ToLower.Contains("cisco"), 10000000, 10000000)
+                    Return IIf(pRouter.Model.ToLower.Contains("cisco"), 10000000, 10000000)
                 Case "V"
                     Return 1000000
                 Case Else

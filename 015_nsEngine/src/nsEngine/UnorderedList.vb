@@ -304,9 +304,11 @@ Public Class UnorderedList
         Me.Add(pItem)
     End Sub
 
-    Private Function IList_Item(ByVal pIndex As Integer) As Object Implements IList.Item
-        IList_Item = Me.Item(pIndex)
-    End Function
+    Private ReadOnly Property IList_Item(ByVal pIndex As Integer) As Object Implements IList.Item
+        Get
+            IList_Item = Me.Item(pIndex)
+        End Get
+    End Property
  
 
     Private Function IList_Remove(ByRef pToRemove As Object) As Boolean Implements IList.Remove

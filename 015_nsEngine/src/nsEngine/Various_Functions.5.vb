@@ -19,6 +19,9 @@ Partial Module Various_Functions
         [long] = 1
         shortterm = 2
         decim = 3
+        Verbose = [long]
+        tgSEC = decim
+        Detailed = 4
     End Enum
 
     ' Determine if a command is a CCNP command

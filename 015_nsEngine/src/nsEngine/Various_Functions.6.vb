@@ -29,7 +29,7 @@ Partial Module Various_Functions
 
     ' Standard lists match on the source address only. Destination and protocol are never checked
     ' here.
-    If router.access_lists(access_num).ListType = "STANDARD" Then
+    If router.access_lists(access_num).AclRemark = "STANDARD" Then
 
       For i = 0 To router.access_lists(access_num).Entries.Count - 1
 
@@ -39,7 +39,7 @@ Partial Module Various_Functions
 
             If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Logging = True Then
               'Log access-list output message
-              frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} permitted {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).ListName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2, packet.ip_source_address, packet.ip_dest_address)
+              frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} permitted {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).AclName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2, packet.ip_source_address, packet.ip_dest_address)
             End If
             ' The hit counter grows whether or not logging is on for the entry.
             If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2 = "ICMP" Then
@@ -53,7 +53,7 @@ Partial Module Various_Functions
           Else
             If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Logging = True Then
               'Log access-list output message
-              frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} denied {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).ListName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2, packet.ip_source_address, packet.ip_dest_address)
+              frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} denied {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).AclName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2, packet.ip_source_address, packet.ip_dest_address)
             End If
             If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2 = "ICMP" Then
               router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 1
@@ -86,7 +86,7 @@ Partial Module Various_Functions
 
       '#Important - Extended IP access lists check both SOURCE and DESTINATION IP address of every packet and packet disposition is decided based on the address match.
 
-    ElseIf router.access_lists(access_num).ListType = "EXTENDED" Then
+    ElseIf router.access_lists(access_num).AclRemark = "EXTENDED" Then
 
       Dim Protocol As String
       For i = 0 To router.access_lists(access_num).Entries.Count - 1
@@ -108,7 +108,7 @@ Partial Module Various_Functions
                   found = True
                   If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Logging = True Then
                     'Log access-list output message
-                    frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} permitted {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).ListName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2, packet.ip_source_address, packet.ip_dest_address)
+                    frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} permitted {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).AclName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2, packet.ip_source_address, packet.ip_dest_address)
                   End If
                   If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2 = "ICMP" Then
                     router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 5
@@ -119,7 +119,7 @@ Partial Module Various_Functions
                 Else
                   If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Logging = True Then
                     'Log access-list output message
-                    frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} denied {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).ListName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2, packet.ip_source_address, packet.ip_dest_address)
+                    frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} denied {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).AclName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2, packet.ip_source_address, packet.ip_dest_address)
                   End If
                   If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2 = "ICMP" Then
                     router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 5
@@ -176,7 +176,7 @@ Partial Module Various_Functions
 
     Check_MAC_Access_Lists = "permit"
 
-    If router.Switch.mac_access_lists(access_num).ListType = "EXTENDED" Then
+    If router.Switch.mac_access_lists(access_num).AclRemark = "EXTENDED" Then
 
       For i = 0 To router.Switch.mac_access_lists(access_num).Entries.Count - 1
 

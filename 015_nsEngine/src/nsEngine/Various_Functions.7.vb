@@ -17,12 +17,6 @@ Namespace nsEngine
 Partial Module Various_Functions
 
     ''' <summary>
-    ''' OpenProcess combines this with 16 so the handle can query the process and read its module
-    ''' list. Processes that refuse that access return 0 and are skipped.
-    ''' </summary>
-    Private Const PROCESS_QUERY_INFORMATION As Integer = &H400
-
-    ''' <summary>
     ''' Initialize general interface (same for all devices).
     ''' </summary>
     ''' <remarks>This method was pulled from the middle of IpRouterModule.InitializeRouterInterfacesToDefaults() because StpModule needs this interface initialization in order to properly implement STP in other areas.</remarks>
@@ -147,49 +141,15 @@ foundit:
         End If
     End Sub
 
+    ''' <summary>
+    ''' The comparison is case-insensitive and on the whole executable name, so "netsimsdm.exe"
+    ''' matches but a longer name containing it does not.
+    ''' </summary>
     Function IsProcessRunning(ByVal sProcess As String) As Boolean
-        Dim lProcesses() As Integer, lModules() As Integer
-        Dim lRet As Integer, lCbNeeded As Integer, lProcessCount As Integer
-        Dim lModuleCount As Integer, i As Integer
-        Dim sName As String, lProcess As Integer
-        Dim lSize As Integer
-        sProcess = UCase(sProcess)
-        ReDim lProcesses(1023)
-        ' The buffer holds 1024 process IDs of 4 bytes each. The byte count returned is divided by
-        ' 4 to get the number of IDs.
-        lRet = EnumProcesses(lProcesses(0), 1024 * 4, lCbNeeded)
-        lProcessCount = (lCbNeeded \ 4)
-        If lRet <> 0 Then
-            ' Loop through the running processes
-            For i = 0 To lProcessCount - 1
-                ' Obtain a handle to the process
-                lProcess = OpenProcess(PROCESS_QUERY_INFORMATION Or 16, 0, lProcesses(i))
-                If lProcess <> 0 Then
-                    ReDim lModules(1023)
-                    ' Only the first module is named and compared, which is the process's
-                    ' executable.
-                    lRet = EnumProcessModules(lProcess, lModules(0), 1024 * 4, lCbNeeded)
-                    If lRet <> 0 Then
-                        ' Retrieve the name of the process and compare it
-                        ' with sProcess. If it is a match, return True
-                        sName = New String(Chr(0), 260)
-                        ' The name buffer is 260 characters, null-filled. It is then cut at the
-                        ' first null.
-                        lSize = GetModuleBaseName(lProcess, lModules(0), sName, Len(sName))
-                        sName = Left$(sName, InStr(sName, Chr(0)) - 1)
-                        ' The comparison is case-insensitive and on the whole name, so
-                        ' "netsimsdm.exe" matches but a longer name containing it does not. When
-                        ' nothing matches, the result stays False.
-                        If Len(sName) = Len(sProcess) Then
-                            If sProcess = UCase(sName) Then
-                                IsProcessRunning = True : Exit For
-                            End If
-                        End If
-                    End If
-                End If
-                Call CloseHandle(lProcess)
-            Next i
-        End If
+        For Each p As Process In Process.GetProcesses()
+            If String.Equals(p.ProcessName & ".exe", sProcess, StringComparison.OrdinalIgnoreCase) Then Return True
+        Next
+        Return False
     End Function
 
     Public Sub CloseSDMIfOpened()

@@ -15,15 +15,6 @@ Partial Friend Module Various_Functions
         Public Japanese() As Byte ' For Future Added Languages
     End Structure
 
-    ''' <summary>
-    ''' Members start at 1, so an unassigned SelectionOption holds 0, which matches no member.
-    ''' </summary>
-    Public Enum SelectionOption As Integer
-        Primary = 1
-        Secondary = 2
-        Tertiary = 3
-        Quaternary = 4
-    End Enum
 
     ''' <summary>
     ''' Same signature as IRouterConfigurator.MatchesWildcard, so AddressOf on that method can be
@@ -259,8 +250,8 @@ Public Function NewDir(Optional ByVal pPath As String = "", Optional ByVal pAttr
 
     <System.Runtime.CompilerServices.Extension()> _
     Friend Function TryFormat(ByVal expression As Object, ByVal pattern As String) As String
-        ' The pattern follows VB6 Format rules, not .NET format strings.
-        Return VB6.Format(expression, pattern)
+        ' The pattern follows VB Format rules, not .NET format strings.
+        Return Format(expression, pattern)
     End Function
 
     ''' <summary>

@@ -1,17 +1,5 @@
 Namespace nsEngine
 Partial Module Various_Functions
-    Private Declare Function OpenProcess Lib "kernel32" (ByVal dwDesiredAccess As Integer, ByVal bInheritHandle As Integer, ByVal dwProcessId As Integer) As Integer
-
-    Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As Integer) As Integer
-
-    Private Declare Function EnumProcesses& Lib "PSAPI.DLL" (ByRef lpidProcess As Integer, ByVal cb As Integer, ByRef cbNeeded As Integer)
-    Private Declare Function EnumProcessModules& Lib "PSAPI.DLL" (ByVal hProcess As Integer, ByRef lphModule As Integer, ByVal cb As Integer, ByRef lpcbNeeded As Integer)
-    ''' <summary>
-    ''' The ANSI variant writes into the string passed in, so that string must already be at least
-    ''' nSize characters long.
-    ''' </summary>
-    Private Declare Function GetModuleBaseName& Lib "PSAPI.DLL" Alias "GetModuleBaseNameA" (ByVal hProcess As Integer, ByVal hModule As Integer, ByVal lpFileName As String, ByVal nSize As Integer)
-    Private Const PROCESS_QUERY_INFORMATION = 1024
 
 
     ''' <summary>

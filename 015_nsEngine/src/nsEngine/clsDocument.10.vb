@@ -2,7 +2,6 @@ Imports SelneroSerialization
 
 Namespace nsEngine
 Partial Public Class clsDocument
-    Inherits AccessLists.DeviceBase
 
     Private r As router_type
     Private mSentPimUpdates As List(Of Guid)

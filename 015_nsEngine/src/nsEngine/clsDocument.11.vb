@@ -16,7 +16,6 @@ Imports SelneroSerializer
 Imports NetSim.clsILM_TunnelMap
 Namespace nsEngine
 Partial Public Class clsDocument
-    Inherits AccessLists.DeviceBase
     Implements Api.IPacketSink
     Implements Api.IInterfaceEvents
     Implements Routing.OutputStream

@@ -2,7 +2,6 @@ Imports Api
 
 Namespace nsEngine
 Partial Public Class clsDocument
-    Inherits AccessLists.DeviceBase
 
     ''' <summary>
     ''' For each distinct group on pRouter, ranks own interfaces and neighbours by priority, address

@@ -3,7 +3,6 @@ Option Explicit On
 
 Namespace nsEngine
 Partial Public Class clsDocument
-    Inherits AccessLists.DeviceBase
 
     Public Sub Send_GLBP_Hello(ByVal intNum As Short, ByVal instance As Short)
         Dim intInterfaceNum As Integer = intNum

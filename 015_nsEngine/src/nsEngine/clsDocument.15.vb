@@ -4,7 +4,6 @@ Imports System.Text.RegularExpressions
 
 Namespace nsEngine
 Partial Public Class clsDocument
-    Inherits AccessLists.DeviceBase
 
     Friend Sub SendDnsQuery(pNameToResolve As String)
 

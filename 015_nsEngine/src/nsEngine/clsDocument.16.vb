@@ -11,7 +11,6 @@ Imports EigrpRouting
 
 Namespace nsEngine
     Partial Public Class clsDocument
-        Inherits DeviceBase
 
         ''' <summary>
         ''' Set only for "copy tftp running-config". It is cleared in CopyTftpWizardComplete after
@@ -624,7 +623,7 @@ Namespace nsEngine
                     ' lines disable that AS.
                     newProcess.AddFamily(Router, Router.rtr.eigrp_current_AS)
                     Router.rtr.eigrp_named_configurations.Add(newProcess)
-                    Router.rtr.eigrp_current_AS.EnableDisable_EIGRP(Router, ConfigResult.Disable)
+                    Router.rtr.eigrp_current_AS.ApplyConfig(Router, ConfigResult.Disable)
                     Router.mode = 4
                     Router.curr_prompt = prompts(4)
                     ' An Unknown AddressFamilyType is logged with the plain "router eigrp"

@@ -56,7 +56,7 @@ Partial Public Class clsDocument
 
 #End Region
 
-    Public Function GetInterfaceNameList() As List(Of String)
+    Public Function GetInterfaceNameList() As List(Of String) Implements ISetupWizardEventHandler.GetInterfaceNameList
         Dim returnList As New List(Of String)
         Dim counter As Int32
         ' in order to make device reconfigurable, the interfaces of parent device, should come at last.
@@ -76,21 +76,21 @@ Partial Public Class clsDocument
         Return returnList
     End Function
 
-    Public Function GetInterfaceSummary() As String
+    Public Function GetInterfaceSummary() As String Implements ISetupWizardEventHandler.GetInterfaceSummary
         Return build_show_ip_int_brief(Router)
     End Function
 
-    Public ReadOnly Property Hostname As String
+    Public ReadOnly Property Hostname As String Implements ISetupWizardEventHandler.Hostname
         Get
             Return Router.hostname
         End Get
     End Property
 
-    Public Function IsFirstRun() As Boolean
+    Public Function IsFirstRun() As Boolean Implements ISetupWizardEventHandler.IsFirstRun
         Return Is_FirstRun
     End Function
 
-    Public Function IsInterfaceNameValid(pName As String) As Boolean
+    Public Function IsInterfaceNameValid(pName As String) As Boolean Implements ISetupWizardEventHandler.IsInterfaceNameValid
         Dim counter As Int32
         For counter = 1 To (Router.number_of_interfaces + Router.number_of_Created_Interfaces)
             ' Compared case-insensitively, with spaces removed from the input only. For example,
@@ -143,7 +143,7 @@ Partial Public Class clsDocument
 #End Region
 #Region "Packet Queue processing Functions - Created to resolve recurrsion Issues"
     Dim mPacketQueueLock As Object
-    Dim mPacketQueueTimer As Timers.Timer
+    Dim mPacketQueueTimer As System.Timers.Timer
     Dim mPendingInputQueue As List(Of IItemSource)
     ''' <summary>
     ''' Runs on the timer thread, under the same lock that Interface_InputPacketsQueued takes. Each
@@ -291,11 +291,11 @@ Partial Public Class clsDocument
 
 
 #Region "Log/Debug Formatting"
-    Public Function GetDebugFormat() As ILogPrefix
+    Public Function GetDebugFormat() As ILogPrefix Implements ILogEventHandler.GetDebugFormat
         Return Router.ServiceDebugFormat
     End Function
 
-    Public Function GetLogFormat() As ILogPrefix
+    Public Function GetLogFormat() As ILogPrefix Implements ILogEventHandler.GetLogFormat
         Return Router.ServiceLogFormat
     End Function
 #End Region
@@ -369,7 +369,7 @@ Partial Public Class clsDocument
 #Region "ARP"
 
 
-    Public Function IsPeerDirectlyConnected(peer As IPv4Address) As Boolean
+    Public Function IsPeerDirectlyConnected(peer As IPv4Address) As Boolean Implements DeviceBase.IsPeerDirectlyConnected
         For i As Integer = 1 To (Router.number_of_interfaces + Router.number_of_Created_Interfaces)
             ' Interfaces with an empty or invalid address are ignored.
             If (Not String.IsNullOrEmpty(Router.interface(i).ip_Address)) AndAlso
@@ -425,7 +425,7 @@ Partial Public Class clsDocument
     ''' address and are line-state up. Only when none qualify does it consider other interfaces.
     ''' Returns Nothing when no interface qualifies.
     ''' </summary>
-    Public Function GetRouterID() As IPv4Address
+    Public Function GetRouterID() As IPv4Address Implements DeviceBase.GetRouterID
         'Loopback address in up/up state
         Dim loopbackAddresses As New List(Of IPv4Address)
         For counter As Integer = Router.number_of_interfaces To (Router.number_of_interfaces + Router.number_of_Created_Interfaces)
@@ -471,7 +471,7 @@ Partial Public Class clsDocument
 
 #Region "Interfaces"
     Private Event InterfaceLineProtocolChanged As EventHandler(Of InterfaceProtocolStateEventArgs) Implements IInterfaceStateNotifier.InterfaceProtocolStateChanged
-    Friend Event InterfaceAddressChanged As EventHandler(Of InterfaceAddressEventArgs)
+    Friend Event InterfaceAddressChanged As EventHandler(Of InterfaceAddressEventArgs) Implements DeviceBase.InterfaceAddressChanged
     Private Sub OnInterfaceLineProtocolChanged(interfaceName As String, oldState As InterfaceProtocolState, newState As InterfaceProtocolState)
         RaiseEvent InterfaceLineProtocolChanged(Me, New InterfaceProtocolStateEventArgs With {.InterfaceName = interfaceName, .OldState = oldState, .NewState = newState})
     End Sub
@@ -541,7 +541,7 @@ Partial Public Class clsDocument
     ''' </summary>
     ''' <param name="address"></param>
     ''' <returns></returns>
-    Public Function GetLocalSourceAddressForDestinationAddress(address As IPv4Address) As IPv4Address
+    Public Function GetLocalSourceAddressForDestinationAddress(address As IPv4Address) As IPv4Address Implements DeviceBase.GetLocalSourceAddressForDestinationAddress
         Dim recursiveLookupResult As routing_table_mail_type?
         Dim outgoingInterface As Integer
         recursiveLookupResult = RecursiveRouteLookup(address.ToString)
@@ -599,14 +599,14 @@ Partial Public Class clsDocument
 #Region "BBA Groups"
     Private Event IPv4AddressPools_CollectionChanged As EventHandler(Of NotifyCollectionChangedEventArgs) Implements INotifyAddressPools.CollectionChanged
 
-    Friend ReadOnly Property AddressPools As IEnumerable(Of IPv4AddressPool)
+    Friend ReadOnly Property AddressPools As IEnumerable(Of IPv4AddressPool) Implements IAddressPoolSource.AddressPools
         Get
             Return Router.IPv4LocalPools
         End Get
     End Property
 
-    Private Event VirtualTemplates_CollectionChanged1 As EventHandler(Of NotifyCollectionChangedEventArgs) Implements INotifyChanges.CollectionChanged
-    Friend ReadOnly Property VirtualTemplates As IEnumerable(Of int_type)
+    Private Event VirtualTemplates_CollectionChanged1 As EventHandler(Of NotifyCollectionChangedEventArgs) Implements Ui.INotifyChanges.CollectionChanged
+    Friend ReadOnly Property VirtualTemplates As IEnumerable(Of int_type) Implements IAaaEvents.VirtualTemplates
         Get
             Return Nothing
         End Get

@@ -11,7 +11,6 @@ Imports PppoeSessions
 
 Namespace nsEngine
 Partial Public Class clsDocument
-    Inherits DeviceBase
     Implements IPacketSink,
         IInterfaceEvents,
         OutputStream,

@@ -20,7 +20,6 @@ Imports Notifications
 
 Namespace nsEngine
 Partial Public Class clsDocument
-    Inherits DeviceBase
 
     Implements IPacketSink, IInterfaceEvents, OutputStream, IAddressPoolSource, _
     IInterfaceEvents2, IOspfProtocolEventHandler, ILogEventHandler, IAccessListEvents, _

@@ -3,7 +3,6 @@ Option Explicit On
 
 Namespace nsEngine
 Partial Public Class clsDocument
-    Inherits AccessLists.DeviceBase
     Implements Api.IPacketSink
     Implements Api.IInterfaceEvents
     Implements Routing.OutputStream

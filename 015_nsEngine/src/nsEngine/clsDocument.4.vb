@@ -1,6 +1,5 @@
 Namespace nsEngine
 Partial Public Class clsDocument
-    Inherits AccessLists.DeviceBase
 
 #Region "Private variables"
 
@@ -33,7 +32,7 @@ Partial Public Class clsDocument
         ' There is no Exit For here, so when two lists share a number the last one in
         ' Router.access_lists is used.
         For access_loop_control = 0 To Router.access_lists.Count - 1
-            If Router.access_lists(access_loop_control).ListNumber = access_list_num Then
+            If Router.access_lists(access_loop_control).AclName = access_list_num Then
                 access_list_pos = access_loop_control
                 return_value = True
             End If
@@ -59,7 +58,7 @@ Partial Public Class clsDocument
             ' A packet that no entry permits is refused.
             Access_List_Allows_Packet_To_Be_Sent = False
 
-            If Router.access_lists(access_list_pos).ListType = "STANDARD" Then
+            If Router.access_lists(access_list_pos).AclRemark = "STANDARD" Then
 
                 For line_num = 0 To Router.access_lists(access_list_pos).Entries.Count - 1
                     ' Standard entries look at the source address only.
@@ -68,7 +67,7 @@ Partial Public Class clsDocument
                             Value_Found = True
                             Access_List_Allows_Packet_To_Be_Sent = True
                             If Router.access_lists(access_list_pos).Entries(line_num).Logging Then
-                                Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} permitted {1} {2} -> {3} (8/0), 1 packets", Router.access_lists(access_list_pos).ListNumber, Router.access_lists(access_list_pos).Entries(line_num).Protocol2, female.ip_source_address, female.ip_dest_address)
+                                Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} permitted {1} {2} -> {3} (8/0), 1 packets", Router.access_lists(access_list_pos).AclName, Router.access_lists(access_list_pos).Entries(line_num).Protocol2, female.ip_source_address, female.ip_dest_address)
                             End If
                             If Router.access_lists(access_list_pos).Entries(line_num).Protocol2 = "ICMP" Then
                                 Router.access_lists(access_list_pos).Entries(line_num).TimesLogged = Router.access_lists(access_list_pos).Entries(line_num).TimesLogged + 1
@@ -79,7 +78,7 @@ Partial Public Class clsDocument
                             'this is a deny
                             Access_List_Allows_Packet_To_Be_Sent = False
                             If Router.access_lists(access_list_pos).Entries(line_num).Logging Then
-                                Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} denied {1} {2} -> {3} (8/0), 1 packets", Router.access_lists(access_list_pos).ListNumber, Router.access_lists(access_list_pos).Entries(line_num).Protocol2, female.ip_source_address, female.ip_dest_address)
+                                Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} denied {1} {2} -> {3} (8/0), 1 packets", Router.access_lists(access_list_pos).AclName, Router.access_lists(access_list_pos).Entries(line_num).Protocol2, female.ip_source_address, female.ip_dest_address)
                             End If
                             ' Denies add 5 whatever Protocol2 is, while permits add 1 for ICMP and
                             ' 5 otherwise.
@@ -95,7 +94,7 @@ Partial Public Class clsDocument
                 Else
                     Access_List_Allows_Packet_To_Be_Sent = False
                 End If
-            ElseIf Router.access_lists(access_list_pos).ListType = "EXTENDED" Then
+            ElseIf Router.access_lists(access_list_pos).AclRemark = "EXTENDED" Then
 
                 For line_num = 0 To Router.access_lists(access_list_pos).Entries.Count - 1
                     If coveredDelegate(female.ip_source_address, Router.access_lists(access_list_pos).Entries(line_num).SourceIp, Router.access_lists(access_list_pos).Entries(line_num).SourceWildcard) Then

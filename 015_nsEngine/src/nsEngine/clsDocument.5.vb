@@ -5,7 +5,6 @@ Imports VB = Microsoft.VisualBasic
 
 Namespace nsEngine
 Partial Public Class clsDocument
-    Inherits AccessLists.DeviceBase
     Implements AddressPools.IAddressPoolSource
 
     ''' <summary>
@@ -1203,7 +1202,7 @@ question_mark_pressed_on_5000:
                     s = vbCrLf & ConfigurationWizard.CurrentPrompt & "$ " & VB.Right(Text1, Len(Text1) - i)
 
                 End If
-                If Pete_Telnet_Interface Then
+                If Pelranix_Telnet_Interface Then
                     If Not Using_Advanced_Mode Then
                         s = txtin.Text
                         Update_Funky_Telnet(s, "LINE", -1)

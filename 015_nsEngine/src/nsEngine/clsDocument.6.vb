@@ -1,6 +1,5 @@
 Namespace nsEngine
 Partial Public Class clsDocument
-    Inherits AccessLists.DeviceBase
 
     Private Current_Line_For_Banner As String
     ''' <summary>

@@ -5,7 +5,6 @@ Imports nsSelneroOspf.Prototypes
 #End Region
 Namespace nsEngine
     Partial Public Class clsDocument
-        Inherits AccessLists.DeviceBase
 
         ''' <summary>
         ''' Temp_Storage holds the text of the pending prompt, and each branch must match it

@@ -9,7 +9,6 @@ Imports nsEngine.Various_Functions
 
 Namespace nsEngine
 Partial Public Class clsDocument
-    Inherits AccessLists.DeviceBase
     Implements Api.IPacketSink
     Implements Api.IInterfaceEvents
     Implements Routing.OutputStream
@@ -446,7 +445,7 @@ HandleErr:
             End If
         Next
 
-        If Router.access_lists(acl_position).AclType = "STANDARD" Then
+        If Router.access_lists(acl_position).AclRemark = "STANDARD" Then
             ' A deny does not stop the scan, so a later permit that covers the address still
             ' allows it.
             For i = 0 To Router.access_lists(acl_position).Entries.Count - 1

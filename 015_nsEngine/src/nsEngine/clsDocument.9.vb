@@ -9,7 +9,6 @@ Imports System.Windows.Threading
 Namespace nsEngine
 Partial Public Class clsDocument
 
-    Inherits AccessLists.DeviceBase
 
 
     ''' <summary>

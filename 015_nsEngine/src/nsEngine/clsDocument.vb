@@ -4,7 +4,6 @@ Option Explicit On
 
 Namespace nsEngine
     Partial Public Class clsDocument
-        Inherits AccessLists.DeviceBase
 
         ''' <summary>
         ''' Holds the hostname saved during the factory-reset prompt. While it is non-empty, the
@@ -137,9 +136,9 @@ Namespace nsEngine
                 ' Switches hand NTP traffic to the switch unicast path, and routers hand it to IP
                 ' routing.
                 If LCase(Left(Router.Device_Type, 6)) = "switch" Then
-                    Router.ntp.bnd(New PacketHandler(AddressOf UnicastPacket_Switch))
+                    Router.ntp.SendNtpRequests2(New PacketHandler(AddressOf UnicastPacket_Switch))
                 Else
-                    Router.ntp.bnd(New PacketHandler(AddressOf ip_route_packet))
+                    Router.ntp.SendNtpRequests2(New PacketHandler(AddressOf ip_route_packet))
                 End If
             Catch ex As Exception
                 ' Only a fixed message is logged; the exception details are dropped.

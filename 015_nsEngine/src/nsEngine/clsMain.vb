@@ -4,32 +4,67 @@ Imports CytaFen
 Imports System.Text
 
 Namespace nsEngine
-Public Class clsMain
+Partial Public Class clsMain
 #Region "Public/Public ReadWrite Variables"
 
     Public Total_Devices As Short
     Dim Router_Descriptions(200) As String
     Public WithEvents Winsock1 As SocketTC.SocketTC
     Public WithEvents Timer1 As System.Timers.Timer
-    Public gblActivationObject As Activation
+    Public gblActivationObject As CytaFen.Activation
     Private mTelnetSessions(200) As ProcessControl
 
     Public Event LoadingProgress(ByVal pFinished As Int32)
     Public Delegate Sub LoadingErrorHandler(ByVal pError As String)
     Public Event LoadingError As LoadingErrorHandler
-    Public Class SelneroEditorLaunchArgs
+    Public Class SelneroEditorLaunchedEventArgs
         Public arg As Integer
         Public ExecutablePath As String
         Public CommandLine As String
+        Public Property HostFilePath As String
+        Public Property DevicePort As Integer
+        Public Property DeviceIndex As Integer
     End Class
-    Public Delegate Sub SelneroEditorLaunchedHandler(ByVal e As SelneroEditorLaunchArgs)
+    Public Delegate Sub SelneroEditorLaunchedHandler(ByVal e As SelneroEditorLaunchedEventArgs)
     Public Event SelneroEditorLaunched As SelneroEditorLaunchedHandler
     Private mTelnetListeningPort As Integer = 23
     Public DeviceCallback As IUIDeviceHandler
 
-    Private Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
-    Private Declare Function ShowWindow Lib "user32" (ByVal hWnd As Integer, ByVal nCmdShow As Integer) As Integer
-    Private Declare Function PostMessage Lib "user32" Alias "PostMessageA" (ByVal hWnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    Private Sub Sleep(ByVal dwMilliseconds As Integer)
+        Threading.Thread.Sleep(dwMilliseconds)
+    End Sub
+
+    ''' <summary>
+    ''' The process whose main window has the handle hWnd, or Nothing.
+    ''' </summary>
+    Private Function ProcessOfWindow(ByVal hWnd As Long) As Process
+        For Each p As Process In Process.GetProcesses()
+            Try
+                If p.MainWindowHandle.ToInt64() = hWnd Then Return p
+            Catch
+            End Try
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Any show command but hide (0) brings the window's process to the front.
+    ''' </summary>
+    Private Function ShowWindow(ByVal hWnd As Long, ByVal nCmdShow As Integer) As Integer
+        Dim p As Process = ProcessOfWindow(hWnd)
+        If p Is Nothing Then Return 0
+        If nCmdShow <> 0 Then AppActivate(p.Id)
+        Return 1
+    End Function
+
+    ''' <summary>
+    ''' Only WM_CLOSE (&amp;H10) is handled: it closes the main window of the window's process.
+    ''' </summary>
+    Private Function PostMessage(ByVal hWnd As Long, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+        Dim p As Process = ProcessOfWindow(hWnd)
+        If p Is Nothing OrElse wMsg <> &H10 Then Return 0
+        Return If(p.CloseMainWindow(), 1, 0)
+    End Function
 
 
     '*** Public/Public ReadWrite Properties
@@ -567,6 +602,9 @@ Public Class clsMain
     Public Enum NetworkConfigVersionType
         PreVersion9
         Version9
+        ' The XML NetworkConfig that maps each device index to its DeviceGuid is the current form.
+        Current = Version9
+        DeviceGuidToIpMappings = Version9
     End Enum
     Public Function GetNetworkConfig(Optional ByVal pVersion As NetworkConfigVersionType = NetworkConfigVersionType.Version9) As String
         If pVersion = NetworkConfigVersionType.PreVersion9 Then
@@ -682,7 +720,7 @@ Public Class clsMain
                 End If
             End If
         Else
-            App = Shell(App, AppWinStyle.NormalFocus)
+            App = Interaction.Shell(App, AppWinStyle.NormalFocus)
         End If
     End Sub
 
@@ -865,7 +903,7 @@ Public Class clsMain
         Return LaunchSDMClicked(pAddressOrHostname, pDeviceIndex)
     End Function
 
-    Friend Sub LaunchSelneroEditor(ByVal e As SelneroEditorLaunchArgs)
+    Friend Sub LaunchSelneroEditor(ByVal e As SelneroEditorLaunchedEventArgs)
         RaiseEvent SelneroEditorLaunched(e)
     End Sub
 

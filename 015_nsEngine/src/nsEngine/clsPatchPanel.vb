@@ -10,7 +10,7 @@ Namespace nsEngine
     ''' attached to them by looking up each switch's DLCI map. It also fills in ISDN dialer strings
     ''' from dialer pool interfaces.
     ''' </summary>
-    Friend Class clsPatchPanel
+    Partial Friend Class clsPatchPanel
 
 #Region " Declarations "
 

@@ -37,7 +37,7 @@ Module [global]
     Public lDocumentCount As Integer
 
     Public Use_Telnet_Interface As Boolean 'variable on if using telnet interface
-    Public Pete_Telnet_Interface As Boolean
+    Public Pelranix_Telnet_Interface As Boolean
     Public Using_Advanced_Mode As Boolean
     Public Router_Telnetting_To As Short
     Public Telnet_App_Loc As String
@@ -226,17 +226,6 @@ Module [global]
     Public Frame_Switch_number_of As Short
     Public Temp_Storage As String
 
-    ''' <summary>
-    ''' The "A" aliases are the ANSI entry points, so strings are converted to the system code page
-    ''' on the way in and on the way out.
-    ''' </summary>
-    Public Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lsString As String, ByVal lplFilename As String) As Integer
-    ''' <summary>
-    ''' The caller must size lpReturnedString before the call. nSize tells the API how many
-    ''' characters it may write, including the terminating null.
-    ''' </summary>
-    Public Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
-    Public Declare Function GetPrivateProfileInt Lib "kernel32" Alias "GetPrivateProfileIntA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal nDefault As Integer, ByVal lpFileName As String) As Integer
 
     ''' <summary>
     ''' VB array sizes are upper bounds, so (200) gives 201 slots, indexes 0 to 200. The same rule
@@ -244,7 +233,7 @@ Module [global]
     ''' </summary>
     Public Device_Hostnames(200) As String 'the names of the devices
 
-    Public DalnoDexRestrictedVersion As Licensing.Priority = 0 ' this is the ending version of old versions to convert from. Set to zero if this is not a converter mode.
+    Public DalnoDexRestrictedVersion As ProductCatalog.Priority = 0 ' this is the ending version of old versions to convert from. Set to zero if this is not a converter mode.
 
     ''' <summary>
     ''' Created when the module is first used, before any device is loaded.
@@ -499,6 +488,7 @@ Module [global]
     End Structure
 
     Structure connector_type
+        Dim csb As String ' the connector type: Ethernet, Serial, ISDN, FrameRelay ...
         Dim dev1name As String
         Dim dev1interface As String
         Dim background_line As String
@@ -656,6 +646,50 @@ Module [global]
         Public virtual_mac As String
 
         Private m_members As List(Of ConfigEntry)
+        ''' <summary>
+        ''' The AVG candidates, the group's forwarder entries, the forwarders announced in hellos
+        ''' and the local forwarder list: lazy lists like Members.
+        ''' </summary>
+        Public Property avgList() As List(Of ConfigEntry)
+            Get
+                If m_avgList Is Nothing Then m_avgList = New List(Of ConfigEntry)
+                Return m_avgList
+            End Get
+            Set(ByVal value As List(Of ConfigEntry))
+                m_avgList = value
+            End Set
+        End Property
+        Public Property glbpgrEntries() As List(Of ConfigEntry)
+            Get
+                If m_glbpgrEntries Is Nothing Then m_glbpgrEntries = New List(Of ConfigEntry)
+                Return m_glbpgrEntries
+            End Get
+            Set(ByVal value As List(Of ConfigEntry))
+                m_glbpgrEntries = value
+            End Set
+        End Property
+        Public Property fowarders() As List(Of ConfigEntry)
+            Get
+                If m_fowarders Is Nothing Then m_fowarders = New List(Of ConfigEntry)
+                Return m_fowarders
+            End Get
+            Set(ByVal value As List(Of ConfigEntry))
+                m_fowarders = value
+            End Set
+        End Property
+        Public Property GLBP_Forwarders_List() As List(Of ConfigEntry)
+            Get
+                If m_GLBP_Forwarders_List Is Nothing Then m_GLBP_Forwarders_List = New List(Of ConfigEntry)
+                Return m_GLBP_Forwarders_List
+            End Get
+            Set(ByVal value As List(Of ConfigEntry))
+                m_GLBP_Forwarders_List = value
+            End Set
+        End Property
+        Private m_avgList As List(Of ConfigEntry)
+        Private m_glbpgrEntries As List(Of ConfigEntry)
+        Private m_fowarders As List(Of ConfigEntry)
+        Private m_GLBP_Forwarders_List As List(Of ConfigEntry)
     End Structure
 
     ''' <summary>
@@ -1248,6 +1282,15 @@ Module [global]
         ''' mask, built from the prefix length, is matched against the destination fields; for a /16
         ''' that mask is 255.255.0.0.
         ''' </summary>
+        ''' <summary>
+        ''' The entries in sequence order.
+        ''' </summary>
+        Public ReadOnly Property cwp As SortedSet(Of AccessListEntry)
+            Get
+                Return Entries
+            End Get
+        End Property
+
         Public Function IsSubnetIncluded(ByVal subnetAdddress As IPv4Subnet) As Boolean Implements Forwarding.ISubnetFilter(Of IPv4Subnet).IsSubnetIncluded
             For Each entry As AccessListEntry In Entries
                 If Various_Functions.Is_IP_Covered_In_Access_List(subnetAdddress.Address.ToString_Renamed(), entry.SourceIp, entry.SourceWildcard) AndAlso Various_Functions.Is_IP_Covered_In_Access_List(New IPv4Mask(subnetAdddress.PrefixLength).ToString_Renamed(), entry.DestIp, entry.DestWildcard) Then
@@ -2344,9 +2387,9 @@ Module [global]
         Dim ppp_authentication As String
         Dim pri_controller As pri_controller_type
         Dim reload As String
-        Dim RouteMaps As List(Of RouteMaps.RouteMap)
+        Dim RouteMaps As List(Of RouteFilters.RouteMap)
         Dim RouteMapInterfacePlaceholders As Dictionary(Of String, String)
-        Dim CurrentRouteMapSequence As RouteMaps.RouteMapEntry
+        Dim CurrentRouteMapSequence As RouteFilters.RouteMapEntry
         <VBFixedArray(5)> Dim Route_Maps() As ROUTE_MAPS_TYPE
         Dim Route_map_active As Short
         Dim route_map_active_position As Short
@@ -2483,7 +2526,7 @@ Module [global]
             Me.ip_domain_server.Add(New IPv4Address("255.255.255.255"))
             IPv4PrefixLists = New List(Of PrefixFilters.IPv4PrefixList)()
             IPv4PrefixListsDisplaySequenceState = PrefixFilters.SequenceDisplayMode.None
-            RouteMaps = New List(Of RouteMaps.RouteMap)()
+            RouteMaps = New List(Of RouteFilters.RouteMap)()
             Slas = New SortedList(Of Integer, RouteHandling.IProbeOperation)()
             Me.TrackObjects = New SortedList(Of Integer, Monitoring.TrackingObject)
             PendingReachabilityTrackObjects = New SortedList(Of Integer, Monitoring.IpSlaTracker)()
@@ -2516,6 +2559,7 @@ Module [global]
         Dim master_Active As Boolean
         Dim Priority As Integer
         Dim state As Boolean 'started or not
+        Dim cxa As String ' the member's MAC address
     End Structure
 
     Structure Active_telnet_type
@@ -2538,6 +2582,59 @@ Module [global]
         Public outgoing_interface_index As Integer
         Public outgoing_interface_name As String
         Public incoming_interface_index As String
+        Public ipv6_address As String
+        Public link_local_address As String
+        Public pool_member_list_number As String
+        Public expiration As Double
+        Public sourcedevnum As Integer
+
+        ''' <summary>
+        ''' "DUID:IAID" of the client.
+        ''' </summary>
+        Public Property client_duid As String
+            Get
+                Return client_id
+            End Get
+            Set(ByVal value As String)
+                client_id = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' The leased address; an empty one marks a free slot.
+        ''' </summary>
+        Public Property cre As String
+            Get
+                Return ipv6_address
+            End Get
+            Set(ByVal value As String)
+                ipv6_address = value
+            End Set
+        End Property
+
+        Public ReadOnly Property crf As String
+            Get
+                Return link_local_address
+            End Get
+        End Property
+
+        Public ReadOnly Property crg As String
+            Get
+                Return pool_member_list_number
+            End Get
+        End Property
+
+        Public ReadOnly Property crh As String
+            Get
+                Return client_id
+            End Get
+        End Property
+
+        Public ReadOnly Property cri As Double
+            Get
+                Return expiration
+            End Get
+        End Property
     End Structure
 
     Structure DebugRouterEigrp
@@ -2672,6 +2769,9 @@ Module [global]
         Public xid As Integer
         Public client_udp_time As Integer
         Public client_address As String
+        Public interface_number As Integer
+        Public sourcedevnum As Integer
+        Public source_mac_add As String
 
     End Structure
 
@@ -2685,6 +2785,47 @@ Module [global]
         Public server_renewal_ack_timer As Integer
         Public clients_arping_back_timer As Integer
         Public server_release_timer As Integer
+        Public Discovers_Off_Network As Integer
+        Public Discovers_Dropped_Function As Integer
+        Public Real_Offered As Integer
+        Public Acks_Sent As Integer
+        Public Releases As Integer
+
+        ''' <summary>
+        ''' DHCPDISCOVER received: answered plus dropped.
+        ''' </summary>
+        Public ReadOnly Property crs As Integer
+            Get
+                Return Discovers_Off_Network + Discovers_Dropped_Function
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' DHCPREQUEST received: each one is acknowledged.
+        ''' </summary>
+        Public ReadOnly Property crt As Integer
+            Get
+                Return Acks_Sent
+            End Get
+        End Property
+
+        Public ReadOnly Property crv As Integer
+            Get
+                Return Releases
+            End Get
+        End Property
+
+        Public ReadOnly Property cry As Integer
+            Get
+                Return Real_Offered
+            End Get
+        End Property
+
+        Public ReadOnly Property crz As Integer
+            Get
+                Return Acks_Sent
+            End Get
+        End Property
     End Structure
 
     ''' <summary>
@@ -2758,6 +2899,9 @@ Module [global]
         Same = 0
         Newer = 1
         Older = 2
+        ' States of a GLBP forwarder.
+        Active = 3
+        [Short] = 4
     End Enum
 
     ''' <summary>
@@ -2876,6 +3020,8 @@ Module [global]
     Enum TrackStatus
         Up = 0
         Down = 1
+        ' A GLBP group whose AVG is this device.
+        [Short] = 2
     End Enum
 
     Public Structure WFQSortingType
@@ -2932,6 +3078,26 @@ Module [global]
         Public InterfaceName As String
         Public TrackNumberText As String
         Public DecrementAmount As Integer
+        Public InterfaceIndex As Integer
+        Public GroupNumber As Integer
+
+        ''' <summary>
+        ''' The track object number.
+        ''' </summary>
+        Public ReadOnly Property cup As String
+            Get
+                Return TrackNumberText
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The VRRP group that follows the track.
+        ''' </summary>
+        Public ReadOnly Property cuo As Integer
+            Get
+                Return GroupNumber
+            End Get
+        End Property
     End Structure
 
     Structure class_map_bandwidth_type
@@ -2976,6 +3142,24 @@ Module [global]
         Public lifetime_preffered As String
         Public lifetime_valid As String
         Public onlink_flag As String
+        ''' <summary>
+        ''' Prefix length, name server and domain name advertised with the prefix.
+        ''' </summary>
+        Public cus As String
+        Public cut As String
+        Public cuu As String
+
+        ''' <summary>
+        ''' The advertised prefix (an address of the advertising interface).
+        ''' </summary>
+        Public Property cur As String
+            Get
+                Return prefix
+            End Get
+            Set(ByVal value As String)
+                prefix = value
+            End Set
+        End Property
     End Structure
 
     Public Structure dhcp_excluded_address
@@ -3021,6 +3205,65 @@ Module [global]
         Public dns_server As String
         Public domain_name As String
         Public dhcpv6_val As Long
+        Public NTP_Server As String
+        Public Originator_iaid As String
+
+        Public Property Has_DNS As Boolean
+            Get
+                Return valid_stateless
+            End Get
+            Set(ByVal value As Boolean)
+                valid_stateless = value
+            End Set
+        End Property
+
+        Public Property DNS_Servers As String
+            Get
+                Return dns_server
+            End Get
+            Set(ByVal value As String)
+                dns_server = value
+            End Set
+        End Property
+
+        Public Property DNS_Domains As String
+            Get
+                Return domain_name
+            End Get
+            Set(ByVal value As String)
+                domain_name = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Krang time of the request this data answers.
+        ''' </summary>
+        Public Property Request_Timestamp As Long
+            Get
+                Return dhcpv6_val
+            End Get
+            Set(ByVal value As Long)
+                dhcpv6_val = value
+            End Set
+        End Property
+
+        Public ReadOnly Property cuw As String
+            Get
+                Return dns_server
+            End Get
+        End Property
+
+        Public ReadOnly Property cux As String
+            Get
+                Return domain_name
+            End Get
+        End Property
+
+        Public ReadOnly Property cuz As Long
+            Get
+                Return dhcpv6_val
+            End Get
+        End Property
     End Structure
 
     Public Structure eigrp_authentication_type
@@ -3113,9 +3356,9 @@ Module [global]
     End Structure
 
     Structure SubnetFlags
-        Public FlagA As Boolean
-        Public FlagB As Boolean
-        Public FlagC As Boolean
+        Public Success_CHAP_QUESTION As Boolean
+        Public Success_CHAP_RESPONSE As Boolean
+        Public Success_PAP As Boolean
     End Structure
 
     Structure interface_mls_qos_type
@@ -3637,6 +3880,8 @@ Module [global]
     Public Enum AuthMethod
         Local = 0
         Remote = 1
+        CHAP = 2
+        PAP = 3
     End Enum
 End Module
 End Namespace

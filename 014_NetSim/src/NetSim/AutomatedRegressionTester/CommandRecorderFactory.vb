@@ -16,7 +16,7 @@ Public Class CommandRecorderFactory
             Return New RecordPingViewModel(CType(pCommand, PingCommand))
         ElseIf TypeOf pCommand Is ShowCommand Then
             Return New RecordShowViewModel(CType(pCommand, ShowCommand))
-        ElseIf TypeOf pCommand Is TracerouteCommand Then
+        ElseIf TypeOf pCommand Is TracerouteCommand AndAlso TypeOf pCommand IsNot TracertCommand Then
             Return New RecordTracerouteViewModel(CType(pCommand, TracerouteCommand))
         ElseIf TypeOf pCommand Is SimpleCommand Then
             Return New RecordSimpleViewModel(CType(pCommand, SimpleCommand))

@@ -1,6 +1,6 @@
 Imports NetSim.Grade.Model
 
-Namespace NetSim.AutomatedRegressionTester
+Namespace NetSim.EngineHelper
 	Public Interface ITestScript
 		Property ID As Guid
 		Property ProductID As String

@@ -54,13 +54,7 @@ Public Class SimpleSerializer(Of T)
 
                 End Using
             Catch ex As Exception
-                ' Any read or parse failure shows a message and ends the whole process with exit
-                ' code 0, so the caller never sees the exception. OK is the only button, so Exit
-                ' always runs.
-                Dim result As MessageBoxResult = MessageBox.Show("File: " & fileName & " Failed to load. Please correct the test script and relaunch the tester.", "XML Parse Error", MessageBoxButton.OK, MessageBoxImage.Question)
-                If result = MessageBoxResult.OK Then
-                    Environment.Exit(0)
-                End If
+                ShowLoadError(fileName)
             End Try
 
 
@@ -69,6 +63,19 @@ Public Class SimpleSerializer(Of T)
         ' Reached only when the file does not exist; for a reference type T this is Nothing.
         Return Nothing
     End Function
+
+    ''' <summary>
+    ''' Kept out of ReadFile, so that reading a file loads no WPF assembly until one fails.
+    ''' </summary>
+    Private Shared Sub ShowLoadError(ByVal fileName As String)
+        ' Any read or parse failure shows a message and ends the whole process with exit
+        ' code 0, so the caller never sees the exception. OK is the only button, so Exit
+        ' always runs.
+        Dim result As MessageBoxResult = MessageBox.Show("File: " & fileName & " Failed to load. Please correct the test script and relaunch the tester.", "XML Parse Error", MessageBoxButton.OK, MessageBoxImage.Question)
+        If result = MessageBoxResult.OK Then
+            Environment.Exit(0)
+        End If
+    End Sub
 
 End Class
 End Namespace

@@ -8,7 +8,7 @@ Imports Forwarding
 Imports Routing2
 
 Namespace Routing.Bgp
-Friend NotInheritable Class BgpPeer
+Partial Friend NotInheritable Class BgpPeer
     Inherits Global.AccessLists.BgpPeer
     Implements INeighborConfig, IBgpSession, IBgpNeighborStatistics
 
@@ -89,7 +89,7 @@ Friend NotInheritable Class BgpPeer
         End Get
     End Property
 
-    Public ReadOnly Property ConfiguredKeepalive() As Int32?
+    Public ReadOnly Property ConfiguredKeepalive() As Int32? Implements IBgpSession.ConfiguredKeepalive, INeighborConfig.Keepalive
         Get
             Return MyBase._keepaliveOverride
         End Get
@@ -99,7 +99,7 @@ Friend NotInheritable Class BgpPeer
             Return MyBase.Keepalive
         End Get
     End Property
-    Public ReadOnly Property ConfiguredHoldtime() As Int32?
+    Public ReadOnly Property ConfiguredHoldtime() As Int32? Implements IBgpSession.ConfiguredHoldtime, INeighborConfig.Holdtime
         Get
             Return MyBase._holdtimeOverride
         End Get
@@ -154,7 +154,7 @@ Friend NotInheritable Class BgpPeer
     End Property
 
 
-    Public ReadOnly Property Neighbor() As nsEngine.IPv4Address
+    Public ReadOnly Property Neighbor() As nsEngine.IPv4Address Implements INeighborConfig.Neighbor
         Get
             Return Me._neighborAddress
         End Get
@@ -219,7 +219,7 @@ Friend NotInheritable Class BgpPeer
 #End Region
 
 #Region "Enhanced Neighbor Information"
-    Public ReadOnly Property NeighborID() As String
+    Public ReadOnly Property NeighborID() As String Implements IBgpNeighborStatistics.NeighborID, IBgpSession.Neighbor
         Get
             Return Me._neighborAddress.ToString
         End Get
@@ -235,19 +235,19 @@ Friend NotInheritable Class BgpPeer
         End Get
     End Property
 
-    Public ReadOnly Property RemoteAS() As String
+    Public ReadOnly Property RemoteAS() As String Implements IBgpSession.RemoteAS, IBgpNeighborStatistics.RemoteAS
         Get
             Return MyBase._localAsNumber.ToString
         End Get
     End Property
 
-    Public ReadOnly Property State() As PeerState
+    Public ReadOnly Property State() As PeerState Implements IBgpSession.State, IBgpNeighborStatistics.State
         Get
             Return MyBase._state
         End Get
     End Property
 
-    Public ReadOnly Property UpTime() As TimeSpan
+    Public ReadOnly Property UpTime() As TimeSpan Implements IBgpSession.Uptime, IBgpNeighborStatistics.UpTime
         Get
             ' DateTime.MinValue means the session has not come up, so uptime is zero instead of
             ' the time since MinValue.
@@ -343,14 +343,14 @@ Friend NotInheritable Class BgpPeer
 #End Region
 
 
-    Public ReadOnly Property InboundFilterList() As String
+    Public ReadOnly Property InboundFilterList() As String Implements IBgpSession.InboundFilterList
         Get
             If Me._inboundTable.FilterList IsNot Nothing Then Return Me._inboundTable.FilterList.Identifier
             Return String.Empty
         End Get
     End Property
 
-    Public ReadOnly Property OutboundFilterList() As String
+    Public ReadOnly Property OutboundFilterList() As String Implements IBgpSession.OutboundFilterList
         Get
             If Me._outboundTable.FilterList IsNot Nothing Then Return Me._outboundTable.FilterList.Identifier
             Return String.Empty

@@ -25,6 +25,7 @@ Namespace NetSim.AutomatedRegressionTester.ViewModel
             ' The base constructor takes the command, so the device, time limit and matches are
             ' set up there.
             MyBase.New(command)
+            Me.Text = command.Text
         End Sub
 
 #End Region

@@ -595,7 +595,7 @@ Namespace NetSim.AutomatedRegressionTester.ViewModel
             ' Going through the property setter raises RecordedCommands, so bound views switch to
             ' the new collection.
             RecordedCommands = New ObjectModel.ObservableCollection(Of BaseCommand)
-            For Each command In script.Tests
+            For Each command As BaseCommand In script.Tests
                 RecordedCommands.Add(command)
             Next
 
@@ -611,7 +611,7 @@ Namespace NetSim.AutomatedRegressionTester.ViewModel
             testScript.ID = mLabGuid
             testScript.ProductID = Me.Product
             testScript.Recorded = DateTime.Now
-            For Each command In mCommands
+            For Each command As BaseCommand In mCommands
                 testScript.Tests.Add(command)
             Next
             regressionSerializer.WriteFile(fileName, testScript, True)

@@ -1,0 +1,5 @@
+Namespace NetSim.AutomatedRegressionTester.View
+	Partial Public Class RecordCommandView
+
+	End Class
+End Namespace

@@ -1,0 +1,57 @@
+Imports System.Threading
+Imports NetSim.AutomatedRegressionTester
+
+Public Class RecorderTests
+
+    Public Shared Iterator Function Commands() As IEnumerable(Of Object())
+        Yield {New PingCommand(1, "10.0.0.2") With {.ExpectedResult = PingCommand.PingResultType.Success}}
+        Yield {New ShowCommand(2, "ip route", New List(Of MatchPair) From {New MatchPair("connected"), New MatchPair("Null0", True)})}
+        Yield {New TracerouteCommand(1, "10.0.1.1", New List(Of String) From {"10.0.0.1", "10.0.1.1"})}
+        Yield {New TracertCommand(3, "10.0.1.1", New List(Of String) From {"10.0.1.1"})}
+        Yield {New SimpleCommand(1, "enable")}
+        Yield {New PauseCommand(1, "5")}
+        Yield {New NoteCommand(1, "OSPF is up")}
+        Yield {New IpconfigCommand(4, "ipconfig", New List(Of MatchPair) From {New MatchPair("10.0.0.5")})}
+        Yield {New CtrlShift6XCommand(1, "Ctrl+Shift+6 X")}
+        Yield {New DelayedDebugCommand With {.DeviceID = 2, .SecondsToConverge = 5, .Matches = New List(Of MatchPair) From {New MatchPair("FULL")}}}
+        Yield {New InstantDebugCommand With {.DeviceID = 2, .Text = "debug ip ospf adj", .SecondsToConverge = 5}}
+    End Function
+
+    <Theory, MemberData(NameOf(Commands))>
+    Public Sub EachCommandTypeIsEditedByItsOwnRecorder(command As BaseCommand)
+        Dim recorder = CommandRecorderFactory.GetCommandRecorder(command)
+
+        Assert.True(recorder.IsValidCommand())
+        Dim record = recorder.GetCommandRecord()
+        Assert.IsType(command.GetType(), record)
+        Assert.Equal(command.ToString(), record.ToString())
+        Assert.Equal(command.DeviceID, record.DeviceID)
+    End Sub
+
+    <Theory>
+    <InlineData(2, True)>
+    <InlineData(3, False)>
+    Public Sub ShowCommandPassesOnlyWhenItsDeviceShowsTheMatch(outputDevice As Short, expected As Boolean)
+        Dim engine = New nsEngine.SystemManager().GetNetSimInstance()
+        Dim show As New ShowCommand(2, "ip route", New List(Of MatchPair) From {New MatchPair("10\.0\.0\.0/8 is directly connected"), New MatchPair("Null0", True)})
+        show.SecondsToConverge = 0
+        show.Retries = 1
+        Dim executer As New ShowCommandExecuter(engine, show)
+        Dim completed As CommandCompletedEventArgs = Nothing
+        Dim done As New ManualResetEvent(False)
+        AddHandler executer.CommandCompleted, Sub(sender, e)
+                                                  completed = e
+                                                  done.Set()
+                                              End Sub
+
+        executer.ExecuteCommand()
+        Dim line = "C    10.0.0.0/8 is directly connected, FastEthernet0/0"
+        engine.UPDATE_TEXT_FOR_NAVIGATOR(outputDevice, line)
+
+        Assert.True(done.WaitOne(10000))
+        Assert.Equal(expected, completed.Result)
+        Assert.Same(show, completed.Command)
+        Assert.Equal(expected, show.ActualOutput(0).Contains(line))
+    End Sub
+
+End Class

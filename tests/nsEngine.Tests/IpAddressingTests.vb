@@ -1,0 +1,77 @@
+Imports nsEngine
+
+Public Class IpAddressingTests
+
+    <Fact>
+    Public Sub Address_AcceptsFourOctetsInRangeOnly()
+        Assert.True(IPv4Address.IsValidAddress("192.168.1.1"))
+        Assert.False(IPv4Address.IsValidAddress("192.168.1.256"))
+        Assert.False(IPv4Address.IsValidAddress("192.168.1"))
+        Assert.False(IPv4Address.IsValidAddress("a.b.c.d"))
+        Assert.False(IPv4Address.IsValidAddress(""))
+        Assert.ThrowsAny(Of ArgumentException)(Function() New IPv4Address("10.0.0"))
+        Assert.Equal(167772161.0, New IPv4Address("10.0.0.1").ToDecimal())
+        Assert.Equal("10.0.0.1", IPv4Address.DecimalToAddress(167772161.0).ToString())
+    End Sub
+
+    <Fact>
+    Public Sub Mask_ReadsDottedMasksAndRejectsGaps()
+        Dim mask As New IPv4Mask("255.255.255.192")
+        Assert.Equal(26, mask.Slash)
+        Assert.Equal("255.255.255.192", New IPv4Mask(26).ToString_Renamed())
+        Assert.Equal(4294967232.0, mask.ToDecimal())
+        Assert.False(IPv4Mask.IsValidMask("255.0.255.0"))
+        Assert.False(IPv4Mask.IsValidMask(33))
+        Assert.ThrowsAny(Of ArgumentException)(Function() New IPv4Mask(-1))
+        Assert.Equal("10.1.2.0", mask.GetMaskedAddress(New IPv4Address("10.1.2.63")).ToString())
+    End Sub
+
+    <Fact>
+    Public Sub Wildcard_MasksWithItsInverse()
+        Assert.True(IPv4Wildcard.IsValidWildcard("0.0.0.255"))
+        Assert.False(IPv4Wildcard.IsValidWildcard("0.0.256.0"))
+        Assert.False(IPv4Wildcard.IsValidWildcard("0.0.255"))
+        Dim wildcard As New IPv4Wildcard("0.0.0.255")
+        Assert.Equal("172.16.4.0", wildcard.GetMaskedAddress(New IPv4Address("172.16.4.9")).ToString())
+    End Sub
+
+    <Fact>
+    Public Sub Subnet_StoresTheNetworkAndCoversItsHosts()
+        Dim subnet As New IPv4Subnet("192.168.1.77", 26)
+        Dim asInterface As IIPSubnet = subnet
+        Assert.Equal("192.168.1.64/26", subnet.ToString())
+        Assert.Equal("192.168.1.127", asInterface.BroadcastAddress.ToString_Renamed())
+        Assert.Equal("192.168.1.65", asInterface.FirstAddress.ToString_Renamed())
+        Assert.Equal("192.168.1.126", asInterface.LastAddress.ToString_Renamed())
+        Assert.True(subnet.CoversAddress(New IPv4Address("192.168.1.100")))
+        Assert.False(subnet.CoversAddress(New IPv4Address("192.168.1.128")))
+        Assert.Equal(New IPv4Subnet("192.168.1.64", 26), subnet)
+        Assert.Throws(Of ArgumentException)(Function() New IPv4Subnet(New IPv4Address("10.0.0.0"), 33))
+        Assert.Throws(Of ArgumentException)(Function() New IPv4Subnet("10.0.0", 8))
+    End Sub
+
+    <Fact>
+    Public Sub Routines_ConvertMasksAndClassfulNetworks()
+        Assert.Equal(20, ip_routines.Return_Subnet_Slash("255.255.240.0"))
+        Assert.Equal(24, ip_routines.Return_Subnet_Slash("/24"))
+        Assert.Equal(0, ip_routines.Return_Subnet_Slash("0.0.0.0"))
+        Assert.Equal(-1, ip_routines.Return_Subnet_Slash("255.0.255.0"))
+        Assert.Equal("172.16.0.0", ip_routines.get_classful_network("172.16.5.1"))
+        Assert.Equal("10.0.0.0", ip_routines.get_classful_network("10.20.30.40"))
+        Assert.Equal("192.168.7.0", ip_routines.get_classful_network("192.168.7.9"))
+        Assert.Equal(3232235777.0, ip_routines.Convert_Dotted_Decimal_Integer("192.168.1.1"))
+        Assert.Equal(167772160.0, ip_routines.BOOLEAN_AND(167772161.0, 4294967040.0))
+        Assert.True(ip_routines.Is_Ip_Valid("10.1.1.1"))
+        Assert.False(ip_routines.Is_Ip_Valid("10.1.1.300"))
+    End Sub
+
+    <Fact>
+    Public Sub Routines_ConvertHexAndBinaryDigits()
+        Assert.Equal("1010", CommonMath.hex_to_bin("a"))
+        Assert.Equal("0001", CommonMath.hex_to_bin("1"))
+        Assert.Equal("", CommonMath.hex_to_bin("g"))
+        Assert.Equal("F", ip_routines.bin_to_hex("1111"))
+        Assert.Equal("11110000", CommonMath.dec_to_bin(240))
+    End Sub
+
+End Class

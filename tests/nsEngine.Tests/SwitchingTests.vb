@@ -1,0 +1,79 @@
+Imports nsEngine
+
+Public Class SwitchingTests
+
+    <Fact>
+    Public Sub VlanList_IsSortedWithoutRepeats_AndRunsOfThreeCollapse()
+        Assert.Equal("1-3,5,10,11", newswitch.Create_Pretty_Vlan_List("5,1-3,,3,10,11"))
+        Assert.Equal("1,2,4-6", newswitch.Create_Pretty_Vlan_List("6,,5,4,2,1,"))
+        Assert.Equal("", newswitch.Create_Pretty_Vlan_List(",,x,"))
+    End Sub
+
+    ''' <summary>
+    ''' A switch with bridge priority 32768 and MAC 0000.0000.0005 and three cabled ports, each
+    ''' having learned root (priority, MAC), the neighbour's cost to it and the neighbour.
+    ''' </summary>
+    Private Shared Function BuildSwitch() As [global].router_type
+        Dim s As [global].router_type = main_bas.init_router()
+        s.Device_Type = "Switch2900"
+        s.number_of_interfaces = 3
+        s.my_Lowest_Mac = "0000.0000.0005"
+        ReDim s.stp_Priority(0)
+        ReDim s.stp_designated_root_add(0)
+        ReDim s.stp_designated_root_priority(0)
+        ReDim s.stp_designated_root_cost(0)
+        ReDim s.stp_designated_root_port(0)
+        s.stp_Priority(0) = "32768"
+        ReDim s.interface(3)
+        For i As Integer = 1 To 3
+            s.interface(i).Initialize()
+            s.interface(i).interface_name_pretty = "FastEthernet0/" & i
+            s.interface(i).Is_Connected = True
+            ReDim s.interface(i).STP_Int(0)
+            s.interface(i).STP_Int(0).cost = 19
+        Next
+        Return s
+    End Function
+
+    Private Shared Sub Learn(ByRef s As [global].router_type, ByVal port As Integer, ByVal rootMac As String, ByVal cost As Short, ByVal neighborMac As String)
+        s.interface(port).STP_Int(0).Best_Learned_Priority = 32768
+        s.interface(port).STP_Int(0).Best_Learned_mac = rootMac
+        s.interface(port).STP_Int(0).Best_Learned_Cost = cost
+        s.interface(port).STP_Int(0).neighbor_priority = 32768
+        s.interface(port).STP_Int(0).neighbor_mac = neighborMac
+    End Sub
+
+    <Fact>
+    Public Sub Stp_OwnLowestBridgeIsRoot_AndAllItsPortsAreDesignated()
+        Dim s = BuildSwitch()
+        Learn(s, 1, "0000.0000.0009", 0, "0000.0000.0009")
+        newswitch.Find_STP_DP_RP(1, 0, s)
+        Assert.Equal("0000.0000.0005", s.stp_designated_root_add(0))
+        For i As Integer = 1 To 3
+            Assert.False(s.interface(i).STP_Int(0).Is_Root_Port)
+            Assert.True(s.interface(i).STP_Int(0).is_Designated_port)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Stp_PicksCheapestRootPort_DesignatesOrBlocksTheOthers()
+        Dim s = BuildSwitch()
+        ' Port 1 reaches root 0000.0000.0001 directly (cost 0 + 19); port 2 through a neighbour
+        ' at cost 19 (19 + 19); port 3 faces a bridge that is farther from the root than this one.
+        Learn(s, 1, "0000.0000.0001", 0, "0000.0000.0001")
+        Learn(s, 2, "0000.0000.0001", 19, "0000.0000.0002")
+        Learn(s, 3, "0000.0000.0001", 38, "0000.0000.0009")
+        newswitch.Find_STP_DP_RP(1, 0, s)
+
+        Assert.Equal("0000.0000.0001", s.stp_designated_root_add(0))
+        Assert.Equal(19S, s.stp_designated_root_cost(0))
+        Assert.Equal("FastEthernet0/1", s.stp_designated_root_port(0))
+        Assert.True(s.interface(1).STP_Int(0).Is_Root_Port)
+        ' Port 2's neighbour offers cost 19, this switch 19 too: the neighbour's lower MAC wins.
+        Assert.False(s.interface(2).STP_Int(0).is_Designated_port)
+        Assert.True(s.interface(2).STP_Int(0).STP_Shutdown)
+        Assert.True(s.interface(3).STP_Int(0).is_Designated_port)
+        Assert.False(s.interface(3).STP_Int(0).STP_Shutdown)
+    End Sub
+
+End Class

@@ -1,0 +1,61 @@
+Imports nsEngine
+Imports nsEngine.Activation
+
+Public Class SystemManagerTests
+
+    <Fact>
+    Public Sub ActivationCheck_WithoutLicenceFiles_LeavesTheEngineInDemoMode()
+        Dim manager As New SystemManager()
+
+        Assert.True(manager.IsDemo)
+        Assert.Equal(ProductVersionType.DEMO, manager.ProductVersion)
+        Assert.False(manager.IsPrimaryLicenseKeyValid())
+        Assert.False(manager.IsDalnoDexRestricted)
+        Assert.True([global].DemoMode)
+    End Sub
+
+    <Fact>
+    Public Sub ClearingRegistration_ReturnsToTheDemoProductAndCommandSet()
+        [global].gblUserPath = IO.Path.GetTempPath() & "nsengine-" & Guid.NewGuid().ToString("N") & IO.Path.DirectorySeparatorChar
+        IO.Directory.CreateDirectory([global].gblUserPath)
+        Try
+            [global].SingleProductVersion = ProductVersionType.CCNA
+            [global].useDemoCommandSet = False
+            Registration.ClearRegistrationInformation()
+            Assert.Equal(ProductVersionType.DEMO, [global].SingleProductVersion)
+            Assert.Equal("CIS-NS-DEMO-05", [global].gblProductSku)
+            Assert.True([global].useDemoCommandSet)
+            Assert.Equal("true", [global].loadini("General", "demomode", [global].gblUserPath & "Setup.ini"))
+        Finally
+            IO.Directory.Delete([global].gblUserPath, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NetworkConfig_MapsEachDeviceNumberToItsGuid_ThroughXml()
+        Dim first As Guid = Guid.NewGuid()
+        Dim second As Guid = Guid.NewGuid()
+        Dim config As New NetworkConfig With {.NumberOfRouters = 1, .NumberOfPCs = 1, .NumberOfDevices = 2}
+        config.AddDevice(1, first)
+        config.AddDevice(2, second)
+
+        Dim serializer As New Xml.Serialization.XmlSerializer(GetType(NetworkConfig))
+        Dim xml As String
+        Using stream As New IO.MemoryStream
+            serializer.Serialize(stream, config)
+            xml = Text.Encoding.ASCII.GetString(stream.ToArray())
+        End Using
+        Assert.Contains("xml version=", xml)
+        Assert.Contains("NetworkConfig", xml)
+
+        Dim loaded As NetworkConfig
+        Using stream As New IO.MemoryStream(Text.Encoding.ASCII.GetBytes(xml))
+            loaded = CType(serializer.Deserialize(stream), NetworkConfig)
+        End Using
+        Assert.Equal(2, loaded.Devices.Count)
+        Assert.Equal(first, loaded.Devices(0).DeviceGuid)
+        Assert.Equal(2, loaded.Devices(1).FileNumber)
+        Assert.Equal(second, loaded.Devices(1).DeviceGuid)
+    End Sub
+
+End Class
