@@ -109,6 +109,10 @@ Public Class Activation
         Return IsInternetConnected()
     End Function
 
+    Public Function ableToConnectToSelneroServers() As Boolean
+        Return IsInternetConnected()
+    End Function
+
     ''' <summary>Tests a proxy typed by the user (address with port, credentials).</summary>
     Public Function __na2da22755e2cf4651ff08f58(ByVal address As String, ByVal userName As String, ByVal password As String, ByVal domain As String) As Boolean
         Try

@@ -1,6 +1,6 @@
 Imports System.IO
 
-Friend Module Common
+Public Module Common
 
     Enum MarkedOperationType
         None = 0

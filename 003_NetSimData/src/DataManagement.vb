@@ -171,6 +171,20 @@ Public Class DataManagement
 
     End Function
 
+    ''' <summary>The later CCNA courseware (100-105, 200-105): the second "CCNA Courseware" tree.</summary>
+    Public Shared Function GetCoursewareV2TreeSkus() As List(Of String)
+
+        Return New List(Of String)(New String() {"CIS-NS-LP-CW-100105-01", "CIS-NS-LP-CW-200105-01"})
+
+    End Function
+
+    ''' <summary>The CCNP courseware (300-101, 300-115, 300-135): the "CCNP Courseware" tree.</summary>
+    Public Shared Function GetCoursewareV3TreeSkus() As List(Of String)
+
+        Return New List(Of String)(New String() {"CIS-NS-LP-CW-300101-01", "CIS-NS-LP-CW-300115-01", "CIS-NS-LP-CW-300135-01"})
+
+    End Function
+
     Public Shared Function GetExpansionTreeSkus() As List(Of String)
 
         Return New List(Of String)(New String() {"CIS-NS-MH-100101-01", "CIS-NS-MH-200101-01", "CIS-NS-MH-200120-01"})

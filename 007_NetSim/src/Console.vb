@@ -33,7 +33,6 @@ Public Class Console
         TextOut.VerticalScrollBarVisibility = ScrollBarVisibility.Auto
         TextIn.CommandBindings.Add(New CommandBinding(ApplicationCommands.Paste, AddressOf TextIn_Paste))
         AddHandler TextIn.PreviewKeyDown, AddressOf TextIn_PreviewKeyDown
-        AddHandler TextOut.PreviewMouseUp, Sub() TextIn.Focus()
 
         Dim lPanel As New DockPanel
         DockPanel.SetDock(TextIn, Dock.Bottom)

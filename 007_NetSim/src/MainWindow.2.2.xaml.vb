@@ -363,8 +363,8 @@ Partial Public Class MainWindow
 
     End Sub
     Private Sub DisplayActivationWindow()
-        mActivationWindow = New View.ActivateWindowView(Me)
-        mActivationWindowVM = New ViewModel.ActivateWindowViewModel(mSystemManager.Activation, Me)
+        mActivationWindow = New NetSim.Activation.UI.View.ActivateWindowView(Me)
+        mActivationWindowVM = New NetSim.Activation.UI.ViewModel.ActivateWindowViewModel(mSystemManager, Me)
 
         'capture the previous list of product identifiers
         mPreviousProductSkus = mSystemManager.Activation.productSkuIdentifierList()
@@ -409,8 +409,8 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub DisplayActivationWizard()
-        mActivationWizard = New View.MainWindow
-        mActivationWizardVM = New ViewModel.MainWindowViewModel(mSystemManager.Activation, Me)
+        mActivationWizard = New NetSim.Activation.UI.View.MainWindow
+        mActivationWizardVM = New NetSim.Activation.UI.ViewModel.MainWindowViewModel(mSystemManager, Me)
         AddHandler mActivationWizard.Closed, AddressOf ActivationWizardClosed
         mActivationWizard.DataContext = mActivationWizardVM
 

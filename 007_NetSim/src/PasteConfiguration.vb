@@ -34,7 +34,7 @@ Public Class PasteConfiguration
         lPanel.Children.Add(lButtons)
         lPanel.Children.Add(mText)
         Content = lPanel
-        mText.Focus()
+        AddHandler Loaded, Sub() mText.Focus()
     End Sub
 
 End Class

@@ -6,9 +6,9 @@ Public Class IniTests
         "[General]" & vbCrLf & "NumberOfRouters=2" & vbCrLf & "NumberOfSwitches=1" & vbCrLf & "NumberOfPCs=0" & vbCrLf & "NumberOfConnectors=2" & vbCrLf &
         "[Router1]" & vbCrLf & "Hostname=Router1" & vbCrLf & "DeviceGuid=5f1c7a1e-3a47-4a55-9f0e-0d0c1b2a3f44" & vbCrLf & "Model=2621" & vbCrLf & "Series=2600" & vbCrLf & "FastEthernet=2" & vbCrLf & "Serial=0/2" & vbCrLf &
         "[Switch1]" & vbCrLf & "Model=2950" & vbCrLf & "FastEthernet=24" & vbCrLf &
-        "[Connector1]" & vbCrLf & "connectortype=Ethernet" & vbCrLf & "dev1name=Router1" & vbCrLf & "dev1interface=FastEthernet 0/0" & vbCrLf & "dev2name=Switch1" & vbCrLf & "dev2interface=FastEthernet 0/1" & vbCrLf &
+        "[Connector1]" & vbCrLf & "connectortype=Ethernet" & vbCrLf & "dev1name=Router1" & vbCrLf & "dev1interface=FastEthernet0/0" & vbCrLf & "dev2name=Switch1" & vbCrLf & "dev2interface=FastEthernet0/1" & vbCrLf &
         "[Connector2]" & vbCrLf & "connectortype=FrameRelay" & vbCrLf & "NumOfDevices=2" & vbCrLf &
-        "dev1name=Router1" & vbCrLf & "dev1interface=Serial 0/0" & vbCrLf & "dev2name=Router2" & vbCrLf & "dev2interface=Serial 0/0" & vbCrLf &
+        "dev1name=Router1" & vbCrLf & "dev1interface=Serial0/0" & vbCrLf & "dev2name=Router2" & vbCrLf & "dev2interface=Serial0/0" & vbCrLf &
         "Line1=0,102,0,0,0,0,0,0" & vbCrLf & "Line2=201,0,0,0,0,0,0,0" & vbCrLf
 
     <Fact>
@@ -18,7 +18,7 @@ Public Class IniTests
         Assert.Equal("2", ini.ReadString("GENERAL", "numberofrouters"))
         Assert.Equal("2621", ini.ReadString("Router1", "Model"))
         Assert.Equal("0/2", ini.ReadString("Router1", "Serial"))
-        Assert.Equal("FastEthernet 0/1", ini.ReadString("Connector1", "dev2interface"))
+        Assert.Equal("FastEthernet0/1", ini.ReadString("Connector1", "dev2interface"))
         Assert.Null(ini.ReadString("Switch1", "Serial"))
         Assert.Equal(String.Empty, New MemoryIni().ReadString("Router1", "Model"))
     End Sub

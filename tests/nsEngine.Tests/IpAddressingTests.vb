@@ -66,12 +66,9 @@ Public Class IpAddressingTests
     End Sub
 
     <Fact>
-    Public Sub Routines_ConvertHexAndBinaryDigits()
-        Assert.Equal("1010", CommonMath.hex_to_bin("a"))
-        Assert.Equal("0001", CommonMath.hex_to_bin("1"))
-        Assert.Equal("", CommonMath.hex_to_bin("g"))
-        Assert.Equal("F", ip_routines.bin_to_hex("1111"))
-        Assert.Equal("11110000", CommonMath.dec_to_bin(240))
+    Public Sub Routines_TurnMacsAndIpv6AddressesIntoBits()
+        Assert.Equal("FE80::202:FF:FE03:aaaa", ip_routines.MacToLinkLocalEui64("0002.0003.aaaa"))
+        Assert.Equal("254.128.0.0.0.0.0.0.0.0.0.0.0.0.0.1", ip_routines.Create_ipv4_addtype_from_ipV6_add("FE80::1"))
     End Sub
 
 End Class

@@ -88,4 +88,18 @@ Public Class RouteFilterTests
         Assert.False(map.AddOrUpdateEntry(New RouteMapParameters With {.Name = "MAP", .Negated = True}))
     End Sub
 
+    <Fact>
+    Public Sub RouteMap_ConfigTextListsMatchAndSetClauses()
+        Dim map As New RouteMap("MAP")
+        Dim permit = Entry(map, RouteAction.Permit, 10)
+        Dim tags As New TagPolicy()
+        tags.Tags.Add(7)
+        permit.ConfigureMatchTags(tags)
+        permit.ConfigureMetric(New MetricSetting With {.Metric = 500})
+        permit.ConfigureTag(New TagSetting With {.Tag = 99})
+        Dim nl = Environment.NewLine
+        Assert.Equal(nl & "route-map MAP permit 10" & nl & " match tag 7" & nl & " set metric 500" & nl & " set tag 99",
+                     RouteMapFormatter.ToConfigText(permit))
+    End Sub
+
 End Class

@@ -1,6 +1,10 @@
 Imports nsEngine
 Imports nsEngine.Activation
 
+' The engine keeps its state in module-level fields (temp_router, gblUserPath, device counts),
+' which the tests set; running test classes side by side would let them overwrite each other's.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class SystemManagerTests
 
     <Fact>

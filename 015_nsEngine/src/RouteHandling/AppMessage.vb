@@ -493,7 +493,7 @@ Namespace RouteHandling
                 ' answered.
                 StartTimeoutTimer()
 
-                Me.m_Locator.[Interface].__n2b0702c4360ba571ce9f41c9(l4Message)
+                Me.m_Locator.[Interface].ForwardOutbound(l4Message)
 
                 ' Taken after the hand-off, from the device clock rather than the host clock.
                 Me.m_LastStarted = GetDeviceTime()

@@ -225,5 +225,23 @@ Friend Module RouteTable
         Return 0
     End Function
 
+    ''' <summary>
+    ''' Fills a summary's child routes: the routes in use that fall inside the summary's network
+    ''' and are more specific than it.
+    ''' </summary>
+    Public Sub Collect_Child_Routes(ByRef pSummary As interface_summary, ByRef pRouter As router_type)
+        Dim summaryLength As Integer = MaskLength(pSummary.Mask)
+        Dim children As New List(Of routing_table_mail_type)
+        For i As Integer = 1 To pRouter.ip_routes_number_of
+            Dim length As Integer = MaskLength(pRouter.ip_routes(i).Mask)
+            If length > summaryLength AndAlso Covers(pSummary.ip, summaryLength, pRouter.ip_routes(i).route) Then children.Add(pRouter.ip_routes(i))
+        Next
+        ReDim pSummary.child_routes(children.Count)
+        For i As Integer = 1 To children.Count
+            pSummary.child_routes(i) = children(i - 1)
+        Next
+        pSummary.Num_Of_Children = children.Count
+    End Sub
+
 End Module
 End Namespace

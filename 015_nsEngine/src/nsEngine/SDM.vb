@@ -68,7 +68,7 @@ Public Module SDM
             Dim port As int_type = pRouter.interface(i)
             device.Interfaces.Add(New SDMClasses.SdmInterface With {.Name = port.interface_name_pretty, .IPAddress = port.ip_Address, .SubnetMask = port.subnet_mask, .Shutdown = port.shutdown_state, .LineState = port.line_state, .ProtocolState = port.protocol_state})
         Next
-        Return New SelneroSerializer.Serializer().SerializeObject(device)
+        Return New Serializer().SerializeObject(device)
     End Function
 
 End Module
@@ -119,7 +119,7 @@ Namespace SDMClasses
     End Class
 End Namespace
 
-Namespace SelneroSerializer
+Namespace nsEngine
     ''' <summary>
     ''' Turns the objects sent to the SDM into XML text.
     ''' </summary>

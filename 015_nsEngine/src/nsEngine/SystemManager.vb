@@ -40,6 +40,22 @@ Namespace nsEngine
             DemoMode = IsDemo
         End Sub
 
+        ''' <summary>The licence check and product list the activation wizard works on.</summary>
+        Public ReadOnly Property ActivationManager As Licensing.ActivationManager
+            Get
+                Return mActivationManager
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Loads the answer to an offline activation request: "success" or the error text.
+        ''' </summary>
+        Public Function LoadOfflineActivation(ByVal pPath As String) As String
+            Dim result As String = mActivationManager.LoadOfflineActivation(pPath)
+            DemoMode = IsDemo
+            Return result
+        End Function
+
         ''' <summary>The activation service client the licence check uses.</summary>
         Public ReadOnly Property Activation As CytaFen.Activation
             Get

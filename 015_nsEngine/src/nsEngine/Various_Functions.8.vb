@@ -299,7 +299,7 @@ Not_found_track:
 			' An interface given as one token ends in a digit, as in fa0/1. Otherwise type and
 			' number are two tokens, and the decrement moves one position later.
 			If IsNumeric(Microsoft.VisualBasic.Right(curr.cmds(4 - InputGroupNumberIndex), 1)) = True Then
-				Track_NumberEX = newswitch.Return_Interface_number(curr.cmds(4 - InputGroupNumberIndex))
+				Track_NumberEX = newswitch.Return_Interface_number(curr.cmds(4 - InputGroupNumberIndex), "")
 				If curr.cmds(5 - InputGroupNumberIndex) <> "" Then
 					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_interface(j) = Track_NumberEX
 					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_int_priority_decrement(j) = curr.cmds(5 - InputGroupNumberIndex)

@@ -193,7 +193,7 @@ Partial Public Class clsDocument
                                 ' group 10 with forwarder 3 gives 0007.b400.0a03.
                                 newForwarder.nextVmac = "0007.b400." & String.Format("{0:x2}", CInt(Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum)) & newForwarder.nextForwNum.ToString("00")
 
-                                newForwarder.State = ScopeKind.Short
+                                newForwarder.forwarder_state = ScopeKind.Short
                                 newForwarder.Description2 = newHSRP.ip_source_address
                                 newForwarder.nextAVG = newHSRP.GLBP_Hello.group_AVG_enumNum
                                 Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders.Add(newForwarder)

@@ -590,7 +590,7 @@ Partial Public Class clsDocument
 
 
     Friend Event RouteTableChanged As EventHandler(Of RouteTableChangedEventArgs)
-    Friend Sub OnRouteTableChanged(newRoutes As IList, oldRoutes As IList)
+    Friend Sub OnRouteTableChanged(newRoutes As System.Collections.IList, oldRoutes As System.Collections.IList)
         RaiseEvent RouteTableChanged(Me, New RouteTableChangedEventArgs With {.NewRoutes = newRoutes, .WithdrawnRoutes = oldRoutes})
     End Sub
 

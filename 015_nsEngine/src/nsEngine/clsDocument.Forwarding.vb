@@ -76,11 +76,13 @@ Partial Public Class clsDocument
     End Sub
 
     ''' <summary>
-    ''' The route (index into ip_routes) that carries packets to pDestination after following
-    ''' next hops, or Nothing.
+    ''' The route that carries packets to pDestination (the one with the outgoing interface, found
+    ''' by following next hops), or Nothing.
     ''' </summary>
-    Friend Function RecursiveRouteLookup(ByVal pDestination As String) As Integer?
-        Return RouteTable.RecursiveRouteLookup(Router, pDestination)
+    Friend Function RecursiveRouteLookup(ByVal pDestination As String) As routing_table_mail_type?
+        Dim index As Integer? = RouteTable.RecursiveRouteLookup(Router, pDestination)
+        If Not index.HasValue Then Return Nothing
+        Return Router.ip_routes(index.Value)
     End Function
 
     ''' <summary>
@@ -205,7 +207,8 @@ Partial Public Class clsDocument
     End Sub
 
     ''' <summary>
-    ''' Switches a frame within a VLAN, never back out of pIncomingPort.
+    ''' Switches a frame within a VLAN, never back out of pIncomingPort nor out of a port that
+    ''' spanning tree blocks.
     ''' </summary>
     Private Sub SwitchFrame(ByRef pPacket As packet_type, ByVal pIncomingPort As Integer, ByVal pVlan As String)
         Dim name As String = "Router" & Router.my_router_number
@@ -226,7 +229,27 @@ Partial Public Class clsDocument
         Next
     End Sub
 
+    ''' <summary>
+    ''' True when spanning tree blocks pPort for the instance that carries pVlan (instance 0 when
+    ''' no instance lists the VLAN).
+    ''' </summary>
+    Private Function IsStpBlocked(ByVal pPort As Integer, ByVal pVlan As String) As Boolean
+        Dim instance As Integer = 0
+        If Router.Switch.STP_MST_Inst IsNot Nothing Then
+            For t As Integer = 0 To Math.Min(Router.STP_Instance_Num_of, UBound(Router.Switch.STP_MST_Inst))
+                If isVlanInList(pVlan, Router.Switch.STP_MST_Inst(t).vlans) Then
+                    instance = t
+                    Exit For
+                End If
+            Next
+        End If
+        With Router.interface(pPort)
+            Return .STP_Int IsNot Nothing AndAlso UBound(.STP_Int) >= instance AndAlso .STP_Int(instance).STP_Shutdown
+        End With
+    End Function
+
     Private Function IsSwitchPortInVlan(ByVal pPort As Integer, ByVal pVlan As String) As Boolean
+        If IsStpBlocked(pPort, pVlan) Then Return False
         With Router.interface(pPort)
             If Not .Is_Connected OrElse .shutdown_state Then Return False
             Return .trunk = "on" OrElse .vlan = pVlan OrElse (String.IsNullOrEmpty(.vlan) AndAlso pVlan = "1")
@@ -239,7 +262,8 @@ Partial Public Class clsDocument
     ''' A packet arriving on interface pInterfaceName. Switch ports take BPDUs and VTP messages
     ''' themselves; other frames teach them the source MAC and
     ''' switch the frame in the port's VLAN, handing it to the switch itself when it is for one of
-    ''' its VLAN interfaces. Routed interfaces answer ARP, take packets addressed to the device
+    ''' its VLAN interfaces. Routed interfaces answer ARP (for their own address or a group's
+    ''' virtual address), take packets addressed to the device
     ''' (or broadcast and multicast) and route the others on when the device routes.
     ''' </summary>
     Friend Sub packet_from_patch_panel_to_router(ByRef pPacket As packet_type, ByVal pInterfaceName As String)
@@ -258,6 +282,7 @@ Partial Public Class clsDocument
             Dim vlan As String = Router.interface(port).vlan
             If pPacket.TaggedVlan.HasValue Then vlan = CStr(pPacket.TaggedVlan.Value)
             If String.IsNullOrEmpty(vlan) Then vlan = "1"
+            If IsStpBlocked(port, vlan) Then Exit Sub
             Add_or_Update_Mac_Table(vlan, pPacket.layer2_address, port)
             Dim svi As Integer = VlanInterfaceFor(vlan)
             Dim forSwitch As Boolean = svi > 0 AndAlso (pPacket.layer2_dest_mac = BroadcastMac OrElse String.Equals(pPacket.layer2_dest_mac, Router.interface(svi).mac_address, StringComparison.OrdinalIgnoreCase))
@@ -289,13 +314,14 @@ Partial Public Class clsDocument
         Select Case pPacket.layer4_protocol
             Case "ARP-REQUEST"
                 ArpLearn(pPacket.ip_source_address, pPacket.layer2_address, pInterface)
-                If pPacket.ip_dest_address = Router.interface(pInterface).ip_Address Then
+                Dim virtualMac As String = Return_Virtual_Mac_For_Arp(pInterface, pPacket.ip_dest_address)
+                If pPacket.ip_dest_address = Router.interface(pInterface).ip_Address OrElse virtualMac <> "" Then
                     Dim reply As packet_type = pPacket
                     reply.layer4_protocol = "ARP-REPLY"
                     reply.ip_dest_address = pPacket.ip_source_address
-                    reply.ip_source_address = Router.interface(pInterface).ip_Address
+                    reply.ip_source_address = pPacket.ip_dest_address
                     reply.layer2_dest_mac = pPacket.layer2_address
-                    reply.layer2_address = Router.interface(pInterface).mac_address
+                    reply.layer2_address = If(virtualMac <> "", virtualMac, Router.interface(pInterface).mac_address)
                     reply.source_interface = Router.interface(pInterface).interface_name_pretty
                     reply.ttl = 1
                     SendPacketOutOfDevice(Router, pInterface, reply)
@@ -321,6 +347,14 @@ Partial Public Class clsDocument
                 If pPacket.ttl > 0 Then
                     pPacket.ip_source_address = If(pPacket.ip_source_address, "")
                     ip_route_packet(pPacket)
+                ElseIf pPacket.layer4_protocol = "PING-REQUEST" AndAlso Not String.IsNullOrEmpty(Router.interface(pInterface).ip_Address) Then
+                    ' The probe's time ran out here: the sender learns this hop's address.
+                    Dim exceeded As packet_type = pPacket
+                    exceeded.layer4_protocol = "TIME-EXCEEDED"
+                    exceeded.ip_dest_address = pPacket.ip_source_address
+                    exceeded.ip_source_address = Router.interface(pInterface).ip_Address
+                    exceeded.ttl = 255
+                    ip_route_packet(exceeded)
                 End If
             End If
             Exit Sub
@@ -337,6 +371,8 @@ Partial Public Class clsDocument
                 ip_route_packet(reply)
             Case "PING-REPLY"
                 Successfull_Ping = True
+            Case "TIME-EXCEEDED"
+                Traceroute_Path = pPacket.ip_source_address
             Case "DHCP-REQUEST"
                 Handle_DHCP_Request(pPacket, port)
             Case "DHCP-REPLY"
@@ -349,6 +385,8 @@ Partial Public Class clsDocument
                 ProcessOspfPacket(pInterface, pPacket)
             Case "GLBP-HELLO"
                 Process_GLBP_Hello(pPacket, port)
+            Case "HSRP-VRRP-HELLO"
+                process_hsrp_vrrp_updates(pPacket, port)
             Case "RIP", "IGRP", "EIGRP", "BGP", "ISIS", "ISISHELLO"
                 Routes_for_Switch(pPacket, port, pVlan)
         End Select
@@ -359,9 +397,14 @@ Partial Public Class clsDocument
     ''' <summary>
     ''' Sends the echo requests of a prepared ping (do_ping) one by one and writes the result to
     ''' show_output: a "!" for each answer, a "." for each one missing, then the success rate.
-    ''' A tunnel test (Tunnel_Ping_Test) only sets Successfull_Ping.
+    ''' A tunnel test (Tunnel_Ping_Test) only sets Successfull_Ping. While the device runs a
+    ''' traceroute (Function "TRACEROUTE") the probes go out as a traceroute instead.
     ''' </summary>
     Friend Sub ip_ping_execute(ByRef pPacket As packet_type)
+        If Router.Function = "TRACEROUTE" Then
+            TraceRoute(pPacket)
+            Exit Sub
+        End If
         Dim count As Integer = CInt(Val(pPacket.Repeat_Count))
         If count <= 0 Then count = If(Tunnel_Ping_Test, 1, 5)
         Dim answered As Integer = 0
@@ -393,6 +436,42 @@ Partial Public Class clsDocument
     End Sub
 
     ''' <summary>
+    ''' Traceroute: probes with a time to live of 1, 2, ... up to 30; each router where a probe's
+    ''' time runs out reports itself (TIME-EXCEEDED, kept in Traceroute_Path), and the trace ends
+    ''' when the destination answers, or after three silent hops. One line per hop goes to
+    ''' show_output ("*" for silence).
+    ''' </summary>
+    Private Sub TraceRoute(ByRef pPacket As packet_type)
+        Const MaxHops As Integer = 30
+        Dim output As New Text.StringBuilder
+        output.Append(vbCrLf & "Type escape sequence to abort." & vbCrLf)
+        output.Append("Tracing the route to " & pPacket.ip_dest_address & vbCrLf & vbCrLf)
+        Dim silentHops As Integer = 0
+        For hop As Integer = 1 To MaxHops
+            Successfull_Ping = False
+            Traceroute_Path = ""
+            Dim probe As packet_type = pPacket
+            probe.layer3_protocol = "IP"
+            probe.layer4_protocol = "PING-REQUEST"
+            probe.ttl = CShort(hop)
+            ip_route_packet(probe)
+            If Successfull_Ping Then
+                output.AppendFormat("{0,3} {1} 4 msec 4 msec 4 msec" & vbCrLf, hop, pPacket.ip_dest_address)
+                Exit For
+            ElseIf Traceroute_Path <> "" Then
+                output.AppendFormat("{0,3} {1} 4 msec 4 msec 4 msec" & vbCrLf, hop, Traceroute_Path)
+                silentHops = 0
+            Else
+                output.AppendFormat("{0,3}  *  *  *" & vbCrLf, hop)
+                silentHops += 1
+                If silentHops >= 3 Then Exit For
+            End If
+        Next
+        Router.show_output = output.ToString()
+        Router.show_output_exist = True
+    End Sub
+
+    ''' <summary>
     ''' The ping of a switch without IP routing: sent from its VLAN interface address, through its
     ''' default gateway when the target is not on that network.
     ''' </summary>
@@ -411,9 +490,10 @@ Partial Public Class clsDocument
 
 #Region "Queued protocol packets"
     ''' <summary>
-    ''' The device's one-second timer: each tick brings cabled links up or down and hands the
-    ''' protocol packets queued by AddPacketToQueue to their protocol. Commands switch it off and on (DISABLE_1_SEC_TIMER,
-    ''' ENABLE_1_SEC_TIMER).
+    ''' The device's one-second timer: each tick brings cabled links up or down, sends the
+    ''' spanning-tree BPDUs (switches), the HSRP/VRRP/GLBP hellos, RIPng updates and NTP polls, and
+    ''' hands the protocol packets queued by AddPacketToQueue to their protocol. Commands switch it
+    ''' off and on (DISABLE_1_SEC_TIMER, ENABLE_1_SEC_TIMER).
     ''' </summary>
     Private WithEvents Timer1sec As System.Timers.Timer
 
@@ -427,13 +507,18 @@ Partial Public Class clsDocument
 
     Private Sub Timer1sec_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles Timer1sec.Elapsed
         UpdateLinkStates()
+        ' Switches send their BPDUs every hello time (2 seconds).
+        If VB.Left(Router.Device_Type, 6) = "Switch" AndAlso Krang_Time Mod 2 = 0 Then Send_STP_BPDU_Packets()
+        Send_Hsrp_Vrrp_Glbp_Hellos()
+        ' RIPng updates every 30 seconds, NTP polls every 64.
+        If Krang_Time Mod 30 = 0 Then SendRIPngUpdates()
+        If Krang_Time Mod 64 = 0 Then SendNtpRequestPackets()
         ProcessQueuedPackets()
     End Sub
 
     ''' <summary>
-    ''' Takes every queued packet off the queue; OSPF packets go to the OSPF interface they arrived
-    ''' on. Packets of other protocols are read in place by their protocol (EIGRP looks for queued
-    ''' updates) and leave with the rest.
+    ''' Takes every queued packet off the queue and hands it, with the interface it arrived on, to
+    ''' its protocol: OSPF or EIGRP.
     ''' </summary>
     Friend Sub ProcessQueuedPackets()
         If Router.PacketQueue.Packets Is Nothing Then Exit Sub
@@ -444,7 +529,12 @@ Partial Public Class clsDocument
         End SyncLock
         For Each item In queued
             Dim packet As packet_type = item.Value
-            If packet.layer4_protocol = "OSPF" AndAlso item.Key > 0 Then ProcessOspfPacket(item.Key, packet)
+            If item.Key <= 0 Then Continue For
+            If packet.layer4_protocol = "OSPF" Then
+                ProcessOspfPacket(item.Key, packet)
+            ElseIf packet.layer4_protocol = "EIGRP" Then
+                EigrpRouting.EigrpFunctions.ProcessIncomingPacket(Router, item.Key, packet.Eigrp)
+            End If
         Next
     End Sub
     ''' <summary>
@@ -482,14 +572,18 @@ Partial Public Class clsDocument
                     Exit For
                 Next
                 Dim up As Boolean = Not .shutdown_state AndAlso peerUp
-                If up AndAlso .protocol_state <> "up" Then
-                    If Router.Device_Type <> "pc" Then Logger.LogErrorFormat("%LINK-3-UPDOWN: Interface {0}, changed state to up", New Object() {.interface_name_pretty})
-                    .line_state = "up"
-                    .protocol_state = "up"
-                    InterfaceProtocolUp(i)
-                ElseIf Not up AndAlso .protocol_state = "up" Then
-                    InterfaceProtocolDown(i)
-                End If
+                Try
+                    If up AndAlso .protocol_state <> "up" Then
+                        .line_state = "up"
+                        .protocol_state = "up"
+                        If Router.Device_Type <> "pc" Then Logger.LogErrorFormat("%LINK-3-UPDOWN: Interface {0}, changed state to up", New Object() {.interface_name_pretty})
+                        InterfaceProtocolUp(i)
+                    ElseIf Not up AndAlso .protocol_state = "up" Then
+                        InterfaceProtocolDown(i)
+                    End If
+                Catch ex As Exception
+                    LogError(ex.ToString(), "clsDocument::UpdateLinkStates()")
+                End Try
             End With
         Next
     End Sub

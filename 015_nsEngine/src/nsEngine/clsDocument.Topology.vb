@@ -80,6 +80,12 @@ Partial Public Class clsDocument
                 Various_Functions.InitializeSwitch(Router)
                 Various_Functions.InitializeCreatedVlanInterfaceForSwitch(Router)
                 InitializeRouter(Router)
+                ' Spanning tree starts as per-VLAN STP with the one instance of VLAN 1.
+                Router.Switch.Running_PVST = True
+                Router.STP_Instance_Num_of = 0
+                Router.my_Lowest_Mac = newswitch.Return_lowest_mac(Router)
+                newswitch.Redim_for_new_STP_Instance(Router, 0S, 1)
+                Router.Switch.STP_MST_Inst(0).vlans = "1"
             Case "PC"
                 InitializeRouter(Router)
                 If Router.number_of_interfaces > 0 Then InitializePC(Router)
@@ -140,16 +146,12 @@ Partial Public Class clsDocument
             .mac_address = String.Format("00D0.{0:X4}.{1:X4}", CInt(Router.my_router_number), i + 1)
             .layer2_protocol = If(pPortType = "Serial", "HDLC", If(pPortType = "BRI", "HDLC", "ETHERNET"))
             .encapsulation = If(.layer2_protocol = "ETHERNET", "ARPA", "HDLC")
-            .line_state = "down"
-            .protocol_state = "down"
-            .shutdown_state = (pKind = "Router")
-            .keep_alive_count = 4
-            If pKind = "Switch" Then
-                .vlan = "1"
-                ReDim .STP_Int(0)
-            End If
+            If pKind = "Switch" Then .vlan = "1"
         End With
         Router.number_of_interfaces = i
+        Various_Functions.InitializeGeneralInterfaceToDefaults(Router, i)
+        ' A PC's network card has no shutdown command, so it starts enabled.
+        If pKind = "PC" Then Router.interface(i).shutdown_state = False
     End Sub
 
     ''' <summary>

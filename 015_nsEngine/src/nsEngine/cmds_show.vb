@@ -186,5 +186,35 @@ Friend Module cmds_show
         Return sb.ToString()
     End Function
 
+    ''' <summary>
+    ''' One interface's block of the running configuration, for "show running-config interface":
+    ''' the interface lines and the closing "!". The remaining arguments are the caller's list
+    ''' positions, which a single interface does not need.
+    ''' </summary>
+    Public Function Build_Running_Config_Interfaces_Specific(ByRef pRouter As router_type, ByVal pInterfaceNumber As Integer, ByVal pFirst As Integer, ByVal pLast As Integer, ByVal pDepth As Integer, ByVal pAll As Boolean) As String
+        If pInterfaceNumber < 1 OrElse pInterfaceNumber > pRouter.number_of_interfaces + pRouter.number_of_Created_Interfaces Then Return ""
+        Return RunningConfigInterface(pRouter, pInterfaceNumber) & "!" & vbCrLf
+    End Function
+
+    ''' <summary>
+    ''' "show ip interface brief": one line per interface with its address (or "unassigned"),
+    ''' how it was set, and its line and protocol states ("administratively down" when shut).
+    ''' </summary>
+    Public Function build_show_ip_int_brief(ByRef pRouter As router_type) As String
+        Dim sb As New StringBuilder
+        sb.Append("Interface                  IP-Address      OK? Method Status                Protocol" & vbCrLf)
+        For i As Integer = 1 To pRouter.number_of_interfaces + pRouter.number_of_Created_Interfaces
+            With pRouter.interface(i)
+                If .interface_type = "IPV6" OrElse String.IsNullOrEmpty(.interface_name_pretty) Then Continue For
+                Dim address As String = If(String.IsNullOrEmpty(.ip_Address), "unassigned", .ip_Address)
+                Dim method As String = If(String.IsNullOrEmpty(.ip_Address), "unset", If(String.IsNullOrEmpty(.dhcp_info), "manual", "DHCP"))
+                Dim status As String = If(.shutdown_state, "administratively down", If(.line_state = "up", "up", "down"))
+                Dim protocol As String = If(.protocol_state = "up", "up", "down")
+                sb.Append(String.Format("{0,-27}{1,-16}YES {2,-7}{3,-22}{4}", .interface_name_pretty.Replace(" ", ""), address, method, status, protocol) & vbCrLf)
+            End With
+        Next
+        Return sb.ToString()
+    End Function
+
 End Module
 End Namespace

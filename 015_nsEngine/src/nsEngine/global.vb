@@ -247,7 +247,7 @@ Module [global]
     ''' <summary>
     ''' AppPath ends in a backslash, so file names can be appended to it directly.
     ''' </summary>
-    Public AppPath As String = Application.StartupPath & "\"
+    Public AppPath As String = System.Windows.Forms.Application.StartupPath & "\"
 
     ''' <summary>
     ''' 401 connectors, indexes 0 to 400.
@@ -646,50 +646,6 @@ Module [global]
         Public virtual_mac As String
 
         Private m_members As List(Of ConfigEntry)
-        ''' <summary>
-        ''' The AVG candidates, the group's forwarder entries, the forwarders announced in hellos
-        ''' and the local forwarder list: lazy lists like Members.
-        ''' </summary>
-        Public Property avgList() As List(Of ConfigEntry)
-            Get
-                If m_avgList Is Nothing Then m_avgList = New List(Of ConfigEntry)
-                Return m_avgList
-            End Get
-            Set(ByVal value As List(Of ConfigEntry))
-                m_avgList = value
-            End Set
-        End Property
-        Public Property glbpgrEntries() As List(Of ConfigEntry)
-            Get
-                If m_glbpgrEntries Is Nothing Then m_glbpgrEntries = New List(Of ConfigEntry)
-                Return m_glbpgrEntries
-            End Get
-            Set(ByVal value As List(Of ConfigEntry))
-                m_glbpgrEntries = value
-            End Set
-        End Property
-        Public Property fowarders() As List(Of ConfigEntry)
-            Get
-                If m_fowarders Is Nothing Then m_fowarders = New List(Of ConfigEntry)
-                Return m_fowarders
-            End Get
-            Set(ByVal value As List(Of ConfigEntry))
-                m_fowarders = value
-            End Set
-        End Property
-        Public Property GLBP_Forwarders_List() As List(Of ConfigEntry)
-            Get
-                If m_GLBP_Forwarders_List Is Nothing Then m_GLBP_Forwarders_List = New List(Of ConfigEntry)
-                Return m_GLBP_Forwarders_List
-            End Get
-            Set(ByVal value As List(Of ConfigEntry))
-                m_GLBP_Forwarders_List = value
-            End Set
-        End Property
-        Private m_avgList As List(Of ConfigEntry)
-        Private m_glbpgrEntries As List(Of ConfigEntry)
-        Private m_fowarders As List(Of ConfigEntry)
-        Private m_GLBP_Forwarders_List As List(Of ConfigEntry)
     End Structure
 
     ''' <summary>
@@ -2829,7 +2785,8 @@ Module [global]
     End Structure
 
     ''' <summary>
-    ''' Numbered 0 to 6 in the order listed.
+    ''' Numbered 0 to 6 in the order listed. None and the HSRP/VRRP/GLBP state transitions that
+    ''' calculate_vrrp_hsrp_master logs follow from 7.
     ''' </summary>
     Public Enum StateKind
         Solicit = 0
@@ -2839,6 +2796,13 @@ Module [global]
         Renew = 4
         Rebind = 5
         Reply = 6
+        None = 7
+        InitToMaster = 8
+        InitToBackup = 9
+        MasterToBackup = 10
+        MasterToInit = 11
+        BackupToMaster = 12
+        BackupToInit = 13
     End Enum
 
     ''' <summary>

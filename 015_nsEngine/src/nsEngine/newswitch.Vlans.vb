@@ -67,5 +67,26 @@ Partial Module newswitch
         End With
     End Sub
 
+    ''' <summary>
+    ''' "show power inline" of the active switch: the power budget and one line per FastEthernet
+    ''' port. No powered device is ever attached in the simulation, so every port is off and draws
+    ''' nothing, and a shut port is shown with admin state off.
+    ''' </summary>
+    Public Function Show_Power_Inline() As String
+        Const Budget As String = "370.0"
+        Dim sb As New Text.StringBuilder(vbCrLf)
+        sb.Append("Available:" & Budget & "(w)  Used:0.0(w)  Remaining:" & Budget & "(w)" & vbCrLf & vbCrLf)
+        sb.Append("Interface Admin  Oper       Power   Device              Class Max" & vbCrLf)
+        sb.Append("                            (Watts)                            " & vbCrLf)
+        sb.Append("--------- ------ ---------- ------- ------------------- ----- ----" & vbCrLf)
+        For i As Integer = 1 To temp_router.number_of_interfaces
+            With temp_router.interface(i)
+                If Not .interface_name_pretty.StartsWith("FastEthernet", StringComparison.OrdinalIgnoreCase) Then Continue For
+                sb.Append(String.Format("{0,-10}{1,-7}{2,-11}{3,-8}{4,-20}{5,-6}{6}", getInterfaceNameShort(.interface_name_pretty, 2), If(.shutdown_state, "off", "auto"), "off", "0.0", "n/a", "n/a", "15.4") & vbCrLf)
+            End With
+        Next
+        Return sb.ToString()
+    End Function
+
 End Module
 End Namespace

@@ -713,7 +713,7 @@ Partial Module newswitch
                 ElseIf curr.foundcmds(2) = "standby" Then
                     temp_router.show_output = Build_Show_Standby()
                 ElseIf curr.foundcmds(2) = "track" Then
-                    temp_router.show_output = Build_Show_Track_2(temp_router)
+                    temp_router.show_output = Build_Show_Track()
                     temp_router.show_output_exist = True
                 ElseIf curr.foundcmds(2) = "interfaces" Then
                     If curr.foundcmds(3) = "switchport" Then

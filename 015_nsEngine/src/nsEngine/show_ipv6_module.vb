@@ -2,7 +2,7 @@ Namespace nsEngine
 ''' <summary>
 ''' Functions without a router argument read temp_router. The others use the router passed in.
 ''' </summary>
-Module show_ipv6_module
+Partial Module show_ipv6_module
 
     ''' <summary>
     ''' Outputs the brief version of the 'show ipv6 interface' command

@@ -7,6 +7,13 @@ Namespace nsEngine
         henry_miretor = 1
     End Enum
 
+    ''' <summary>
+    ''' The book publisher whose demo leaves out ARP (book publisher code 2).
+    ''' </summary>
+    Public Enum SelneroPublisher As Short
+        SelneroARP = 2
+    End Enum
+
     Public Module Registration
         ''' <summary>
         ''' Drops the product registration: Setup.ini goes back to demo mode and the engine runs
