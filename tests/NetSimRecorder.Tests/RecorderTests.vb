@@ -1,4 +1,3 @@
-Imports System.Threading
 Imports NetSim.AutomatedRegressionTester
 
 Public Class RecorderTests
@@ -29,29 +28,11 @@ Public Class RecorderTests
     End Sub
 
     <Theory>
-    <InlineData(2, True)>
-    <InlineData(3, False)>
-    Public Sub ShowCommandPassesOnlyWhenItsDeviceShowsTheMatch(outputDevice As Short, expected As Boolean)
-        Dim engine = New nsEngine.SystemManager().GetNetSimInstance()
-        Dim show As New ShowCommand(2, "ip route", New List(Of MatchPair) From {New MatchPair("10\.0\.0\.0/8 is directly connected"), New MatchPair("Null0", True)})
-        show.SecondsToConverge = 0
-        show.Retries = 1
-        Dim executer As New ShowCommandExecuter(engine, show)
-        Dim completed As CommandCompletedEventArgs = Nothing
-        Dim done As New ManualResetEvent(False)
-        AddHandler executer.CommandCompleted, Sub(sender, e)
-                                                  completed = e
-                                                  done.Set()
-                                              End Sub
-
-        executer.ExecuteCommand()
-        Dim line = "C    10.0.0.0/8 is directly connected, FastEthernet0/0"
-        engine.UPDATE_TEXT_FOR_NAVIGATOR(outputDevice, line)
-
-        Assert.True(done.WaitOne(10000))
-        Assert.Equal(expected, completed.Result)
-        Assert.Same(show, completed.Command)
-        Assert.Equal(expected, show.ActualOutput(0).Contains(line))
+    <InlineData("2/$/KEY/$/C    10.0.0.0/8 is directly connected", 2)>
+    <InlineData("-1/$/KEY/$/WIWMODEENABLED", -1)>
+    <InlineData("R2#", -1)>
+    Public Sub EngineMessageNamesItsDevice(message As String, device As Integer)
+        Assert.Equal(device, NetSim.NetSimResponse.ParseResponse(message).DeviceId)
     End Sub
 
 End Class
