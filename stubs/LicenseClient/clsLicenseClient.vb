@@ -1,4 +1,4 @@
-' Stand-in for the licence-server client library (bosonlc.clsLicenseClient) that the engine's
+' Stand-in for the licence-server client library that the engine's
 ' ActivationManager uses in licence-server mode. The real client asks a licence server for a seat;
 ' this stand-in has no server to ask and always refuses: once shown, it reports the licence as
 ' denied and authorises no SKU.

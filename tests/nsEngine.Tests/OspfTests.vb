@@ -34,6 +34,8 @@ Public Class OspfTests
     Private Shared Function NewEthernet(ByVal name As String, ByVal address As String, ByVal output As ConsoleLines) As IOspfInterface
         Dim ospfInterface As IOspfInterface = New OspfBroadcastInterface(name, OspfProtocol.eOspfVersion.Version2, New OspfDebug, output)
         ospfInterface.ConfigureAddress(New IPv4Address(address), New IPv4Mask(24))
+        ' The device sets the bandwidth (kbit/s) on every interface it creates; the cost comes from it.
+        ospfInterface.Bandwidth = 100000
         Return ospfInterface
     End Function
 
