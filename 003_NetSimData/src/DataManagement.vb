@@ -165,6 +165,16 @@ Public Class DataManagement
 
     End Function
 
+    ''' <summary>
+    ''' The CCNA product of the standard tree (exam 200-120) that the current CCNA SKU,
+    ''' CIS-NS-200125-01, replaces.
+    ''' </summary>
+    Public Shared Function GetStandardExpiringCCNATreeSkus() As List(Of String)
+
+        Return New List(Of String)(New String() {"CIS-NS-200120-02"})
+
+    End Function
+
     Public Shared Function GetCoursewareTreeSkus() As List(Of String)
 
         Return New List(Of String)(New String() {"CIS-NS-LP-CW-100101-01", "CIS-NS-LP-CW-200101-01"})

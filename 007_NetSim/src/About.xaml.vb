@@ -45,7 +45,7 @@ Partial Public Class About
 	''' <remarks></remarks>
 	Private Sub SetTextProperties()
 		'Set the version and copyright strings
-		Me.versionTextBlock.Text = String.Format(My.Resources.Resources.versionString, My.Application.Info.Version.ToString) & " (" & GetActivatedVersionsText(mSystemManager.Activation.GetActivatedProducts) & ")"
+		Me.versionTextBlock.Text = String.Format(My.Resources.Resources.versionString, My.Application.Info.Version.ToString) & " (" & GetActivatedVersionsText(mSystemManager.ActivationManager.AvailableProducts) & ")"
 		' The first year is fixed. The second year comes from the system clock each time the
 		' window loads, and the company name comes from the assembly info.
 		Me.copyrightTextBlock.Text = String.Format(My.Resources.Resources.copyrightString, "1998", DateTime.Now.Year.ToString(), My.Application.Info.CompanyName.ToString())

@@ -104,6 +104,9 @@ Class Application
 
             mStartupArgs = New NetSimStartupArgs(e.Args)
 
+            ' The application's resources (HiddenTabControl, which the pop-out map viewer reads)
+            Resources.MergedDictionaries.Add(New ResourceDictionary With {.Source = New Uri("/NetSim;component/applicationresources.xaml", UriKind.Relative)})
+
             'We're ready to show the user what's going on. Let the Startup Process take over now.
             Dim lStartupProcess As IStartupProcess = StartupProcessFactory.FactoryGetStartupProcess()
             lStartupProcess.Run()

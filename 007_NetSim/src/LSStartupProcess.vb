@@ -45,7 +45,7 @@ Public Class LSStartupProcess
 
         mSplash.Show()
 
-        Dim ActivationModule = mSystemManager.Activation
+        Dim ActivationModule = mSystemManager
 
         'create netsim user directory if it doesnt exist
         Try

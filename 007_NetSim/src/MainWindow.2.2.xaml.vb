@@ -333,7 +333,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Private Function GetSkusToUpdate() As List(Of String)
         Dim identifierList As List(Of String) = NetSim.Data.DataManagement.GetMinimumProductSkus
-        Dim productSkus As List(Of String) = mSystemManager.Activation.productSkuIdentifierList()
+        Dim productSkus As List(Of String) = mSystemManager.GetActivatedSkus()
 
         For Each item In identifierList
             If Not productSkus.Contains(item) Then
@@ -367,7 +367,7 @@ Partial Public Class MainWindow
         mActivationWindowVM = New NetSim.Activation.UI.ViewModel.ActivateWindowViewModel(mSystemManager, Me)
 
         'capture the previous list of product identifiers
-        mPreviousProductSkus = mSystemManager.Activation.productSkuIdentifierList()
+        mPreviousProductSkus = mSystemManager.GetActivatedSkus()
 
         AddHandler mActivationWindow.Closed, AddressOf ActivationWindowClosed
         mActivationWindow.DataContext = mActivationWindowVM
@@ -390,7 +390,7 @@ Partial Public Class MainWindow
             If mUser.Version = nsEngine.Activation.ProductVersionType.Standard Then
                 mVersionChanged = True
             End If
-            mUser = New User(mSystemManager.Activation.GetUserEmail(), mSystemManager.Activation.GetUserPwd(), mSystemManager.ProductVersion)
+            mUser = New User(mSystemManager.ActivationManager.GetUserEmail(), mSystemManager.ActivationManager.GetUserPwd(), mSystemManager.ProductVersion)
             NotifyPropertyChanged("IsUserAuthenticated")
             CheckForUpdates()
             If mVersionChanged Then
@@ -402,7 +402,7 @@ Partial Public Class MainWindow
 
         ' Content is downloaded only when the SKU list differs from the one captured before the
         ' window opened.
-        If Not ProductSkuListsEqual(mSystemManager.Activation.productSkuIdentifierList, mPreviousProductSkus) Then
+        If Not ProductSkuListsEqual(mSystemManager.GetActivatedSkus, mPreviousProductSkus) Then
             'New Sku product identifiers have been added - download new content that may be available
             DownloadActivatedContent()
         End If
@@ -424,7 +424,7 @@ Partial Public Class MainWindow
         ' If the wizard did not finish, the app shows a message and closes.
         If mActivationWizardVM.IsFinished Then
             'Re-initialize the user object
-            mUser = New User(mSystemManager.Activation.GetUserEmail(), mSystemManager.Activation.GetUserPwd(), mSystemManager.ProductVersion)
+            mUser = New User(mSystemManager.ActivationManager.GetUserEmail(), mSystemManager.ActivationManager.GetUserPwd(), mSystemManager.ProductVersion)
             NotifyPropertyChanged("IsUserAuthenticated")
 
             Common.MyUserSettings.IsFirstRun = False

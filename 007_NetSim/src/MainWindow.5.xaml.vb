@@ -192,7 +192,7 @@ Partial Public Class MainWindow
 	End Property
 
 	Private Sub CreateLabTreeSource()
-		Dim activatedSkus As List(Of String) = mSystemManager.Activation.GetActivatedSkus()
+		Dim activatedSkus As List(Of String) = mSystemManager.GetActivatedSkus()
 		Dim standardSkus As List(Of String) = DataManagement.GetStandardTreeSkus()
 		Dim customSkus As List(Of String) = DataManagement.GetCustomSkus()
 		Dim coursewareSkus As List(Of String) = DataManagement.GetCoursewareTreeSkus()

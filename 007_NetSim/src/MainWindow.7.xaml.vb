@@ -98,7 +98,7 @@ Partial Public Class MainWindow
 
     ''' <summary>
     ''' Order matters here. mSystemManager and both data managers must be set before Initialize,
-    ''' which reads mSystemManager.Activation and assigns mCustomDM to the Compiler.
+    ''' which reads mSystemManager.ActivationManager and assigns mCustomDM to the Compiler.
     ''' InitializeComponent must also run before Initialize, which touches ComponentSelect, NetMap
     ''' and Compiler.
     ''' </summary>
@@ -133,7 +133,7 @@ Partial Public Class MainWindow
         mDisplayContinueDemoPrompt = pStartupData.ContinueDemoPromptFlag
 
         'Verify license status
-        If mSystemManager.Activation.IsLicenseInvalid() Then
+        If mSystemManager.ActivationManager.HasProducts() Then
             mIsActivationAlert = True
             ' Raised only when the license is invalid. The field otherwise keeps its default of
             ' False.

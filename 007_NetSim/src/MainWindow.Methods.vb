@@ -224,7 +224,7 @@ Partial Public Class MainWindow
 
         ' The lock check runs before anything is torn down, so a refused lab leaves the current
         ' lab and consoles as they were.
-        If pContext.IsLabLocked(mSystemManager.Activation.GetActivatedSkus(), labToLoad) = True Then
+        If pContext.IsLabLocked(mSystemManager.GetActivatedSkus(), labToLoad) = True Then
             Application.Logger.Error("User attempted to load a standard lab without sufficient product privileges. Aborting...")
             Return
         End If
@@ -329,7 +329,7 @@ Partial Public Class MainWindow
             ' Other files load without these checks.
             If lab_obj.IsDBLab = True Then
                 If lab_obj.DBLabID <> Guid.Empty Then
-                    If mStandardDM.IsLabLocked(mSystemManager.Activation.GetActivatedSkus(), lab_obj.DBLabID) = True Then
+                    If mStandardDM.IsLabLocked(mSystemManager.GetActivatedSkus(), lab_obj.DBLabID) = True Then
                         Application.Logger.Error("User attempted to load a standard lab without sufficient product privileges. Aborting...")
                         Return False
                     End If
@@ -769,17 +769,17 @@ Partial Public Class MainWindow
                         Return True
 
                     Else
-                        Return mSystemManager.Activation.GetActivatedSkus().Contains(mSystemManager.Activation.GetSkuForProductVersion(nsEngine.Activation.ProductVersionType.Basic))
+                        Return mSystemManager.GetActivatedSkus().Contains(Licensing.ActivationManager.GetSkuForVersion(nsEngine.Activation.ProductVersionType.Basic))
 
                     End If
 
                 Else
-                    Return mSystemManager.Activation.GetActivatedSkus().Contains(mSystemManager.Activation.GetSkuForProductVersion(nsEngine.Activation.ProductVersionType.Premium))
+                    Return mSystemManager.GetActivatedSkus().Contains(Licensing.ActivationManager.GetSkuForVersion(nsEngine.Activation.ProductVersionType.Premium))
 
                 End If
 
             Else
-                Return mSystemManager.Activation.GetActivatedSkus().Contains(mSystemManager.Activation.GetSkuForProductVersion(nsEngine.Activation.ProductVersionType.Expert))
+                Return mSystemManager.GetActivatedSkus().Contains(Licensing.ActivationManager.GetSkuForVersion(nsEngine.Activation.ProductVersionType.Expert))
 
             End If
 

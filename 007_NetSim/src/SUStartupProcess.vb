@@ -33,7 +33,7 @@ Public Class SUStartupProcess
 
         mSystemManager = New nsEngine.SystemManager()
 
-        Dim interop As CytaFen.Activation = mSystemManager.Activation
+        Dim interop As Licensing.ActivationManager = mSystemManager.ActivationManager
 
         If String.IsNullOrEmpty(interop.GetUserEmail) Then
             Application.Logger.Info("User email not found")
@@ -67,9 +67,9 @@ Public Class SUStartupProcess
         ' still reports demo mode afterwards, the app is deactivated again and the demo prompt
         ' flag is set.
         If (Not String.IsNullOrEmpty(interop.GetUserEmail) And Not String.IsNullOrEmpty(interop.GetUserPwd)) Then
-            interop.activateApp()
+            mSystemManager.CheckActivation()
             If (mSystemManager.IsDemo) Then
-                interop.deactivateApp()
+                mSystemManager.Deactivate()
 
                 Application.Logger.Info(String.Format("Application deactivatedto demo mode"))
                 mContinueDemoPromptFlag = True
@@ -78,7 +78,7 @@ Public Class SUStartupProcess
                 Application.Logger.Info(String.Format("Application activated in non-demo mode"))
             End If
         Else
-            interop.deactivateApp()
+            mSystemManager.Deactivate()
             Application.Logger.Info(String.Format("Application deactivated  to demo mode"))
         End If
         ' The User is built from the stored credentials, which may be empty when none were found.

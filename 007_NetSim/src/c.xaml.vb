@@ -109,7 +109,7 @@ Partial Public Class MainWindow
     ''' Resets the delegate and refreshes all the items in the standard tree list.
     ''' </summary>
     Private Sub RefreshStandardTreeDataContext(Optional pSearhText As String = "")
-        Dim lAccessibleSkus = mSystemManager.Activation.AccessibleProducts
+        Dim lAccessibleSkus = mSystemManager.GetActivatedSkus()
         Dim lExpansionTreeSkus As List(Of String) = DataManagement.GetExpansionTreeSkus()
         Dim lIsExpansionTreeFound As Boolean = False
         Dim lIsCcnaCoursewareTreeFound As Boolean = False
@@ -861,11 +861,11 @@ Partial Public Class MainWindow
         Application.Logger.Info("Performing routing activation check")
         ' Nothing happens while activation is still valid. The user state and the trees are
         ' rebuilt only once activation is lost.
-        If Not mSystemManager.Activation.IsActivated Then
+        If Not mSystemManager.CheckActivation() Then
             ' The expiry state and the user are updated before notifying, so bindings read the new
             ' values.
-            mIsActivationAlert = mSystemManager.Activation.ActivationExpired
-            mUser = New User(mSystemManager.Activation.GetUserEmail(), mSystemManager.Activation.GetUserPwd(), mSystemManager.ProductVersion)
+            mIsActivationAlert = mSystemManager.ActivationManager.OfflineStatus = nsEngine.Activation.OfflineType.OfflineGraceExpired
+            mUser = New User(mSystemManager.ActivationManager.GetUserEmail(), mSystemManager.ActivationManager.GetUserPwd(), mSystemManager.ProductVersion)
             NotifyPropertyChanged("IsUserAuthenticated")
             ' Rebuilding the trees removes content whose SKUs are no longer accessible.
             RefreshStandardTreeDataContext()

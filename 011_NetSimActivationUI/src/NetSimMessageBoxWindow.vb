@@ -94,6 +94,10 @@ Partial Public Class NetSimMessageBoxWindow
 
 #Region " Event Handlers "
 
+    Private Sub NetSimMessageBoxWindow_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded
+        DataContext = Me
+    End Sub
+
     Private Sub YesButton_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
         Me.DialogResult = True
         Me.Result = MessageBoxResult.Yes

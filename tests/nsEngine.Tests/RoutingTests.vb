@@ -100,4 +100,36 @@ Public Class RoutingTests
         Assert.Equal("end", lines.Last(Function(l) l <> ""))
     End Sub
 
+    <Fact>
+    Public Sub RunningConfig_JoinsEigrpAndAccessListSectionsInDeviceOrder()
+        Dim r = NewRouter()
+        r.rtr.eigrp_AS = New List(Of EigrpRouting.IRouterConfigurator)
+        EigrpRouting.EigrpFunctions.EnableEigrpProcess(r, 100)
+        EigrpRouting.EigrpFunctions.AddEigrpNetwork(r, 0, "10.0.0.1")
+        r.access_lists = New List(Of [global].AccessList)
+        Dim numbered As New [global].AccessList With {.AclName = "10", .AclRemark = "STANDARD"}
+        numbered.Entries.Add(New [global].AccessListEntry With {.SequenceNumber = 10, .FullList = "deny   host 10.0.0.9"})
+        numbered.Entries.Add(New [global].AccessListEntry With {.SequenceNumber = 20, .FullList = "permit any"})
+        Dim named As New [global].AccessList With {.AclName = "WEB", .AclRemark = "EXTENDED"}
+        named.Entries.Add(New [global].AccessListEntry With {.SequenceNumber = 10, .FullList = "permit tcp any host 10.0.0.1 eq www"})
+        r.access_lists.Add(numbered)
+        r.access_lists.Add(named)
+        r.interface(1).access_list_ip_inbound = "WEB"
+        [global].temp_router = r
+
+        Dim lines = cmds_show.Build_Running_Config().Split({vbCrLf}, StringSplitOptions.None).ToList()
+        Dim eigrp = lines.IndexOf("router eigrp 100")
+        Assert.True(eigrp > lines.IndexOf("interface FastEthernet0/1"))
+        Assert.Equal(" network 10.0.0.0", lines(eigrp + 1))
+        Assert.Contains(" ip access-group WEB in", lines)
+        ' Named lists come before the numbered lines, both after the routing sections.
+        Dim web = lines.IndexOf("ip access-list extended WEB")
+        Assert.True(web > eigrp)
+        Assert.Equal(" permit tcp any host 10.0.0.1 eq www", lines(web + 1))
+        Dim acl10 = lines.IndexOf("access-list 10 deny   host 10.0.0.9")
+        Assert.True(acl10 > web)
+        Assert.Equal("access-list 10 permit any", lines(acl10 + 1))
+        Assert.True(lines.IndexOf("line con 0") > acl10)
+    End Sub
+
 End Class

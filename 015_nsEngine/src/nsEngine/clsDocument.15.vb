@@ -436,6 +436,9 @@ L12:
 
         pRouter.cef_enabled = True
         pRouter.mpls_enabled = True
+        ' ISAKMP is on by default; nothing else turns it on, and the crypto show and config
+        ' writers read it.
+        pRouter.crypto.isakmp_enable = True
 
         pRouter.history.vty_history_length = 10
 

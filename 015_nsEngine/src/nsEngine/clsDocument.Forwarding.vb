@@ -491,9 +491,9 @@ Partial Public Class clsDocument
 #Region "Queued protocol packets"
     ''' <summary>
     ''' The device's one-second timer: each tick brings cabled links up or down, sends the
-    ''' spanning-tree BPDUs (switches), the HSRP/VRRP/GLBP hellos, RIPng updates and NTP polls, and
-    ''' hands the protocol packets queued by AddPacketToQueue to their protocol. Commands switch it
-    ''' off and on (DISABLE_1_SEC_TIMER, ENABLE_1_SEC_TIMER).
+    ''' spanning-tree BPDUs (switches), the HSRP/VRRP/GLBP hellos, RIP, IGRP and RIPng updates and
+    ''' NTP polls, and hands the protocol packets queued by AddPacketToQueue to their protocol.
+    ''' Commands switch it off and on (DISABLE_1_SEC_TIMER, ENABLE_1_SEC_TIMER).
     ''' </summary>
     Private WithEvents Timer1sec As System.Timers.Timer
 
@@ -510,7 +510,9 @@ Partial Public Class clsDocument
         ' Switches send their BPDUs every hello time (2 seconds).
         If VB.Left(Router.Device_Type, 6) = "Switch" AndAlso Krang_Time Mod 2 = 0 Then Send_STP_BPDU_Packets()
         Send_Hsrp_Vrrp_Glbp_Hellos()
-        ' RIPng updates every 30 seconds, NTP polls every 64.
+        ' RIP and RIPng updates every 30 seconds, IGRP every 90, NTP polls every 64.
+        If Krang_Time Mod 30 = 0 Then Send_Routing_Updates("RIP")
+        If Krang_Time Mod 90 = 0 Then Send_Routing_Updates("IGRP")
         If Krang_Time Mod 30 = 0 Then SendRIPngUpdates()
         If Krang_Time Mod 64 = 0 Then SendNtpRequestPackets()
         ProcessQueuedPackets()

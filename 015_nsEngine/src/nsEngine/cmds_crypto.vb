@@ -667,11 +667,11 @@ found_vpn_interface:
                 str = str & "!" & vbCrLf
             Next i
 
-            'ipsec
-            If router.crypto.ipsec.sa_lifetime.kilobytes <> 4608000 Then
+            'ipsec (0 is unset, as in show_crypto_ipsec_sat, and means the default)
+            If router.crypto.ipsec.sa_lifetime.kilobytes <> 4608000 AndAlso router.crypto.ipsec.sa_lifetime.kilobytes <> 0 Then
                 str = str & "crypto ipsec security-association lifetime kilobytes " & CStr(router.crypto.ipsec.sa_lifetime.kilobytes) & vbCrLf
             End If
-            If router.crypto.ipsec.sa_lifetime.seconds <> 3600 Then
+            If router.crypto.ipsec.sa_lifetime.seconds <> 3600 AndAlso router.crypto.ipsec.sa_lifetime.seconds <> 0 Then
                 str = str & "crypto ipsec security-association lifetime seconds " & CStr(router.crypto.ipsec.sa_lifetime.seconds) & vbCrLf
             End If
             str = str & "!" & vbCrLf

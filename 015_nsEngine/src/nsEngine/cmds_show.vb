@@ -49,8 +49,9 @@ Friend Module cmds_show
     End Function
 
     ''' <summary>
-    ''' The running configuration of the active device: global settings, one block per interface,
-    ''' routing processes, static routes and the console, aux and vty lines, ending with "end".
+    ''' The running configuration of the active device: global settings, DHCP, QoS maps, crypto,
+    ''' VLANs, one block per interface, routing processes, static routes, access lists and the
+    ''' console, aux and vty lines, ending with "end".
     ''' It starts with a line break so that callers can put it after their header.
     ''' </summary>
     Public Function Build_Running_Config() As String
@@ -68,6 +69,11 @@ Friend Module cmds_show
         If Not r.ip_domain_lookup AndAlso r.Device_Type <> "pc" Then sb.Append("no ip domain-lookup" & vbCrLf)
         If r.Device_Type = "router" AndAlso Not r.cef_enabled Then sb.Append("no ip cef" & vbCrLf)
         sb.Append("!" & vbCrLf)
+        sb.Append(RunningConfigDhcp(r))
+        sb.Append(cmds_queuing.Build_Class_Map_Config(r))
+        sb.Append(cmds_queuing.Build_Policy_Map_Config(r))
+        If r.Device_Type = "router" Then sb.Append(cmds_crypto.Build_Crypto_Config(r))
+        sb.Append(RunningConfigVlans(r))
 
         For i As Integer = 1 To r.number_of_interfaces + r.number_of_Created_Interfaces
             If r.interface(i).interface_type = "IPV6" Then Continue For
@@ -75,6 +81,7 @@ Friend Module cmds_show
             sb.Append("!" & vbCrLf)
         Next
 
+        sb.Append(RunningConfigEigrp(r))
         If r.rtr.rip_enabled Then
             sb.Append("router rip" & vbCrLf)
             If r.rtr.rip_v2_enabled Then sb.Append(" version 2" & vbCrLf)
@@ -88,6 +95,7 @@ Friend Module cmds_show
             Dim ospf As String = r.rtr.OspfV2.GetRunningConfig()
             If Not String.IsNullOrEmpty(ospf) Then sb.Append(ospf & vbCrLf)
         End If
+        sb.Append(RunningConfigBgp(r))
 
         If r.Device_Type = "router" OrElse r.Switch.ip_Routing_Enabled Then sb.Append("ip classless" & vbCrLf)
         For i As Integer = 1 To r.static_routes_number_of
@@ -102,6 +110,7 @@ Friend Module cmds_show
             sb.Append("ip default-gateway " & r.Switch.default_gateway & vbCrLf)
         End If
         sb.Append("!" & vbCrLf)
+        sb.Append(RunningConfigAccessLists(r))
 
         If Not String.IsNullOrEmpty(r.banner) Then sb.Append("banner motd " & r.banner & vbCrLf & "!" & vbCrLf)
         If r.Device_Type <> "pc" Then
@@ -145,6 +154,9 @@ Friend Module cmds_show
             ElseIf r.Device_Type <> "pc" Then
                 sb.Append(" no ip address" & vbCrLf)
             End If
+            If Not String.IsNullOrEmpty(.access_list_ip_inbound) Then sb.Append(" ip access-group " & .access_list_ip_inbound & " in" & vbCrLf)
+            If Not String.IsNullOrEmpty(.access_list_ip_outbound) Then sb.Append(" ip access-group " & .access_list_ip_outbound & " out" & vbCrLf)
+            If Not String.IsNullOrEmpty(.dhcp_helper_Address) Then sb.Append(" ip helper-address " & .dhcp_helper_Address & vbCrLf)
             If .OspfInterface IsNot Nothing Then
                 Dim ospf As String = .OspfInterface.ShowRunningConfig(" ")
                 If Not String.IsNullOrEmpty(ospf) Then sb.Append(ospf)
@@ -153,6 +165,11 @@ Friend Module cmds_show
             If Not String.IsNullOrEmpty(.Bandwidth) Then sb.Append(" bandwidth " & .Bandwidth & vbCrLf)
             If .shutdown_state Then sb.Append(" shutdown" & vbCrLf)
             If .is_DCE AndAlso Not String.IsNullOrEmpty(.clock_rate) Then sb.Append(" clock rate " & .clock_rate & vbCrLf)
+            For m As Integer = 1 To .num_of_crypto_maps
+                sb.Append(" crypto map " & .crypto_map(m) & vbCrLf)
+            Next
+            If Not String.IsNullOrEmpty(.service_policy.input_policy) Then sb.Append(" service-policy input " & .service_policy.input_policy & vbCrLf)
+            If Not String.IsNullOrEmpty(.service_policy.output_policy) Then sb.Append(" service-policy output " & .service_policy.output_policy & vbCrLf)
         End With
         Return sb.ToString()
     End Function
