@@ -5,23 +5,6 @@ Imports NetSim.Activation.UI.Model
 Imports NetSim.Activation.UI.ViewModel
 Imports nsEngine.Activation
 
-''' <summary>Runs the licence stand-in on 127.0.0.1:8731, unless it already runs.</summary>
-Public Class LicenseServerFixture
-    Private Shared ReadOnly Server As Net.HttpListener = StartServer()
-
-    Private Shared Function StartServer() As Net.HttpListener
-        Try
-            Return LicenseServer.Program.Start(8731)
-        Catch ex As Exception
-            Return Nothing
-        End Try
-    End Function
-
-    Public Sub New()
-        GC.KeepAlive(Server)
-    End Sub
-End Class
-
 ''' <summary>
 ''' The wizard's steps through ActivationWizardProcessor over the SystemManager, with the licence
 ''' stand-in refusing every activation. Each test has a user folder of its own (XDG_CONFIG_HOME)

@@ -11,16 +11,6 @@ Public Class UpdaterTests
     Implements IDisposable
 
     Private Const Port As Integer = 8732
-    Private Shared ReadOnly LicenceServer As New Lazy(Of Net.HttpListener)(AddressOf StartLicenceServer)
-
-    ''' <summary>The licence stand-in on 127.0.0.1:8731, unless one already runs there.</summary>
-    Private Shared Function StartLicenceServer() As Net.HttpListener
-        Try
-            Return LicenseServer.Program.Start(8731)
-        Catch ex As Exception
-            Return Nothing
-        End Try
-    End Function
     Private ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "nsupd-" & Guid.NewGuid.ToString("N"))
     Private ReadOnly Server As Net.HttpListener
 
@@ -109,7 +99,7 @@ Public Class UpdaterTests
 
     <Fact>
     Public Sub CommandSetUpdate_IsRefusedByTheLicenceCheck()
-        GC.KeepAlive(LicenceServer.Value)
+        GC.KeepAlive(New LicenseServerFixture())
         Dim commandSets As New nsCommandSetUpdater With {
             .ActivationCredentials = New nsActivationCredentials With {.Username = "student@example.org", .Password = "pw"},
             .PathToCommandSet = Path.Combine(Root, "app", "mscon43.dll")}

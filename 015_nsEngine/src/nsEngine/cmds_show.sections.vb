@@ -128,32 +128,58 @@ Partial Friend Module cmds_show
     End Function
 
     ''' <summary>
-    ''' The access lists: named ones as "ip access-list standard|extended NAME" blocks, then the
-    ''' numbered ones as "access-list N" lines, each list's remarks before its entries. The entry
-    ''' text is the line as stored when it was configured.
+    ''' The access lists: with pNumbered False the named ones as "ip access-list standard|extended
+    ''' NAME" blocks, with pNumbered True the numbered ones as "access-list N" lines, each list's
+    ''' remarks before its entries. The entry text is the line as stored when it was configured.
     ''' </summary>
-    Friend Function RunningConfigAccessLists(ByRef r As router_type) As String
-        Dim named As New StringBuilder
-        Dim numbered As New StringBuilder
+    Friend Function RunningConfigAccessLists(ByRef r As router_type, ByVal pNumbered As Boolean) As String
+        Dim sb As New StringBuilder
         If r.access_lists Is Nothing Then Return ""
         For Each acl As AccessList In r.access_lists
-            If IsNumeric(acl.AclName) Then
+            If IsNumeric(acl.AclName) <> pNumbered Then Continue For
+            If pNumbered Then
                 For i As Integer = 1 To r.access_list_remarks_num_of
-                    If CStr(r.access_list_remarks(i).acl_number) = acl.AclName Then numbered.Append("access-list " & acl.AclName & " remark " & r.access_list_remarks(i).Text & vbCrLf)
+                    If CStr(r.access_list_remarks(i).acl_number) = acl.AclName Then sb.Append("access-list " & acl.AclName & " remark " & r.access_list_remarks(i).Text & vbCrLf)
                 Next
                 For Each entry As AccessListEntry In acl.Entries
-                    numbered.Append("access-list " & acl.AclName & " " & entry.FullList & vbCrLf)
+                    sb.Append("access-list " & acl.AclName & " " & entry.FullList & vbCrLf)
                 Next
             Else
-                named.Append("ip access-list " & If(acl.AclRemark = "EXTENDED", "extended ", "standard ") & acl.AclName & vbCrLf)
+                sb.Append("ip access-list " & If(acl.AclRemark = "EXTENDED", "extended ", "standard ") & acl.AclName & vbCrLf)
                 For Each entry As AccessListEntry In acl.Entries
-                    named.Append(" " & entry.FullList & vbCrLf)
+                    sb.Append(" " & entry.FullList & vbCrLf)
                 Next
             End If
         Next
-        If named.Length > 0 Then named.Append("!" & vbCrLf)
-        If numbered.Length > 0 Then numbered.Append("!" & vbCrLf)
-        Return named.ToString() & numbered.ToString()
+        If sb.Length > 0 Then sb.Append("!" & vbCrLf)
+        Return sb.ToString()
+    End Function
+
+    ''' <summary>
+    ''' The IPv4 prefix lists through PrefixFilters.PrefixListFormatter.
+    ''' </summary>
+    Friend Function RunningConfigPrefixLists(ByRef r As router_type) As String
+        Dim sb As New StringBuilder
+        If r.IPv4PrefixLists Is Nothing Then Return ""
+        For Each prefixList As PrefixFilters.IPv4PrefixList In r.IPv4PrefixLists
+            sb.Append(PrefixFilters.PrefixListFormatter.FormatConfig(prefixList))
+        Next
+        If sb.Length > 0 Then sb.Append("!" & vbCrLf)
+        Return sb.ToString()
+    End Function
+
+    ''' <summary>
+    ''' The route maps, one block per entry through RouteFilters.RouteMapFormatter.
+    ''' </summary>
+    Friend Function RunningConfigRouteMaps(ByRef r As router_type) As String
+        Dim sb As New StringBuilder
+        If r.RouteMaps Is Nothing Then Return ""
+        For Each map As RouteFilters.RouteMap In r.RouteMaps
+            For Each entry As RouteFilters.IRouteOptions In map.EntryList
+                sb.Append(RouteFilters.RouteMapFormatter.ToConfigText(entry).TrimStart(ControlChars.Cr, ControlChars.Lf) & vbCrLf & "!" & vbCrLf)
+            Next
+        Next
+        Return sb.ToString()
     End Function
 
 End Module

@@ -50,8 +50,9 @@ Friend Module cmds_show
 
     ''' <summary>
     ''' The running configuration of the active device: global settings, DHCP, QoS maps, crypto,
-    ''' VLANs, one block per interface, routing processes, static routes, access lists and the
-    ''' console, aux and vty lines, ending with "end".
+    ''' VLANs, one block per interface, routing processes, static routes, access lists, prefix
+    ''' lists, route maps, the traffic generator, the console, aux and vty lines and NTP, ending
+    ''' with "end".
     ''' It starts with a line break so that callers can put it after their header.
     ''' </summary>
     Public Function Build_Running_Config() As String
@@ -110,7 +111,14 @@ Friend Module cmds_show
             sb.Append("ip default-gateway " & r.Switch.default_gateway & vbCrLf)
         End If
         sb.Append("!" & vbCrLf)
-        sb.Append(RunningConfigAccessLists(r))
+        sb.Append(RunningConfigAccessLists(r, False))
+        sb.Append(RunningConfigPrefixLists(r))
+        sb.Append(RunningConfigAccessLists(r, True))
+        sb.Append(RunningConfigRouteMaps(r))
+        If r.TrafficGenerator IsNot Nothing Then
+            Dim generator As String = r.TrafficGenerator.ShowRun()
+            If Not String.IsNullOrEmpty(generator) Then sb.Append(generator & "!" & vbCrLf)
+        End If
 
         If Not String.IsNullOrEmpty(r.banner) Then sb.Append("banner motd " & r.banner & vbCrLf & "!" & vbCrLf)
         If r.Device_Type <> "pc" Then
@@ -128,6 +136,10 @@ Friend Module cmds_show
                 sb.Append(" login" & vbCrLf)
             End If
             sb.Append("!" & vbCrLf)
+        End If
+        If r.ntp IsNot Nothing Then
+            Dim ntp As String = r.ntp.GetRunningConfig()
+            If Not String.IsNullOrEmpty(ntp) Then sb.Append(ntp & "!" & vbCrLf)
         End If
         sb.Append("end" & vbCrLf)
         Return sb.ToString()
@@ -157,6 +169,10 @@ Friend Module cmds_show
             If Not String.IsNullOrEmpty(.access_list_ip_inbound) Then sb.Append(" ip access-group " & .access_list_ip_inbound & " in" & vbCrLf)
             If Not String.IsNullOrEmpty(.access_list_ip_outbound) Then sb.Append(" ip access-group " & .access_list_ip_outbound & " out" & vbCrLf)
             If Not String.IsNullOrEmpty(.dhcp_helper_Address) Then sb.Append(" ip helper-address " & .dhcp_helper_Address & vbCrLf)
+            If .Nbar IsNot Nothing Then
+                Dim nbar As String = .Nbar.ShowRun(" ")
+                If Not String.IsNullOrEmpty(nbar) Then sb.Append(nbar.TrimEnd(ControlChars.Cr, ControlChars.Lf) & vbCrLf)
+            End If
             If .OspfInterface IsNot Nothing Then
                 Dim ospf As String = .OspfInterface.ShowRunningConfig(" ")
                 If Not String.IsNullOrEmpty(ospf) Then sb.Append(ospf)

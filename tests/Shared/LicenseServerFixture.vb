@@ -1,4 +1,4 @@
-''' <summary>Runs the licence stand-in on 127.0.0.1:8731, once, unless .ci/run already started it.</summary>
+''' <summary>Runs the licence stand-in on 127.0.0.1:8731, once, unless one already runs there.</summary>
 Public Class LicenseServerFixture
     Private Shared ReadOnly Server As Net.HttpListener = StartServer()
 
