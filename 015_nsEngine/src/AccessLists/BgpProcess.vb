@@ -227,8 +227,8 @@ Namespace AccessLists
         End Sub
 
         Protected Overridable Sub OnLocalRouteTableChanged(
-                newRoutes As IList,
-                withdrawnRoutes As IList)
+                newRoutes As Collections.IList,
+                withdrawnRoutes As Collections.IList)
             RaiseEvent LocalRouteTableChanged(Me, New RouteTableChangedEventArgs With {.NewRoutes = newRoutes,
                                                                                       .WithdrawnRoutes = withdrawnRoutes})
         End Sub

@@ -17,12 +17,12 @@ Namespace Bgp
         ReadOnly Property EbgpMultihop As Integer?
         ReadOnly Property ConnectedCheck As AccessLists.AdminState?
         ReadOnly Property UpdateSource As String
-        ReadOnly Property InboundRouteMap As Api.IPeerHost
-        ReadOnly Property OutboundRouteMap As Api.IPeerHost
-        ReadOnly Property InboundFilterList As Api.IPeerHost
-        ReadOnly Property OutboundFilterList As Api.IPeerHost
-        ReadOnly Property InboundPrefixList As Api.IPeerHost
-        ReadOnly Property OutboundPrefixList As Api.IPeerHost
+        ReadOnly Property InboundRouteMap As BgpRib.IAccessList
+        ReadOnly Property OutboundRouteMap As BgpRib.IAccessList
+        ReadOnly Property InboundFilterList As BgpRib.IAccessList
+        ReadOnly Property OutboundFilterList As BgpRib.IAccessList
+        ReadOnly Property InboundPrefixList As BgpRib.IAccessList
+        ReadOnly Property OutboundPrefixList As BgpRib.IAccessList
         ReadOnly Property Weight As Integer?
         ReadOnly Property NextHopSelf As AccessLists.AdminState
     End Interface

@@ -131,7 +131,7 @@ Namespace PrefixFilters
    ''' <summary>
    ''' Represents a prefix list.
    ''' </summary>
-   Friend Class IPv4PrefixList
+   Partial Friend Class IPv4PrefixList
       Inherits PrefixListBase
       Implements ISubnetFilter(Of IPv4Subnet), IPrefixConfigurator
 

@@ -5,7 +5,7 @@ Namespace nsEngine
 ''' Keywords are read from curr.foundcmds (expanded by the parser), values from curr.cmds; a "no"
 ''' form has curr.a_NO_command set. Output goes to temp_router.show_output.
 ''' </summary>
-Module execute_cmd
+Partial Module execute_cmd
 
     ''' <summary>True while the console input box was empty when Enter was pressed.</summary>
     Public first_command As Boolean
@@ -34,6 +34,7 @@ Module execute_cmd
     ''' </summary>
     Public Sub ExecuteBgpCommand(ByRef pRouter As router_type, ByRef pCurr As curr_type)
         Dim process As AccessLists.BgpProcess = pRouter.rtr.BgpProcess
+        Dim instance As Routing.Bgp.BgpInstance = TryCast(process, Routing.Bgp.BgpInstance)
         temp_router = pRouter
         If process IsNot Nothing AndAlso pCurr.foundcmds(1) = "clear" Then
             ' clear ip bgp * | <as>, run after the command through Function "CLEARIPBGP".
@@ -57,9 +58,15 @@ Module execute_cmd
                 Else
                     process.SetDefaultLocalPreference(CInt(pCurr.cmds(4)))
                 End If
+            ElseIf pCurr.foundcmds(2) = "log-neighbor-changes" AndAlso instance IsNot Nothing Then
+                instance.SetLogNeighborChanges(If(pCurr.a_NO_command, AccessLists.AdminState.Disabled, AccessLists.AdminState.Enabled))
             Else
                 Invalid_Input()
             End If
+        ElseIf instance IsNot Nothing AndAlso pCurr.foundcmds(1) = "neighbor" Then
+            Bgp_Neighbor(instance, pCurr)
+        ElseIf instance IsNot Nothing AndAlso pCurr.foundcmds(1) = "network" Then
+            Bgp_Network(instance, pCurr)
         ElseIf Not Exec_Mode_Command() Then
             Invalid_Input()
         End If
@@ -210,6 +217,14 @@ Module execute_cmd
                 temp_router.SetCurrentInterfaceNumber(number)
                 Set_Mode(Interface_Mode(curr.cmds(2) & curr.cmds(3)))
             Case "router"
+                If curr.foundcmds(2) = "bgp" AndAlso IsNumeric(curr.cmds(3)) Then
+                    Router_Bgp()
+                    Return True
+                End If
+                If curr.foundcmds(2) = "rip" Or curr.foundcmds(2) = "igrp" Then
+                    Router_Rip_Igrp()
+                    Return True
+                End If
                 If curr.foundcmds(2) = "eigrp" AndAlso IsNumeric(curr.cmds(3)) Then
                     Router_Eigrp(CInt(curr.cmds(3)))
                     Return True
@@ -361,6 +376,26 @@ Module execute_cmd
         End Select
     End Sub
 
+    ''' <summary>
+    ''' no ip route / no ipv6 route: the static route through the next hop typed, or without one
+    ''' every static route to that network and mask.
+    ''' </summary>
+    Private Sub No_IP_Route()
+        Dim network As String = "", mask As String = "", hop As String = "", distance As String = ""
+        ParseIPRouteCommand(temp_router, curr, network, mask, hop, distance)
+        If network = "" Then
+            Invalid_Input()
+        ElseIf hop <> "" Then
+            Remove_IP_Route(temp_router, network, mask, hop, 0, "")
+        Else
+            For i As Integer = temp_router.static_routes_number_of To 1 Step -1
+                If temp_router.static_routes(i).network = network AndAlso temp_router.static_routes(i).Subnet = mask Then
+                    Remove_IP_Route(temp_router, network, mask, temp_router.static_routes(i).next_hop, 0, "")
+                End If
+            Next
+        End If
+    End Sub
+
     ''' <summary>A [confirm] question answered by clsDocument.Handle_Yes_No_Prompts.</summary>
     Private Sub Ask_To_Confirm(ByVal question As String)
         Temp_Storage = question
@@ -426,6 +461,10 @@ Module execute_cmd
             End Select
         End If
         If temp_router.mode = EigrpMode AndAlso Exec_Eigrp_Command() Then Return True
+        If temp_router.mode = DHCPmode AndAlso Exec_DHCP_Pool_Command() Then Return True
+        If temp_router.mode = KeychainKeyMode AndAlso Exec_Keychain_Key_Command() Then Return True
+        If temp_router.mode = RMapMode AndAlso Exec_Route_Map_Command() Then Return True
+        If (temp_router.mode = RipMode Or temp_router.mode = IgrpMode) AndAlso Exec_Rip_Igrp_Command() Then Return True
         Select Case curr.foundcmds(1)
             Case "hostname"
                 If curr.a_NO_command Then
@@ -486,8 +525,12 @@ Module execute_cmd
             Case "ip"
                 Return Exec_Ip_Command()
             Case "ipv6"
-                If curr.foundcmds(2) <> "route" Or curr.a_NO_command Then Return False
-                temp_router.Function = "IPV6ROUTE"
+                If curr.foundcmds(2) <> "route" Then Return False
+                If curr.a_NO_command Then
+                    No_IP_Route()
+                Else
+                    temp_router.Function = "IPV6ROUTE"
+                End If
             Case "clear"
                 If curr.foundcmds(2) = "counters" Then
                     ClearCounters(curr)
@@ -517,15 +560,8 @@ Module execute_cmd
                     Parse_Extended_Access_List(curr)
                 End If
             Case "network"
-                If temp_router.mode = DHCPmode Then
-                    Add_DHCP_Network()
-                ElseIf temp_router.mode = RipMode And curr.a_NO_command Then
-                    remove_Rip_Network(curr.cmds(2))
-                ElseIf temp_router.mode = IgrpMode And curr.a_NO_command Then
-                    remove_igrp_network(curr.cmds(2))
-                Else
-                    Return False
-                End If
+                If temp_router.mode <> DHCPmode Then Return False
+                Add_DHCP_Network()
             Case "aaa"
                 If curr.foundcmds(2) = "authentication" Then
                     If curr.a_NO_command Then Delete_AAA_Authentication(curr) Else Add_AAA_Authentication(curr)
@@ -605,6 +641,37 @@ Module execute_cmd
                 Config_Service_Policy()
             Case "queue-list"
                 Queue_List_Cmds(curr)
+            Case "track"
+                ' no track <n>: the tracked object goes, and with it from every HSRP group.
+                If Not curr.a_NO_command Or Not IsNumeric(curr.cmds(2)) Then Return False
+                temp_router.TrackObjects.Remove(CInt(curr.cmds(2)))
+                HSRP_VRRP_Remove_Track_From_All_Groups(temp_router, CInt(curr.cmds(2)))
+            Case "key"
+                Return Exec_Key_Command()
+            Case "route-map"
+                Route_Map_Command()
+            Case "ntp"
+                Return Exec_Ntp_Command()
+            Case "ppp"
+                ' ppp multilink [group <n> | interleave] on the interfaces being configured.
+                If curr.foundcmds(2) <> "multilink" Or temp_router.current_interface_number = 0 Then Return False
+                For Each n In temp_router.CurrentInterfaceToConfigure
+                    Select Case curr.foundcmds(3)
+                        Case ""
+                            SetPPPMultilinkStatus(temp_router, n, Not curr.a_NO_command)
+                        Case "group"
+                            SetMultilinkGroup(temp_router, n, If(curr.a_NO_command, 0, CInt(Val(curr.cmds(4)))))
+                        Case "interleave"
+                            SetMultilinkInterleaveStatus(temp_router, n, Not curr.a_NO_command)
+                        Case Else
+                            Return False
+                    End Select
+                Next
+            Case "mls"
+                If curr.foundcmds(2) <> "qos" Or curr.foundcmds(3) <> "trust" Or temp_router.current_interface_number = 0 Then Return False
+                For Each n In temp_router.CurrentInterfaceToConfigure
+                    SetMlsQosInterface(temp_router, n, curr)
+                Next
             Case Else
                 Return False
         End Select
@@ -620,8 +687,28 @@ Module execute_cmd
                 ElseIf Is_Command_Allowed(curr.cmds(3), curr.cmds(4), "") Then
                     ip_address_set_interface(temp_router, temp_router.current_interface_number, curr.cmds(3), curr.cmds(4))
                 End If
+                Set_Rip_Igrp_Interfaces()
+            Case "access-group"
+                ' ip access-group <list> in|out on the interfaces being configured.
+                If temp_router.current_interface_number = 0 Or (curr.foundcmds(4) <> "in" And curr.foundcmds(4) <> "out") Then Return False
+                For Each n As Integer In temp_router.CurrentInterfaceToConfigure
+                    If curr.foundcmds(4) = "in" Then
+                        temp_router.interface(n).access_list_ip_inbound = If(curr.a_NO_command, "", curr.cmds_with_case(3))
+                    Else
+                        temp_router.interface(n).access_list_ip_outbound = If(curr.a_NO_command, "", curr.cmds_with_case(3))
+                    End If
+                Next
+            Case "helper-address"
+                ' DHCP requests heard on the interface are relayed to this server.
+                If temp_router.current_interface_number = 0 Or Not (curr.a_NO_command Or Ip_Routines.Is_Ip_Valid(curr.cmds(3))) Then Return False
+                For Each n As Integer In temp_router.CurrentInterfaceToConfigure
+                    temp_router.interface(n).dhcp_helper_Address = If(curr.a_NO_command, "", curr.cmds(3))
+                Next
             Case "route"
-                If curr.a_NO_command Then Return False
+                If curr.a_NO_command Then
+                    No_IP_Route()
+                    Return True
+                End If
                 ' Added after the command by clsDocument through ParseIPRouteCommand.
                 temp_router.Function = "IPROUTE"
             Case "host"
@@ -639,7 +726,7 @@ Module execute_cmd
                     If curr.a_NO_command Then
                         Remove_DHCP_Pool()
                     Else
-                        Return False
+                        Enter_DHCP_Pool(curr.cmds_with_case(4))
                     End If
                 Else
                     Return False
@@ -647,6 +734,12 @@ Module execute_cmd
             Case "ospf"
                 If temp_router.current_interface_number = 0 Then Return False
                 Api.OspfCommandHandler.ConfigureInterfaceCommand(temp_router, temp_router.rtr.OspfV2, temp_router.current_interface_number, curr)
+            Case "authentication"
+                Return Ip_Authentication_Eigrp()
+            Case "summary-address"
+                Return Ip_Summary_Address_Eigrp()
+            Case "prefix-list"
+                Return Ip_Prefix_List()
             Case "igmp"
                 If curr.foundcmds(3) <> "join-group" Then Return False
                 If curr.a_NO_command Then Remove_Igmp_Group(curr.cmds(4)) Else Add_Igmp_Group(curr.cmds(4))
@@ -672,6 +765,18 @@ Module execute_cmd
                 Output(Build_Show_Standby_Brief())
             Case "track"
                 Output(Build_Show_Track())
+            Case "key"
+                If curr.foundcmds(3) <> "chain" Then Return False
+                Output(If(curr.cmds(4) = "", GetShowKeyChain(temp_router), GetShowKeyChainSpecific(temp_router, curr.cmds_with_case(4))))
+            Case "dhcp"
+                ' What this device, a DHCP client, was given: its servers and its leases.
+                If curr.foundcmds(3) = "server" Then
+                    Output(Build_Show_DHCP_Server())
+                ElseIf curr.foundcmds(3) = "lease" Then
+                    Output(Build_Show_DHCP_Lease())
+                Else
+                    Return False
+                End If
             Case "class-map"
                 Output(Show_Class_Map(temp_router, curr.cmds_with_case(3)))
             Case "policy-map"
@@ -736,6 +841,10 @@ Module execute_cmd
                             Case Else
                                 Return False
                         End Select
+                    Case "bgp"
+                        Output(Show_Ip_Bgp())
+                    Case "prefix-list"
+                        Output(Show_Ip_Prefix_List())
                     Case "ospf"
                         Select Case curr.foundcmds(4)
                             Case "neighbor"

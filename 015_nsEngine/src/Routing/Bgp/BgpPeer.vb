@@ -134,20 +134,20 @@ Partial Friend NotInheritable Class BgpPeer
         End Get
     End Property
 
-    Private ReadOnly Property InboundFilterAccessList() As IPeerHost Implements INeighborConfig.InboundFilterList
+    Private ReadOnly Property InboundFilterAccessList() As IAccessList Implements INeighborConfig.InboundFilterList
         Get
             Return Me._inboundTable.FilterList
         End Get
     End Property
 
-    Public ReadOnly Property InboundPrefixList() As IPeerHost Implements INeighborConfig.InboundPrefixList
+    Public ReadOnly Property InboundPrefixList() As IAccessList Implements INeighborConfig.InboundPrefixList
         Get
             Return Me._inboundTable.PrefixList
         End Get
     End Property
 
 
-    Public ReadOnly Property InboundRouteMap() As IPeerHost Implements INeighborConfig.InboundRouteMap
+    Public ReadOnly Property InboundRouteMap() As IAccessList Implements INeighborConfig.InboundRouteMap
         Get
             Return Me._inboundTable.RouteMap
         End Get
@@ -160,19 +160,19 @@ Partial Friend NotInheritable Class BgpPeer
         End Get
     End Property
 
-    Private ReadOnly Property OutboundFilterAccessList() As IPeerHost Implements INeighborConfig.OutboundFilterList
+    Private ReadOnly Property OutboundFilterAccessList() As IAccessList Implements INeighborConfig.OutboundFilterList
         Get
             Return Me._outboundTable.FilterList
         End Get
     End Property
 
-    Public ReadOnly Property OutboundPrefixList() As IPeerHost Implements INeighborConfig.OutboundPrefixList
+    Public ReadOnly Property OutboundPrefixList() As IAccessList Implements INeighborConfig.OutboundPrefixList
         Get
             Return Me._outboundTable.PrefixList
         End Get
     End Property
 
-    Public ReadOnly Property OutboundRouteMap() As IPeerHost Implements INeighborConfig.OutboundRouteMap
+    Public ReadOnly Property OutboundRouteMap() As IAccessList Implements INeighborConfig.OutboundRouteMap
         Get
             Return Me._outboundTable.RouteMap
         End Get
