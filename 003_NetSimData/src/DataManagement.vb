@@ -27,9 +27,6 @@ Public Class DataManagement
     Public Enum RDBMS_Enum
         SQLCE
         SQL_SERVER
-        ' Names the callers use for the SQL CE setup (its stand-in keeps the data in SQLite).
-        SqlServerCE35 = SQLCE
-        SQLite = SQLCE
     End Enum
 
     ' Use context to test connection to database

@@ -12,9 +12,4 @@ Public Enum FileType
     GradingRTR = 60
     Other = 100
     Deleted = 101
-    ' Names the callers use for the same kinds of file.
-    TopologyFile = Topology
-    RouterFile = LoadingNWC
-    LabGuide = LabText
-    Xps = LabText
 End Enum

@@ -57,15 +57,6 @@ Public Class Sim
     Public Property LabPage As Integer
 
     ''' <summary>
-    ''' The name callers use for DBLabID.
-    ''' </summary>
-    Public ReadOnly Property LabID As Guid
-        Get
-            Return DBLabID
-        End Get
-    End Property
-
-    ''' <summary>
     ''' pRtrFiles must be a List(Of SimFile) at run time, because the assignment is a narrowing
     ''' cast that throws InvalidCastException otherwise. The list is stored by reference.
     ''' </summary>

@@ -204,7 +204,7 @@ Public Partial Class LabCompiler
             ' opened. vDocument stays Nothing otherwise.
             Dim vDocument As SimFile = Nothing
             If Me.LabDocument.Text <> mOrigDocumentText Then
-                vDocument = Common.ReturnNewFile(Me.LabDocument.Text, FileType.Xps)
+                vDocument = Common.ReturnNewFile(Me.LabDocument.Text, FileType.LabText)
                 If vDocument Is Nothing Then
                     NetSimMessageBox.Show(Application.Current.MainWindow, "NetSim was unable to read the specified lab text file.", _
                                 "Lab Compiler - Error", MessageBoxButton.OK, MessageBoxImage.Error)

@@ -50,7 +50,7 @@ Partial Public Class MainWindow
             ' Save at the end.
             lvNewLab.Name = lvNewWizard.LabTitle
             lvNewLab.Description = lvNewWizard.LabDescription
-            lvNewLab.LabText = mCustomDM.GetNewFileForLab(lvNewLab.ID, ReturnNewFile(lvNewWizard.LabGuidePath, FileType.LabGuide))
+            lvNewLab.LabText = mCustomDM.GetNewFileForLab(lvNewLab.ID, ReturnNewFile(lvNewWizard.LabGuidePath, FileType.LabText))
 
             Dim lvCompletedTopoSim As Sim
             ' FromFile fills the variable through its ByRef argument.

@@ -599,13 +599,13 @@ Partial Public Class MainWindow
     Private Function SaveLabToFile(ByVal pFilePath As String) As Boolean
         If mIsLabLoaded Then
             ' The network configuration is stamped with the current Unix time.
-            Dim networkConfig As New SimFile("Configuration", mEngine.GetNetworkConfig(clsMain.NetworkConfigVersionType.DeviceGuidToIpMappings), FileType.RouterFile, Common.GetUnixTimestamp(Now))
+            Dim networkConfig As New SimFile("Configuration", mEngine.GetNetworkConfig(clsMain.NetworkConfigVersionType.DeviceGuidToIpMappings), FileType.LoadingNWC, Common.GetUnixTimestamp(Now))
 
             Dim runningConfigs As List(Of String) = mEngine.GetRunningConfigs()
             Dim runningUnixDeviceConfigFiles As List(Of SimFile) = Common.GetConvertedFileList(runningConfigs)
             Dim newSimFile As Sim
             If NetMap.SelectedTopology.NewGuidsUsed Then
-                newSimFile = New Sim(New SimFile(pFilePath, mCurrentLabTopologyStringWithNewGuids, FileType.TopologyFile, 0))
+                newSimFile = New Sim(New SimFile(pFilePath, mCurrentLabTopologyStringWithNewGuids, FileType.Topology, 0))
             Else
                 newSimFile = New Sim(mCurrentLab.Topology)
 
@@ -637,7 +637,7 @@ Partial Public Class MainWindow
     Private Function GetSimFromTopology(ByRef pTopology As Topology, ByVal pFilePath As String) As Sim
         Dim pFileName As String = IO.Path.GetFileName(pFilePath)
 
-        Dim tfile As SimFile = New SimFile(pFileName, pTopology.FileManager.WriteTopologyToString(pTopology), FileType.TopologyFile, 0)
+        Dim tfile As SimFile = New SimFile(pFileName, pTopology.FileManager.WriteTopologyToString(pTopology), FileType.Topology, 0)
         Dim newSim As Sim = New Sim(tfile)
 
         Dim nwc As SimFile
@@ -648,7 +648,7 @@ Partial Public Class MainWindow
         ' topology alone.
         If pTopology.IsReadOnly And mTopologyIsRunning Then
 
-            nwc = New SimFile("Configuration", mEngine.GetNetworkConfig(clsMain.NetworkConfigVersionType.DeviceGuidToIpMappings), FileType.RouterFile, Common.GetUnixTimestamp(Now))
+            nwc = New SimFile("Configuration", mEngine.GetNetworkConfig(clsMain.NetworkConfigVersionType.DeviceGuidToIpMappings), FileType.LoadingNWC, Common.GetUnixTimestamp(Now))
             Dim runningConfigs As List(Of String) = mEngine.GetRunningConfigs()
             rtrs = Common.GetConvertedFileList(runningConfigs)
             newSim.SetNetworkConfigurations(nwc, rtrs)

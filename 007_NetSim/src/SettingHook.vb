@@ -10,12 +10,6 @@ Public Class SettingHook(Of T)
         mSettingName = pSettingName
     End Sub
 
-    Public ReadOnly Property SettingName As String
-        Get
-            Return mSettingName
-        End Get
-    End Property
-
     Public Property Value As T
         Get
             Return CType(Common.MyUserSettings()(mSettingName), T)

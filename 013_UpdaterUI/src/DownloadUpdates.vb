@@ -77,7 +77,7 @@ Public Class DownloadUpdates
 
             If _nsCommandUpdater.NewCommandSetAvailable Then
                 txtDownloadStatus.Text = txtDownloadStatus.Text & "Attempting to authenticate and download new command set..." & Environment.NewLine
-                ' Any return code other than isAuthorized_returnedTrue skips the download and logs
+                ' Any return code other than SUCCESS skips the download and logs
                 ' the authorization message.
                 If _nsCommandUpdater.IsAuthorizedForContent = nsCommandSetUpdater.IsAuthorizedReturnCodesEnum.SUCCESS Then
                     If _nsCommandUpdater.DownloadCommandSet(_nsCommandUpdater.ActivationCredentials.Username, _nsCommandUpdater.ActivationCredentials.Password, _nsCommandUpdater.ProductSku, _nsCommandUpdater.PathToCommandSet) Then

@@ -11,7 +11,7 @@ Public Class SessionAndSyncTests
     Public Sub Session_WrittenAndReadBack()
         Using db As New LabDatabase
             Dim sim As New Sim(New SimFile("net.top", "[General]", FileType.Topology, 7))
-            sim.SetNetworkConfigurations(New SimFile("Configuration", "nwc", FileType.RouterFile, 7),
+            sim.SetNetworkConfigurations(New SimFile("Configuration", "nwc", FileType.LoadingNWC, 7),
                 New List(Of SimFile) From {New SimFile("R1", "hostname R1", FileType.LoadingRTR, 7, 0), New SimFile("R2", "hostname R2", FileType.LoadingRTR, 7, 1)})
             sim.IsDBLab = True
             sim.DBLabID = Guid.NewGuid

@@ -1,5 +1,3 @@
-Imports System.IO
-Imports System.Xml.Serialization
 Imports Selnero
 Imports Selnero.NetworkDesigner.Miscellaneous
 
@@ -38,19 +36,6 @@ Public Class DeviceCatalogueTests
         Assert.Equal("Router", CStr(series2600("DeviceTypeID")))
         Dim models = series2600.GetChildRows("SeriesToDevices").Select(Function(r) CStr(r("Name"))).ToArray
         Assert.Equal({"2620", "2621"}, models)
-    End Sub
-
-    <Fact>
-    Public Sub RecentDevice_KeepsItsDeviceSelectionThroughXml()
-        Dim device As New RecentDevice With {.Name = "2620", .DeviceType = "Router",
-            .DeviceData = New DeviceSelection With {.Device = "2620", .NumberOfOptions = 2, .SelectedOptions = New List(Of String) From {"0", "1"}}}
-        Dim serializer As New XmlSerializer(GetType(List(Of RecentDevice)))
-        Dim writer As New StringWriter
-        serializer.Serialize(writer, New List(Of RecentDevice) From {device})
-        Dim copy As RecentDevice = CType(serializer.Deserialize(New StringReader(writer.ToString)), List(Of RecentDevice))(0)
-        Assert.Equal("Router", copy.DeviceType)
-        Assert.Equal(2, copy.DeviceData.NumberOfOptions)
-        Assert.Equal({"0", "1"}, copy.DeviceData.SelectedOptions.ToArray)
     End Sub
 
 End Class

@@ -291,7 +291,7 @@ Namespace nsEngine
         ''' The new routes plus, marked for removal, copies of the old routes whose prefix and
         ''' outgoing interface no new route has.
         ''' </summary>
-        Private Function WithWithdrawals(ByVal pOldRoutes As OrderedList, ByVal pNewRoutes As OrderedList) As OrderedList
+        Friend Shared Function WithWithdrawals(ByVal pOldRoutes As OrderedList, ByVal pNewRoutes As OrderedList) As OrderedList
             Dim lResult As New OrderedList
             Dim lIndex As Integer
             For lIndex = 0 To pNewRoutes.Count - 1
@@ -309,7 +309,7 @@ Namespace nsEngine
             Return lResult
         End Function
 
-        Private Function IndexOfRoute(ByVal pRoutes As OrderedList, ByVal pRoute As OspfRoute) As Integer
+        Friend Shared Function IndexOfRoute(ByVal pRoutes As OrderedList, ByVal pRoute As OspfRoute) As Integer
             Dim lIndex As Integer
             For lIndex = 0 To pRoutes.Count - 1
                 Dim lRoute As OspfRoute = CType(pRoutes.Item(lIndex), OspfRoute)

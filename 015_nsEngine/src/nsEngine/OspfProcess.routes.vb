@@ -29,19 +29,7 @@ Namespace nsEngine
                     Next
                 Next
 
-                Dim lChanged As New OrderedList
-                For lIndex = 0 To lNewRoutes.Count - 1
-                    Dim lRoute As OspfRoute = CType(lNewRoutes.Item(lIndex), OspfRoute)
-                    lChanged.Add(lRoute)
-                Next
-                For lIndex = 0 To mExternalRoutes.Count - 1
-                    Dim lOld As OspfRoute = CType(mExternalRoutes.Item(lIndex), OspfRoute)
-                    If IndexOfRoute(lNewRoutes, lOld) = -1 Then
-                        Dim lGone As OspfRoute = lOld.Clone()
-                        lGone.MarkForRemoval()
-                        lChanged.Add(lGone)
-                    End If
-                Next
+                Dim lChanged As OrderedList = OspfArea.WithWithdrawals(mExternalRoutes, lNewRoutes)
                 mExternalRoutes = lNewRoutes
                 If lChanged.Count > 0 Then UpdateExternalRoutes(lChanged)
 
@@ -96,7 +84,7 @@ Namespace nsEngine
             Dim lRouteIndex As Integer
             For lRouteIndex = 0 To lRoutes.Count - 1
                 Dim lRoute As OspfRoute = CType(lRoutes.Item(lRouteIndex), OspfRoute)
-                Dim lListed As Integer = IndexOfRoute(pRoutes, lRoute)
+                Dim lListed As Integer = OspfArea.IndexOfRoute(pRoutes, lRoute)
                 If lListed = -1 Then
                     pRoutes.Add(lRoute)
                 Else
@@ -156,15 +144,6 @@ Namespace nsEngine
                 If Not lAreas.Contains(lArea) Then lAreas.Add(lArea)
             Next
             Return lAreas
-        End Function
-
-        Private Function IndexOfRoute(pRoutes As OrderedList, pRoute As OspfRoute) As Integer
-            Dim lIndex As Integer
-            For lIndex = 0 To pRoutes.Count - 1
-                Dim lRoute As OspfRoute = CType(pRoutes.Item(lIndex), OspfRoute)
-                If lRoute.NetworkAddress.CompareTo(pRoute.NetworkAddress) = 0 AndAlso lRoute.OutInterfaceName = pRoute.OutInterfaceName Then Return lIndex
-            Next
-            Return -1
         End Function
 
     End Class

@@ -18,7 +18,7 @@ Public Class LabManager
   ''' </summary>
   Sub New()
     Try
-      mDataContext = New NetSim.Data.DataManagement(MyStandardDBConnectionString, DataManagement.RDBMS_Enum.SqlServerCE35)
+      mDataContext = New NetSim.Data.DataManagement(MyStandardDBConnectionString, DataManagement.RDBMS_Enum.SQLCE)
     Catch ex As Exception
       Log.Error(ex)
     End Try
@@ -75,7 +75,7 @@ Public Class LabManager
       ' caller gets Nothing.
       Dim mySim = (
                   From loadData In mDataContext.Sim_DB
-                  Where loadData.LabID = id
+                  Where loadData.DBLabID = id
                   ).SingleOrDefault
 
       ' An unknown ID gives an empty array, not Nothing. A lab with no Rtrs also gives an empty
@@ -104,7 +104,7 @@ Public Class LabManager
 
       Dim mySim = (
                   From loadData In mDataContext.Sim_DB
-                  Where loadData.LabID = id
+                  Where loadData.DBLabID = id
                   ).SingleOrDefault
 
       If mySim Is Nothing Then
