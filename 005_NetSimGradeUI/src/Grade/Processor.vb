@@ -32,32 +32,19 @@ Namespace Global.NetSim.Grade
         End Function
 
         ''' <summary>
-        ''' Longest common subsequence of the two line lists; where a line was changed, the
-        ''' missing line comes before the extra one.
+        ''' The engine's line diff (longest common subsequence, lines compared trimmed): unchanged
+        ''' lines are the same, deleted ones missing and inserted ones extra.
         ''' </summary>
         Private Shared Function Compare(expected As String(), submitted As String()) As Result.File
-            Dim common(expected.Length, submitted.Length) As Integer
-            For i = expected.Length - 1 To 0 Step -1
-                For j = submitted.Length - 1 To 0 Step -1
-                    common(i, j) = If(Trim(expected(i)) = Trim(submitted(j)), common(i + 1, j + 1) + 1, Math.Max(common(i + 1, j), common(i, j + 1)))
-                Next
-            Next
-
             Dim file As New Result.File
-            Dim e = 0, s = 0
-            While e < expected.Length OrElse s < submitted.Length
-                If e < expected.Length AndAlso s < submitted.Length AndAlso Trim(expected(e)) = Trim(submitted(s)) Then
-                    file.Lines.Add(New Result.Line With {.Type = DiffType.Same, .Text = expected(e)})
-                    e += 1
-                    s += 1
-                ElseIf e < expected.Length AndAlso (s = submitted.Length OrElse common(e + 1, s) >= common(e, s + 1)) Then
-                    file.Lines.Add(New Result.Line With {.Type = DiffType.Missing, .Text = expected(e)})
-                    e += 1
-                Else
-                    file.Lines.Add(New Result.Line With {.Type = DiffType.Extra, .Text = submitted(s)})
-                    s += 1
-                End If
-            End While
+            Dim diff As New Severities.LcsDiff(Of String)(expected, submitted)
+            AddHandler diff.LineEmitted,
+                Sub(sender, e)
+                    If e.Text Is Nothing Then Return
+                    Dim type As DiffType = If(e.Kind = Severities.Severity.Deleted, DiffType.Missing, If(e.Kind = Severities.Severity.Inserted, DiffType.Extra, DiffType.Same))
+                    file.Lines.Add(New Result.Line With {.Type = type, .Text = e.Text})
+                End Sub
+            diff.Run()
             Return file
         End Function
 
