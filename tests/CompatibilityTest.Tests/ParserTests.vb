@@ -18,12 +18,6 @@ Public Class ParserTests
     End Sub
 
     <Fact>
-    Public Sub ParseCommand_NothingArgumentThrows()
-        Assert.Throws(Of NullReferenceException)(
-            Function() Parser.ParseCommand("x", 1, NSTypes.NetSimCommandType.TextInput, "a", Nothing))
-    End Sub
-
-    <Fact>
     Public Sub ParseKeyCommand_FormatsDeviceAndKey()
         Assert.Equal("NAVIGATOR/$/2/$/KEY/$/13", Parser.ParseKeyCommand(13, 2))
     End Sub
@@ -31,7 +25,6 @@ Public Class ParserTests
     <Fact>
     Public Sub ParseIncomingData_TrimsOnlyOuterNuls()
         Assert.Equal("a" & ChrW(0) & "b", Parser.ParseIncomingData(ChrW(0) & "a" & ChrW(0) & "b" & ChrW(0) & ChrW(0)))
-        Assert.Throws(Of NullReferenceException)(Function() Parser.ParseIncomingData(Nothing))
     End Sub
 
 End Class

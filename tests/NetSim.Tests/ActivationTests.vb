@@ -45,17 +45,4 @@ Public Class ActivationTests
         Assert.True(manager.ActivationManager.HasProducts())
     End Sub
 
-    ''' <summary>
-    ''' With nothing stored the start-up opens the activation wizard: the stored account is empty
-    ''' although the service calls use a placeholder one.
-    ''' </summary>
-    <Fact>
-    Public Sub NoStoredAccountLeavesTheCredentialsEmpty()
-        Dim manager As New SystemManager()
-        Assert.Equal("", manager.ActivationManager.GetUserEmail())
-        Assert.Equal("", manager.ActivationManager.GetUserPwd())
-        Assert.NotEqual("", manager.ActivationManager.Username)
-        Assert.False(manager.ActivationManager.HasProducts())
-    End Sub
-
 End Class

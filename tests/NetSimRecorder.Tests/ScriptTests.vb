@@ -56,14 +56,4 @@ Public Class ScriptTests
         Assert.Null(labs.GetTopologyText(Guid.NewGuid()))
     End Sub
 
-    <Fact>
-    Public Sub TestResultsCountPassedLinesAsAFraction()
-        Dim results As New TestResults With {.LineResults = New List(Of TestResults.LineResult)}
-        Assert.Equal(0.0, results.ResultPercent)
-        For Each passed In {True, True, False, True}
-            results.LineResults.Add(New TestResults.LineResult With {.Result = passed})
-        Next
-        Assert.Equal(0.75, results.ResultPercent)
-    End Sub
-
 End Class

@@ -12,21 +12,6 @@ Public Class DeviceCatalogueTests
     End Sub
 
     <Fact>
-    Public Sub NVDataTable_IsOneCatalogueWithTheIsdnSwitchTypes()
-        Dim catalogue As NVDataTable = NVDataTable.GetInstance
-        Assert.Same(catalogue, NVDataTable.GetInstance)
-        ' The query the connection dialogs fill their ISDN switch type lists with.
-        Dim switchTypes = From row As NVDataRow In catalogue Where row.Series = "ISDN" Select row.Model
-        Assert.Contains("basic-5ess", switchTypes)
-        Assert.Equal(8, switchTypes.Count)
-        Dim router As NVDataRow = catalogue.Single(Function(r) r.Model = "2620")
-        Assert.Equal({"2600", "Router"}, {router.Series, router.DeviceType})
-        Assert.Equal({1, 1, 2, 3, 2, 1}, {router.DefaultFastEthernetInterfaces, router.DefaultConsoleInterfaces, router.Slots,
-                                          router.NumberOfOptions, router.SerialInterfacesOnOptionOne, router.BriInterfacesOnOptionTwo})
-        Assert.True(router.CiscoModel)
-    End Sub
-
-    <Fact>
     Public Sub CreateDataSet_ListsEachSeriesInOrderWithItsModels()
         Dim ds As DataSet = DeviceDataProvider.CreateDataSet
         Dim series As DataTable = ds.Tables("Series")

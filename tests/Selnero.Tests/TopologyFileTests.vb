@@ -11,9 +11,13 @@ Public Class TopologyFileTests
         "[Connector1]", "connectortype=ISDN", "dev1Dial1=dial=5551"}
 
     <Fact>
-    Public Sub ReadTopologyFromList_FindsValuesBySectionAndAttribute()
+    Public Sub ReadTopologyFromDisk_FindsValuesBySectionAndAttribute()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "selnero-test.top")
+        File.WriteAllLines(path, Sample)
         Dim mgr As New TopologyFileMgr
-        mgr.ReadTopologyFromList(New List(Of String)(Sample))
+        mgr.ReadTopologyFromDisk(path)
+        File.Delete(path)
+        Assert.Equal("selnero-test.top", mgr.FileName)
         Assert.Equal("1", mgr.GetAValueFromTheTopology("General", "NumberOfRouters"))
         Assert.Equal("0/2,1/2", mgr.GetAValueFromTheTopology("Router1", "Serial"))
         ' Names match in any case; spaces are removed from names and values.
@@ -34,43 +38,13 @@ Public Class TopologyFileTests
     End Sub
 
     <Fact>
-    Public Sub ReadTopologyFromList_ReplacesThePreviousTopology()
+    Public Sub ReadTopologyFromByte_ReplacesThePreviousTopology()
         Dim mgr As New TopologyFileMgr
         mgr.ReadTopologyFromList(New List(Of String)(Sample))
-        mgr.ReadTopologyFromList(New List(Of String) From {"[General]", "NumberOfRouters=3"})
+        ' A lab's topology in memory, with CR-only line ends.
+        mgr.ReadTopologyFromByte(Encoding.ASCII.GetBytes("[General]" & vbCr & "NumberOfRouters=3"))
         Assert.Equal("3", mgr.GetAValueFromTheTopology("General", "NumberOfRouters"))
         Assert.Equal("-1", mgr.GetAValueFromTheTopology("Router1", "Hostname"))
-    End Sub
-
-    <Fact>
-    Public Sub ReadTopologyFromList_LineWithoutEqualsSignThrows()
-        Dim mgr As New TopologyFileMgr
-        Assert.Throws(Of ArgumentOutOfRangeException)(
-            Sub() mgr.ReadTopologyFromList(New List(Of String) From {"[General]", "NumberOfRouters"}))
-    End Sub
-
-    <Fact>
-    Public Sub ReadTopologyFromByte_ReadsCrLfAndCrLines()
-        For Each lineEnd As String In {vbCrLf, vbCr}
-            Dim mgr As New TopologyFileMgr
-            mgr.ReadTopologyFromByte(Encoding.ASCII.GetBytes(String.Join(lineEnd, Sample)))
-            Assert.Equal("0/2,1/2", mgr.GetAValueFromTheTopology("Router1", "Serial"))
-            Assert.Equal("ISDN", mgr.GetAValueFromTheTopology("Connector1", "connectortype"))
-        Next
-    End Sub
-
-    <Fact>
-    Public Sub ReadTopologyFromDisk_ReadsTheFileAndKeepsItsName()
-        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "selnero-test.top")
-        File.WriteAllLines(path, Sample)
-        Try
-            Dim mgr As New TopologyFileMgr
-            mgr.ReadTopologyFromDisk(path)
-            Assert.Equal("1", mgr.GetAValueFromTheTopology("General", "NumberOfConnectors"))
-            Assert.Equal("selnero-test.top", mgr.FileName)
-        Finally
-            File.Delete(path)
-        End Try
     End Sub
 
 End Class

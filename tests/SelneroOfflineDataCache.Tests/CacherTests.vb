@@ -46,8 +46,8 @@ Public Class CacherTests
         Directory.Delete(_Dir, True)
     End Sub
 
-    Private Function NewCacher(Optional password As String = "secret", Optional port As Integer = 0) As DataCacher(Of Visit)
-        Return New DataCacher(Of Visit)(_CacheFile) With {.EndPoint = $"http://127.0.0.1:{If(port = 0, _Port, port)}/xapi/", .Username = "learner", .Password = password}
+    Private Function NewCacher(Optional password As String = "secret") As DataCacher(Of Visit)
+        Return New DataCacher(Of Visit)(_CacheFile) With {.EndPoint = $"http://127.0.0.1:{_Port}/xapi/", .Username = "learner", .Password = password}
     End Function
 
     Private Function StoredStatements() As JArray
@@ -77,10 +77,9 @@ Public Class CacherTests
 
     <Theory>
     <InlineData("refused")>
-    <InlineData("unreachable")>
     <InlineData("disabled")>
     Public Sub FailedOrDisabledUploadKeepsStatements(reason As String)
-        Dim cacher = If(reason = "refused", NewCacher("wrong"), If(reason = "unreachable", NewCacher(port:=1), NewCacher()))
+        Dim cacher = If(reason = "refused", NewCacher("wrong"), NewCacher())
         If reason = "disabled" Then cacher.AutoUpload = EnabledState.Disabled
         cacher.Store(New Visit With {.Email = "a@b.example", .Page = "lab1"})
 

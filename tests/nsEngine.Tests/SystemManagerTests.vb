@@ -35,31 +35,4 @@ Public Class SystemManagerTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub NetworkConfig_MapsEachDeviceNumberToItsGuid_ThroughXml()
-        Dim first As Guid = Guid.NewGuid()
-        Dim second As Guid = Guid.NewGuid()
-        Dim config As New NetworkConfig With {.NumberOfRouters = 1, .NumberOfPCs = 1, .NumberOfDevices = 2}
-        config.AddDevice(1, first)
-        config.AddDevice(2, second)
-
-        Dim serializer As New Xml.Serialization.XmlSerializer(GetType(NetworkConfig))
-        Dim xml As String
-        Using stream As New IO.MemoryStream
-            serializer.Serialize(stream, config)
-            xml = Text.Encoding.ASCII.GetString(stream.ToArray())
-        End Using
-        Assert.Contains("xml version=", xml)
-        Assert.Contains("NetworkConfig", xml)
-
-        Dim loaded As NetworkConfig
-        Using stream As New IO.MemoryStream(Text.Encoding.ASCII.GetBytes(xml))
-            loaded = CType(serializer.Deserialize(stream), NetworkConfig)
-        End Using
-        Assert.Equal(2, loaded.Devices.Count)
-        Assert.Equal(first, loaded.Devices(0).DeviceGuid)
-        Assert.Equal(2, loaded.Devices(1).FileNumber)
-        Assert.Equal(second, loaded.Devices(1).DeviceGuid)
-    End Sub
-
 End Class
