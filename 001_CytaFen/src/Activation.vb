@@ -11,14 +11,11 @@ Imports Selnero.Shared
 ''' activation, version file, timed licence, content authorisation, command set and its licence)
 ''' through the proxy set here, and reads the local licence files the service issues.
 ''' The files the service issues (version.xml.enc, mscon43.lic, time.lic, offline packages) are
-''' XML encrypted with FileKey; mscon43.dll, the command set, is stored as it arrives.
+''' XML encrypted with the product's key, which does not ship: none is read or written (see Crypt).
+''' mscon43.dll, the command set, is stored as it arrives.
 ''' </summary>
 Public Class Activation
     Private Shared ReadOnly log As ILog = LogManager.GetLogger(GetType(Activation))
-
-    ''' <summary>Placeholder: all zero, as the product's key parameters are not to be had.</summary>
-    Private Shared ReadOnly FileKey() As Byte = New Byte(31) {}
-    Private Shared ReadOnly FileIV() As Byte = New Byte(15) {}
 
     Private _proxy As IWebProxy
     Private _service As NetsimAccess.NetsimAccess
@@ -361,12 +358,18 @@ Public Class Activation
 
 #Region "Licence files"
     ''' <summary>
-    ''' A value of an issued licence file ("" when the file is for another sku, or lacks it).
+    ''' A value of an issued licence file ("" when the file is for another sku, lacks it or cannot
+    ''' be read).
     ''' </summary>
     Public Function GetLicenseValue(ByVal pathToLicense As String, ByVal valueName As String, ByVal sku As String) As String
-        Dim lic As XElement = ReadEncryptedXml(pathToLicense)
-        If Not String.IsNullOrEmpty(sku) AndAlso Not String.Equals(CStr(lic.Attribute("sku")), sku, StringComparison.OrdinalIgnoreCase) Then Return ""
-        Return If(CStr(lic.Attribute(valueName.ToLower())), "")
+        Try
+            Dim lic As XElement = ReadEncryptedXml(pathToLicense)
+            If Not String.IsNullOrEmpty(sku) AndAlso Not String.Equals(CStr(lic.Attribute("sku")), sku, StringComparison.OrdinalIgnoreCase) Then Return ""
+            Return If(CStr(lic.Attribute(valueName.ToLower())), "")
+        Catch ex As Exception
+            log.Info(ex.Message)
+            Return ""
+        End Try
     End Function
 
     Public Function IsLicenseDateValid(ByVal licenseDate As String) As Boolean
@@ -415,11 +418,9 @@ Public Class Activation
         End Using
     End Function
 
+    ''' <summary>No product key ships: an issued file can be neither read nor written.</summary>
     Private Shared Function Crypt(ByVal data() As Byte, ByVal encrypt As Boolean) As Byte()
-        Using aes As New RijndaelManaged
-            Dim t As ICryptoTransform = If(encrypt, aes.CreateEncryptor(FileKey, FileIV), aes.CreateDecryptor(FileKey, FileIV))
-            Return t.TransformFinalBlock(data, 0, data.Length)
-        End Using
+        Throw New CryptographicException("No product key ships.")
     End Function
 
     Private Shared Function ReadEncryptedXml(ByVal pathToFile As String) As XElement

@@ -40,21 +40,18 @@ Public Class ActivationTests
     End Sub
 
     ''' <summary>
-    ''' The licence names the hash of the command set it was issued for: another set, or the
-    ''' licence of another sku, does not validate and asks for an update.
+    ''' The rule behind the command-set licence: the set's hash must equal, byte for byte and in
+    ''' full, the hash the licence was issued for; a changed set or part of the hash does not.
     ''' </summary>
     <Fact>
-    Public Sub CommandSetMustMatchTheHashInItsLicense()
-        Dim act As New Activation
-        Dim commandSet As String = Path.Combine(_dir, "mscon43.dll"), license As String = Path.Combine(_dir, "mscon43.lic")
+    Public Sub CommandSetHashMustEqualTheHashItWasIssuedFor()
+        Dim commandSet As String = Path.Combine(_dir, "mscon43.dll")
         File.WriteAllText(commandSet, "router config commands v1")
-        Dim issuedFor As String = Convert.ToBase64String(HashUtility.ComputeHash(commandSet, HashUtility.HashAlgorithmEnum.MD5))
+        Dim issuedFor() As Byte = HashUtility.ComputeHash(commandSet, HashUtility.HashAlgorithmEnum.MD5)
+        Assert.True(HashUtility.CompareHashes(HashUtility.ComputeHash(commandSet, HashUtility.HashAlgorithmEnum.MD5), issuedFor))
+        Assert.False(HashUtility.CompareHashes(HashUtility.ComputeHash(commandSet, HashUtility.HashAlgorithmEnum.MD5), issuedFor.Take(8).ToArray()))
         File.WriteAllText(commandSet, "router config commands v2")
-        File.WriteAllText(license & ".xml", "<license sku=""CIS-NS-200125-01"" hash=""" & issuedFor & """/>")
-        Call New LicenseServerInterop.Encryption().encryptFile(license & ".xml", license, New Byte(31) {})
-        Assert.False(act.validateCommandSet(commandSet, license, "CIS-NS-200125-01", HashUtility.HashAlgorithmEnum.MD5))
-        Assert.False(act.validateCommandSet(commandSet, license, "CIS-NS-CCNP-07", HashUtility.HashAlgorithmEnum.MD5))
-        Assert.True(act.CommandSetNeedsUpdate(commandSet, license, "CIS-NS-200125-01", HashUtility.HashAlgorithmEnum.MD5))
+        Assert.False(HashUtility.CompareHashes(HashUtility.ComputeHash(commandSet, HashUtility.HashAlgorithmEnum.MD5), issuedFor))
     End Sub
 
     <Fact>

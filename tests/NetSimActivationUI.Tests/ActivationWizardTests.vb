@@ -121,26 +121,19 @@ Public Class ActivationWizardTests
     End Sub
 
     ''' <summary>
-    ''' The request is written and the wizard goes on to loading the answer; the request itself is
-    ''' no answer, so loading it activates nothing.
+    ''' No product key ships, so the request cannot be written and the wizard stays at creating
+    ''' it; a file loaded as the answer activates nothing.
     ''' </summary>
     <Fact>
-    Public Sub OfflineRequestIsWrittenAndLoadingANonAnswerIsRefused()
+    Public Sub OfflineRequestIsNotWrittenAndLoadingANonAnswerIsRefused()
         Dim wizard = NewWizard()
         wizard.ActivationMode = ActivationMode.Offline
-        Dim request As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), ActivationWizardProcessor.RequestFileName)
-        Try
-            wizard.CreateRequest()
-            Assert.True(File.Exists(request))
-            Assert.Equal(ManualActivationStage.LoadRequest, wizard.ManualActivationStage)
-            Assert.IsType(Of ActivationRequestViewModel)(wizard.CurrentScreen)
-            Dim result = Finish(wizard, Sub() wizard.LoadRequest(request))
-            Assert.False(result.IsActivated)
-            Assert.Equal(ActivationMode.Offline, result.ActivationMode)
-            Assert.True(_manager.IsDemo)
-        Finally
-            File.Delete(request)
-        End Try
+        wizard.CreateRequest()
+        Assert.Equal(ManualActivationStage.CreateRequest, wizard.ManualActivationStage)
+        Dim result = Finish(wizard, Sub() wizard.LoadRequest(Path.Combine(_dir, "Selnero Software", "Selnero NetSim", "products.xml")))
+        Assert.False(result.IsActivated)
+        Assert.Equal(ActivationMode.Offline, result.ActivationMode)
+        Assert.True(_manager.IsDemo)
     End Sub
 
     <Fact>
