@@ -769,17 +769,17 @@ Partial Public Class MainWindow
                         Return True
 
                     Else
-                        Return mSystemManager.GetActivatedSkus().Contains(Licensing.ActivationManager.GetSkuForVersion(nsEngine.Activation.ProductVersionType.Basic))
+                        Return mSystemManager.GetActivatedSkus().Contains(Licensing.ActivationManager.GetSkuForVersion(nsEngine.Activation.ProductVersionType.CCENT))
 
                     End If
 
                 Else
-                    Return mSystemManager.GetActivatedSkus().Contains(Licensing.ActivationManager.GetSkuForVersion(nsEngine.Activation.ProductVersionType.Premium))
+                    Return mSystemManager.GetActivatedSkus().Contains(Licensing.ActivationManager.GetSkuForVersion(nsEngine.Activation.ProductVersionType.CCNA))
 
                 End If
 
             Else
-                Return mSystemManager.GetActivatedSkus().Contains(Licensing.ActivationManager.GetSkuForVersion(nsEngine.Activation.ProductVersionType.Expert))
+                Return mSystemManager.GetActivatedSkus().Contains(Licensing.ActivationManager.GetSkuForVersion(nsEngine.Activation.ProductVersionType.CCNP))
 
             End If
 

@@ -83,6 +83,9 @@ Public Class NetSimStartupArgs
     ''' </summary>
     Public Sub EvaluateStartupArguments(ByVal StartupArgs As String())
 
+        ' A later launch loads only what its own command line names.
+        mLabToLoadID = Guid.Empty
+        mFileToLoad = Nothing
         If (StartupArgs IsNot Nothing AndAlso StartupArgs.Count > 0) Then
 
             'search for the /lic switch

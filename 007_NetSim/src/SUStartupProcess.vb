@@ -128,8 +128,8 @@ Public Class SUStartupProcess
             ' The loader results are read only here, after all workers have finished, because
             ' their properties are unset before then.
             Dim SingleUserData As New MainWindow.StartupData() With {
-                .ActivationWizardFlag = mActivationWizardFlag,
-                .ContinueDemoPromptFlag = mContinueDemoPromptFlag,
+                .ActivationWizardFlag = False,
+                .ContinueDemoPromptFlag = False,
                 .SystemManager = mSystemManager,
                 .User = mUser,
                 .NewsFeed = mNewsLoader.NewsList,

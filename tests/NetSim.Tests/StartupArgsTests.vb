@@ -73,4 +73,19 @@ Public Class StartupArgsTests
         Assert.Equal(lab, singleUser.LabToLoadID)
     End Sub
 
+    <Fact>
+    Public Sub LaterLaunchWithoutArgumentLoadsNothingAgain()
+        Dim file As String = Path.GetTempFileName()
+        Try
+            Dim args As New NetSim.NetSimStartupArgs({Guid.NewGuid().ToString()})
+            args.EvaluateStartupArguments(New String() {})
+            Assert.False(args.IsLabToLoad)
+            args.EvaluateStartupArguments({file})
+            args.EvaluateStartupArguments(New String() {})
+            Assert.False(args.IsFileToLoad)
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
 End Class

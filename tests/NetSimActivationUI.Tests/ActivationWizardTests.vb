@@ -150,4 +150,12 @@ Public Class ActivationWizardTests
         Assert.Empty(wizard.ActivationKeys)
         Assert.Empty(New nsEngine.SystemManager().ActivationManager.UnmatchedProducts)
     End Sub
+
+    ''' <summary>What the activate window reads of a refused run: the key it sent failed.</summary>
+    <Fact>
+    Public Sub RefusedKeyOfTheActivateWindowIsListedAsFailed()
+        Dim result = _manager.ActivateProductKeys(New List(Of Product) From {New Product With {.Key = "KEY-2"}})
+        Assert.False(result.IsSuccess)
+        Assert.Equal({"KEY-2"}, result.FailedActivations)
+    End Sub
 End Class

@@ -703,6 +703,8 @@ Namespace Licensing
                 End If
             End If
 
+            ' With no version file from the service no key was matched either way: each one failed.
+            If ret.SuccessfulActivations.Count = 0 AndAlso ret.FailedActivations.Count = 0 Then ret.FailedActivations.AddRange(pUserProducts.Select(Function(p) p.Key))
             If ret.FailedActivations.Count > 0 Then
                 ret.IsSuccess = False
             End If
