@@ -205,9 +205,9 @@ Public Class NetMap
 
     ''' <summary>
     ''' Builds the device pData names (a model, or a series without models such as WinPC) from the
-    ''' catalogue, with the add-on option pData chose for each slot (the first option where it
-    ''' chose none), names it after its type (Router1, Router2, ...) and places it at _Position
-    ''' (-1 for the next free place).
+    ''' catalogue, with the add-on option pData chose for each slot (where it chose none, as the
+    ''' user chooses them in ChooseAddons; Cancel adds nothing), names it after its type (Router1,
+    ''' Router2, ...) and places it at _Position (-1 for the next free place).
     ''' </summary>
     Private Sub AddDevice(ByVal _Topology As Topology, ByVal pData As DeviceSelection, ByVal _Position As Point)
         If _Topology.IsReadOnly Then
@@ -216,6 +216,9 @@ Public Class NetMap
         Dim l_Row As NVDataRow = NVDataTable.GetInstance.First(Function(r) r.Model = pData.Device OrElse r.Series = pData.Device)
         Dim l_Info As New ModelInformationForGUI(l_Row)
         Dim l_Options As Integer = l_Info.NumberOfAvailableAddons
+        If pData.SelectedOptions Is Nothing AndAlso l_Options > 0 AndAlso Not ChooseAddons(l_Info) Then
+            Exit Sub
+        End If
         Dim l_Selected As New List(Of String)
         For l_Slot As Integer = 1 To l_Options
             Dim l_Combo As ComboBox = l_Info(l_Slot).Children.OfType(Of ComboBox)().First
@@ -250,6 +253,35 @@ Public Class NetMap
         m_LastDeviceSelection.SelectedOptions = l_Selected
         RaiseEvent DeviceAdded(m_LastDeviceSelection, l_Row.Model, l_Row.DeviceType)
     End Sub
+
+    ''' <summary>
+    ''' Shows the model's add-on slot panels in a modal window; True when the user chose OK.
+    ''' </summary>
+    Private Function ChooseAddons(ByVal _Info As ModelInformationForGUI) As Boolean
+        Dim l_Window As New Window
+        Dim l_Panel As New StackPanel
+        For l_Slot As Integer = 1 To _Info.NumberOfAvailableAddons
+            l_Panel.Children.Add(_Info(l_Slot))
+        Next
+        Dim l_Ok As New Button
+        l_Ok.Content = "OK"
+        l_Ok.IsDefault = True
+        AddHandler l_Ok.Click, Sub() l_Window.DialogResult = True
+        Dim l_Cancel As New Button
+        l_Cancel.Content = "Cancel"
+        l_Cancel.IsCancel = True
+        Dim l_Buttons As New StackPanel
+        l_Buttons.Orientation = Orientation.Horizontal
+        l_Buttons.HorizontalAlignment = HorizontalAlignment.Right
+        l_Buttons.Children.Add(l_Ok)
+        l_Buttons.Children.Add(l_Cancel)
+        l_Panel.Children.Add(l_Buttons)
+        l_Window.Title = _Info.Model
+        l_Window.Content = l_Panel
+        l_Window.SizeToContent = SizeToContent.WidthAndHeight
+        l_Window.Owner = Window.GetWindow(Me)
+        Return l_Window.ShowDialog() = True
+    End Function
 #End Region
 
 #Region "Event Handlers"

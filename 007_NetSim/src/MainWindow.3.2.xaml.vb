@@ -487,7 +487,7 @@ Partial Public Class MainWindow
 #End Region
 
     Private Sub NetMap_ConfigureDevice(deviceID As Integer) Handles NetMap.ConfigureDeviceClicked
-        ' NetMap device IDs are 1-based and ConfigureDevice takes a 0-based index, e.g. device 3
+        ' NetMap device numbers are 1-based and ConfigureDevice takes a 0-based index, e.g. device 3
         ' becomes 2.
         ConfigureDevice(deviceID - 1)
     End Sub

@@ -492,8 +492,8 @@ Partial Public Class MainWindow
     ''' Configures and selects a specific device.
     ''' </summary>
     Private Sub NetDesigner_ConfigureDevice(deviceID As Integer) Handles NetDesigner.ConfigureDeviceClicked
-        ' Every caller passes the device ID minus one. For example, designer device 3 is
-        ' configured as 2. Keep this offset the same as at 473 and 482.
+        ' deviceID is the device's number in the simulator, from 1; ConfigureDevice takes it
+        ' from 0. For example, device 3 is configured as 2.
         ConsoleCommandExecuted(deviceID - 1)
         ' Switches the component selector to its second entry once the device has been configured.
         ComponentSelect.SelectedIndex = 1
@@ -522,7 +522,7 @@ Partial Public Class MainWindow
                     ' With no device selected, the command still switches to the Labs view.
                     If NetDesigner.SelectedTopology.IsDeviceSelected Then
                         SelectComponent(ActiveComponentType.Labs)
-                        ConsoleCommandExecuted(NetDesigner.SelectedTopology.SelectedDeviceID - 1)
+                        ConsoleCommandExecuted(NetDesigner.SelectedTopology.GetDeviceNumber(NetDesigner.SelectedTopology.SelectedDeviceID) - 1)
                         'DO NOT PUT CODE HERE AS IT WILL FIRE MULTIPLE TIMES
                     Else
                         SelectComponent(ActiveComponentType.Labs)

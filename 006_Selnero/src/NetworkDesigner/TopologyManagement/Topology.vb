@@ -121,21 +121,39 @@ Namespace NetworkDesigner.TopologyManagement
 
         Public ReadOnly Property NumberOfRouters() As Integer
             Get
-                Return Children.OfType(Of Router)().Count
+                Return ShownDevices.OfType(Of Router)().Count
             End Get
         End Property
 
         Public ReadOnly Property NumberOfSwitches() As Integer
             Get
-                Return Children.OfType(Of [Switch])().Count
+                Return ShownDevices.OfType(Of [Switch])().Count
             End Get
         End Property
 
         Public ReadOnly Property NumberOfPCs() As Integer
             Get
-                Return Children.OfType(Of PC)().Count
+                Return ShownDevices.OfType(Of PC)().Count
             End Get
         End Property
+
+        ''' <summary>
+        ''' The routers, switches and PCs shown (an undone add only hides its device), in the order
+        ''' the file is written and the simulator numbers them: routers, then switches, then PCs.
+        ''' </summary>
+        Public ReadOnly Property ShownDevices() As List(Of Device)
+            Get
+                Dim l_Shown = Children.OfType(Of Device)().Where(Function(d) d.Visibility = Visibility.Visible)
+                Return l_Shown.Where(Function(d) TypeOf d Is Router).Concat(l_Shown.Where(Function(d) TypeOf d Is [Switch])).Concat(l_Shown.Where(Function(d) TypeOf d Is PC)).ToList
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The simulator's number (1-based) of the device with this ID; 0 when it has none.
+        ''' </summary>
+        Public Function GetDeviceNumber(ByVal _ID As Integer) As Integer
+            Return ShownDevices.IndexOf(GetThisDevice(_ID)) + 1
+        End Function
 
         Public ReadOnly Property NumberOfConnectors() As Integer
             Get
@@ -221,8 +239,11 @@ Namespace NetworkDesigner.TopologyManagement
             UpdateChangeOccured()
         End Sub
 
+        ''' <summary>
+        ''' Hands the device to the simulator by its number there (GetDeviceNumber).
+        ''' </summary>
         Public Sub ConfigureDevice(ByVal _ID As Integer)
-            RaiseEvent ConfigureDeviceClicked(_ID)
+            RaiseEvent ConfigureDeviceClicked(GetDeviceNumber(_ID))
         End Sub
 
         Public Sub DeviceSelected(ByVal pId As Integer) Implements IDeviceCallback.DeviceSelected

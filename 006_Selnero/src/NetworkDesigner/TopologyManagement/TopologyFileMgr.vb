@@ -309,11 +309,11 @@ Namespace NetworkDesigner.TopologyManagement
             Dim l_PCcount As Integer = 0
             Dim l_SectionName As String = ""
 
-            ' Children is walked three times, once each for routers, switches and PCs. Each type
+            ' ShownDevices is walked three times, once each for routers, switches and PCs. Each type
             ' is therefore grouped together and numbered separately. For example, Children
             ' [Switch, Router, Router] gives Router1, Router2, Switch1.
             Do
-                For Each l_Device As Object In _Topology.Children
+                For Each l_Device As Object In _Topology.ShownDevices
 
                     Dim l_Dev As Device = TryCast(l_Device, Selnero.NetworkDesigner.Devices.Device)
 
