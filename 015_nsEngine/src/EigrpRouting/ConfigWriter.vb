@@ -48,6 +48,23 @@ Module ConfigWriter
         Return mSB.ToString()
     End Function
 
+    ''' <summary>
+    ''' The passive-interface lines of a classic EIGRP block: "passive-interface default" and the
+    ''' interfaces that differ from the process-wide default.
+    ''' </summary>
+    Function FormatPassiveLines(ByVal eigrpAS As IEigrpProcess) As String
+        Dim mSB As New System.Text.StringBuilder
+        If eigrpAS.PassiveInterfaceDefault = Api.PassiveDefault.Enabled Then mSB.Append(" passive-interface default" & vbCrLf)
+        For Each eigrpIntf As IEigrpInterface In eigrpAS.Interfaces
+            If eigrpAS.PassiveInterfaceDefault = Api.PassiveDefault.Enabled AndAlso Not eigrpIntf.IsPassive Then
+                mSB.Append(" no passive-interface " & eigrpIntf.InterfaceName.Replace(" ", "") & vbCrLf)
+            ElseIf eigrpAS.PassiveInterfaceDefault = Api.PassiveDefault.Disabled AndAlso eigrpIntf.IsPassive Then
+                mSB.Append(" passive-interface " & eigrpIntf.InterfaceName.Replace(" ", "") & vbCrLf)
+            End If
+        Next
+        Return mSB.ToString()
+    End Function
+
     Function FormatNetworkEntry(ByVal pValue1 As String, ByVal pValue2 As String) As String
         If String.IsNullOrEmpty(pValue2) Then
             Return pValue1

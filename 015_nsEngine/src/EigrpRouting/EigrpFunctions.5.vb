@@ -14,7 +14,7 @@ Partial Module EigrpFunctions
             If IsAsIndexValid(router, asIndex) = True Then
                 ' Or evaluates both checks. An invalid network or mask returns silently and
                 ' changes nothing.
-                If router.rtr.eigrp_AS(asIndex).IsValidHost(network) = False Or router.rtr.eigrp_AS(asIndex).IsValidAddress(subnetMask) = False Then Exit Sub
+                If router.rtr.eigrp_AS(asIndex).IsValidNetwork(network) = False Or router.rtr.eigrp_AS(asIndex).IsValidAddress(subnetMask) = False Then Exit Sub
                 Dim wildcard As String = router.rtr.eigrp_AS(asIndex).Normalize(subnetMask)
                 Dim summaryIndex As Integer
                 For summaryIndex = 0 To router.interface(interfaceIndex).eigrp_summaries_count(asIndex) - 1
@@ -89,7 +89,7 @@ Partial Module EigrpFunctions
     Public Sub RemoveManualSummary(ByRef router As nsEngine.Global.router_type, ByVal interfaceIndex As Integer, ByVal asIndex As Integer, ByVal network As String, ByVal subnetMask As String)
         Try
             If IsAsIndexValid(router, asIndex) = True Then
-                If router.rtr.eigrp_AS(asIndex).IsValidHost(network) = False Or router.rtr.eigrp_AS(asIndex).IsValidAddress(subnetMask) = False Then Exit Sub
+                If router.rtr.eigrp_AS(asIndex).IsValidNetwork(network) = False Or router.rtr.eigrp_AS(asIndex).IsValidAddress(subnetMask) = False Then Exit Sub
                 Dim found As Boolean = False
                 Dim index As Integer
                 For index = 0 To router.interface(interfaceIndex).eigrp_summaries_count(asIndex) - 1

@@ -1,5 +1,6 @@
 Namespace EigrpRouting
     Friend Interface IRouterConfigurator
+        Function GetConfigLine(ByRef router As nsEngine.router_type, ByVal index As Integer, Optional ByVal value As String = "") As String
         ReadOnly Property Number() As Integer
         ReadOnly Property Version() As nsEngine.Common.ChecksumMode
         ReadOnly Property ProtocolName() As String
@@ -31,6 +32,7 @@ Namespace EigrpRouting
         Function IsRouteAllowedOnInterface(ByRef target As nsEngine.int_type, ByVal address As String, ByVal mask As String) As Boolean
         Sub ApplyConfig(ByVal router As nsEngine.router_type, ByVal result As ConfigResult)
         Function ShouldSummarize(ByVal summary As nsEngine.EigrpInterfaceSummaryType, ByVal route As nsEngine.EigrpIPRoute) As Boolean
+        Function IsValidNetwork(ByVal value As String) As Boolean
         Function IsValidHost(ByVal value As String) As Boolean
         Function IsValidAddress(ByVal value As String) As Boolean
         ''' <summary>
@@ -44,10 +46,13 @@ Namespace EigrpRouting
     End Interface
 
     ''' <summary>
-    ''' How an address family takes its interfaces: Manual is 0, so an unassigned ConfigResult
-    ''' reads as Manual; Automatic enables EIGRP on every interface; Disable turns the family off.
+    ''' Success is 0, so an unassigned ConfigResult reads as Success.
+    ''' As an address family's activation: Manual (0) takes the interfaces as configured, Automatic
+    ''' enables EIGRP on every interface, Disable turns the family off.
     ''' </summary>
     Friend Enum ConfigResult As Integer
+        Success = 0
+        Failure = 1
         Manual = 0
         Automatic = 1
         Disable = 2

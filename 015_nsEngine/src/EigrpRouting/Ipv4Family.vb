@@ -122,6 +122,31 @@ Friend Class Ipv4Family
 
     End Function
 
+    ''' <summary>
+    ''' The running configuration of this instance, stored at index of the router's eigrp_AS:
+    ''' "router eigrp N" with the lines that differ from the defaults, the networks in address
+    ''' order, and "!". value is not used.
+    ''' </summary>
+    Public Function GetConfigLine(ByRef InstanceMembers As router_type, ByVal index As Integer, Optional ByVal value As String = "") As String Implements IRouterConfigurator.GetConfigLine
+        Dim view As IEigrpProcess = New EigrpProcessView(InstanceMembers, index)
+        Dim sb As New System.Text.StringBuilder
+        sb.Append("router eigrp " & mNumber & vbCrLf)
+        If view.Variance <> 1 Then sb.Append(" variance " & view.Variance & vbCrLf)
+        With view.MetricParameters
+            If .mK1 <> 1 Or .mK2 <> 0 Or .mK3 <> 1 Or .mK4 <> 0 Or .mK5 <> 0 Then sb.Append(String.Format(" metric weights 0 {0} {1} {2} {3} {4}", .mK1, .mK2, .mK3, .mK4, .mK5) & vbCrLf)
+        End With
+        If RouteRedistribution.IsRoutingProtocolRedistributing(InstanceMembers, "D") Then sb.Append(cmds_show.Show_REdistribution_Commands(InstanceMembers, "D"))
+        sb.Append(ConfigWriter.FormatPassiveLines(view))
+        For Each n As Integer In GetSortedNetworkIndexes(InstanceMembers, index)
+            sb.Append(" network " & ConfigWriter.FormatNetworkEntry(InstanceMembers.rtr.eigrp_networks(index, n), InstanceMembers.rtr.eigrp_network_wcards(index, n)) & vbCrLf)
+        Next
+        If view.InternalAD <> 90 OrElse view.ExternalAD <> 170 Then sb.Append(" distance eigrp " & view.InternalAD & " " & view.ExternalAD & vbCrLf)
+        If view.RouterId IsNot Nothing Then sb.Append(" eigrp router-id " & view.RouterId.ToString() & vbCrLf)
+        If view.AutoSummary Then sb.Append(" auto-summary" & vbCrLf)
+        sb.Append("!" & vbCrLf)
+        Return sb.ToString()
+    End Function
+
 
 #Region "Enabled"
 
@@ -179,6 +204,13 @@ Friend Class Ipv4Family
         Catch ex As Exception
             LogError(ex.ToString(), "IPv4ASIdentity")
         End Try
+    End Function
+
+    ''' <summary>
+    ''' A network (of a summary) is checked as an IPv4 address.
+    ''' </summary>
+    Public Function IsValidNetwork(ByVal network As String) As Boolean Implements IRouterConfigurator.IsValidNetwork
+        Return IsValidHost(network)
     End Function
 
     Public Function IsValidHost(ByVal address As String) As Boolean Implements IRouterConfigurator.IsValidHost

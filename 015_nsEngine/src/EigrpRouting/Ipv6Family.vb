@@ -103,6 +103,27 @@ Friend Class Ipv6Family
 #End Region
 
     ''' <summary>
+    ''' The running configuration of this instance, stored at index of the router's eigrp_AS:
+    ''' "ipv6 router eigrp N" with the lines that differ from the defaults ("shutdown" while the
+    ''' instance is not enabled), and "!". IPv6 has no network lines; value is not used.
+    ''' </summary>
+    Public Function GetConfigLine(ByRef InstanceMembers As router_type, ByVal index As Integer, Optional ByVal value As String = "") As String Implements IRouterConfigurator.GetConfigLine
+        Dim view As IEigrpProcess = New EigrpProcessView(InstanceMembers, index)
+        Dim sb As New System.Text.StringBuilder
+        sb.Append("ipv6 router eigrp " & mNumber & vbCrLf)
+        If Not mEnabled Then sb.Append(" shutdown" & vbCrLf)
+        If view.Variance <> 1 Then sb.Append(" variance " & view.Variance & vbCrLf)
+        With view.MetricParameters
+            If .mK1 <> 1 Or .mK2 <> 0 Or .mK3 <> 1 Or .mK4 <> 0 Or .mK5 <> 0 Then sb.Append(String.Format(" metric weights 0 {0} {1} {2} {3} {4}", .mK1, .mK2, .mK3, .mK4, .mK5) & vbCrLf)
+        End With
+        sb.Append(ConfigWriter.FormatPassiveLines(view))
+        If view.InternalAD <> 90 OrElse view.ExternalAD <> 170 Then sb.Append(" distance eigrp " & view.InternalAD & " " & view.ExternalAD & vbCrLf)
+        If view.RouterId IsNot Nothing Then sb.Append(" eigrp router-id " & view.RouterId.ToString() & vbCrLf)
+        sb.Append("!" & vbCrLf)
+        Return sb.ToString()
+    End Function
+
+    ''' <summary>
     ''' On Automatic, enables EIGRP on every interface numbered 1 through the created count plus the
     ''' physical count. Manual only records the activation.
     ''' </summary>
@@ -126,6 +147,13 @@ Friend Class Ipv6Family
     ''' </summary>
     Public Function ShouldSummarize(ByVal pSummary As EigrpInterfaceSummaryType, ByVal pRoute As EigrpIPRoute) As Boolean Implements IRouterConfigurator.ShouldSummarize, IRouterConfigurator.SummaryCoversRoute
         Return MatchesWildcard(pRoute.mDestination, pSummary.mNetwork, pSummary.mWildcard)
+    End Function
+
+    ''' <summary>
+    ''' A network (of a summary) is checked as an IPv6 address.
+    ''' </summary>
+    Public Function IsValidNetwork(ByVal network As String) As Boolean Implements IRouterConfigurator.IsValidNetwork
+        Return IsValidHost(network)
     End Function
 
     Public Function IsValidHost(ByVal address As String) As Boolean Implements IRouterConfigurator.IsValidHost

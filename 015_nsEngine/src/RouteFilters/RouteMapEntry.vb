@@ -410,7 +410,10 @@ Friend Class RouteMapEntry
             Me._VerifyAvailability = value.VerifyAvailability
             Me._TrackSequenceNumber = value.SequenceNumber
             Me._Tracker = value.Tracker
-            Me._Tracker.SetHostname("ROUTE-MAP 0")
+            ' A plain next hop (no verify-availability) comes without a tracker.
+            If Me._Tracker IsNot Nothing Then
+                Me._Tracker.SetHostname("ROUTE-MAP 0")
+            End If
         End If
         Return True
     End Function

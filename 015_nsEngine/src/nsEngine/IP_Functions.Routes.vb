@@ -11,6 +11,7 @@ Partial Module IP_Functions
     ''' </summary>
     Public Sub ip_address_set_interface(ByRef pRouter As router_type, ByVal int_num As Integer, ByVal ipaddress As String, ByVal submask As String)
         If int_num < 1 OrElse int_num > pRouter.number_of_interfaces + pRouter.number_of_Created_Interfaces Then Exit Sub
+        Dim previousAddress As String = pRouter.interface(int_num).ip_Address
         With pRouter.interface(int_num)
             If Not String.IsNullOrEmpty(.ip_Address) Then
                 RouteTable.WithdrawCandidateRoutes(pRouter, RouteTable.NetworkOf(.ip_Address, .subnet_mask), .subnet_mask, "", 0, .interface_name_pretty, "C")
@@ -18,6 +19,10 @@ Partial Module IP_Functions
             .ip_Address = ipaddress
             .subnet_mask = submask
         End With
+        ' OSPF learns the new address (or its removal) on the interface.
+        If pRouter.rtr.OspfV2 IsNot Nothing AndAlso pRouter.interface(int_num).OspfInterface IsNot Nothing AndAlso Not (String.IsNullOrEmpty(previousAddress) AndAlso String.IsNullOrEmpty(ipaddress)) Then
+            Api.OspfCommandHandler.OspfAddressChanged2(pRouter, pRouter.rtr.OspfV2, int_num, previousAddress)
+        End If
         If String.IsNullOrEmpty(ipaddress) Then Exit Sub
 
         Dim connected As New routing_table_mail_type

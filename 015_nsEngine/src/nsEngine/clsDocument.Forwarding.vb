@@ -516,6 +516,8 @@ Partial Public Class clsDocument
         If Krang_Time Mod 30 = 0 Then SendRIPngUpdates()
         If Krang_Time Mod 64 = 0 Then SendNtpRequestPackets()
         ProcessQueuedPackets()
+        ' Routes the OSPF processes chose since the last tick go into the routing table.
+        If Router.rtr.OspfV2 IsNot Nothing AndAlso Router.rtr.OspfV2.IsChangedRoutes Then Router.rtr.OspfV2.MaintainRoutes()
     End Sub
 
     ''' <summary>

@@ -66,7 +66,7 @@ Partial Public Class clsDocument
 
     ''' <summary>
     ''' Installs an OSPF route in the routing table, or removes the entries of a route marked for
-    ''' removal (same code, prefix, length and next hop).
+    ''' removal (same code, prefix, length, next hop and interface).
     ''' </summary>
     Private Sub OspfRouteUpdate(ByVal pProtocol As OspfProtocol, ByVal pRoute As IRoute) Implements IOspfProtocolEventHandler.RouteUpdate
         Dim lNetwork As String = pRoute.NetworkAddress.Address.ToString_Renamed()
@@ -75,19 +75,7 @@ Partial Public Class clsDocument
         If pRoute.NextHopAddress IsNot Nothing Then lNextHop = pRoute.NextHopAddress.ToString_Renamed()
 
         If pRoute.IsMarkedForRemoval Then
-            Dim i As Integer = 1
-            Do While i <= Router.ip_routes_possible_number_of
-                If Router.ip_routes_possible(i).Protocol = pRoute.RouteType AndAlso Router.ip_routes_possible(i).route = lNetwork _
-                    AndAlso Router.ip_routes_possible(i).Mask = CStr(lSlash) AndAlso Router.ip_routes_possible(i).next_hop = lNextHop Then
-                    For j As Integer = i To Router.ip_routes_possible_number_of - 1
-                        Router.ip_routes_possible(j) = Router.ip_routes_possible(j + 1)
-                    Next
-                    Router.ip_routes_possible_number_of -= 1
-                Else
-                    i += 1
-                End If
-            Loop
-            ReDim Preserve Router.ip_routes_possible(Router.ip_routes_possible_number_of)
+            RouteTable.WithdrawCandidateRoutes(Router, lNetwork, CStr(lSlash), lNextHop, 0, pRoute.OutgoingInterface, pRoute.RouteType)
         Else
             Dim lIndex As Integer = FindInterfaceIndexByName(Router, pRoute.OutgoingInterface)
             If lIndex = 0 Then Exit Sub

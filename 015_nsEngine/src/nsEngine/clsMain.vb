@@ -85,6 +85,13 @@ Partial Public Class clsMain
 
         frmMain2 = Me
 
+        ' The SocketIPC ports: the engine listens on NETSIM_ENGINE (and gives it to the SDM program
+        ' it starts) and sends to the SDM program on SDM.
+        SocketIPCPortNumbers.NETSIM_ENGINE = 31001
+        SocketIPCPortNumbers.NAVIGATOR = 31002
+        SocketIPCPortNumbers.SDM = 31003
+        SocketIPCPortNumbers.vpn_client = 31004
+
         InitializeKrangTimer()
     End Sub
 

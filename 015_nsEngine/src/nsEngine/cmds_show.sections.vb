@@ -70,8 +70,8 @@ Partial Friend Module cmds_show
 
     ''' <summary>
     ''' The EIGRP processes: each named process ("router eigrp NAME") through the address-family
-    ''' writer of EigrpRouting.ConfigWriter, then each IPv4 autonomous system configured in the
-    ''' classic form ("router eigrp AS"), whose lines follow the same defaults as that writer.
+    ''' writer of EigrpRouting.ConfigWriter, then each autonomous system configured in the classic
+    ''' form ("router eigrp AS", "ipv6 router eigrp AS") as its address family writes it.
     ''' </summary>
     Friend Function RunningConfigEigrp(ByRef r As router_type) As String
         Dim sb As New StringBuilder
@@ -90,29 +90,8 @@ Partial Friend Module cmds_show
             Next
         End If
         For index As Integer = 0 To r.rtr.eigrp_AS.Count - 1
-            If named.Contains(r.rtr.eigrp_AS(index)) OrElse r.rtr.eigrp_AS(index).AddressFamily <> Common.ChecksumMode.IPv4 Then Continue For
-            Dim view As EigrpRouting.IEigrpProcess = New EigrpRouting.EigrpProcessView(r, index)
-            sb.Append("router eigrp " & view.AutonomousSystem & vbCrLf)
-            If view.Variance <> 1 Then sb.Append(" variance " & view.Variance & vbCrLf)
-            With view.MetricParameters
-                If .mK1 <> 1 Or .mK2 <> 0 Or .mK3 <> 1 Or .mK4 <> 0 Or .mK5 <> 0 Then sb.Append(String.Format(" metric weights 0 {0} {1} {2} {3} {4}", .mK1, .mK2, .mK3, .mK4, .mK5) & vbCrLf)
-            End With
-            If RouteRedistribution.IsRoutingProtocolRedistributing(r, "D") Then sb.Append(Show_REdistribution_Commands(r, "D"))
-            If view.PassiveInterfaceDefault = Api.PassiveDefault.Enabled Then sb.Append(" passive-interface default" & vbCrLf)
-            For Each eigrpInterface As EigrpRouting.IEigrpInterface In view.Interfaces
-                If view.PassiveInterfaceDefault = Api.PassiveDefault.Enabled AndAlso Not eigrpInterface.IsPassive Then
-                    sb.Append(" no passive-interface " & eigrpInterface.InterfaceName.Replace(" ", "") & vbCrLf)
-                ElseIf view.PassiveInterfaceDefault = Api.PassiveDefault.Disabled AndAlso eigrpInterface.IsPassive Then
-                    sb.Append(" passive-interface " & eigrpInterface.InterfaceName.Replace(" ", "") & vbCrLf)
-                End If
-            Next
-            For Each network As KeyValuePair(Of String, String) In view.Networks
-                sb.Append(" network " & EigrpRouting.ConfigWriter.FormatNetworkEntry(network.Key, network.Value) & vbCrLf)
-            Next
-            If view.InternalAD <> 90 OrElse view.ExternalAD <> 170 Then sb.Append(" distance eigrp " & view.InternalAD & " " & view.ExternalAD & vbCrLf)
-            If view.RouterId IsNot Nothing Then sb.Append(" eigrp router-id " & view.RouterId.ToString() & vbCrLf)
-            If view.AutoSummary Then sb.Append(" auto-summary" & vbCrLf)
-            sb.Append("!" & vbCrLf)
+            If named.Contains(r.rtr.eigrp_AS(index)) Then Continue For
+            sb.Append(r.rtr.eigrp_AS(index).GetConfigLine(r, index))
         Next
         Return sb.ToString()
     End Function

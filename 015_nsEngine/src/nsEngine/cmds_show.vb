@@ -110,6 +110,8 @@ Friend Module cmds_show
         If VB.Left(UCase(r.Device_Type), 6) = "SWITCH" AndAlso Not String.IsNullOrEmpty(r.Switch.default_gateway) Then
             sb.Append("ip default-gateway " & r.Switch.default_gateway & vbCrLf)
         End If
+        Dim staticMacs As String = If(VB.Left(UCase(r.Device_Type), 6) = "SWITCH", Various_Functions.GetStaticMacShowRun(r, temp_rlocal, r.Device_Type), "")
+        If Not String.IsNullOrWhiteSpace(staticMacs) Then sb.Append(staticMacs & vbCrLf)
         sb.Append("!" & vbCrLf)
         sb.Append(RunningConfigAccessLists(r, False))
         sb.Append(RunningConfigPrefixLists(r))
@@ -169,6 +171,7 @@ Friend Module cmds_show
             If Not String.IsNullOrEmpty(.access_list_ip_inbound) Then sb.Append(" ip access-group " & .access_list_ip_inbound & " in" & vbCrLf)
             If Not String.IsNullOrEmpty(.access_list_ip_outbound) Then sb.Append(" ip access-group " & .access_list_ip_outbound & " out" & vbCrLf)
             If Not String.IsNullOrEmpty(.dhcp_helper_Address) Then sb.Append(" ip helper-address " & .dhcp_helper_Address & vbCrLf)
+            If .Tunnel IsNot Nothing Then sb.Append(NhrpProtocol.ConfigWriter.FormatConfig(.Tunnel.SessionContext))
             If .Nbar IsNot Nothing Then
                 Dim nbar As String = .Nbar.ShowRun(" ")
                 If Not String.IsNullOrEmpty(nbar) Then sb.Append(nbar.TrimEnd(ControlChars.Cr, ControlChars.Lf) & vbCrLf)

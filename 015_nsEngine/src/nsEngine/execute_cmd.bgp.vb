@@ -128,6 +128,21 @@ Partial Module execute_cmd
                     Case Else
                         Invalid_Input()
                 End Select
+            Case "filter-list"
+                ' neighbor A filter-list N in|out: an as-path access list of the device.
+                Dim filter As AccessLists.AccessList = Nothing
+                If Not no Then
+                    If IsNumeric(value) Then temp_router.rtr.BgpFilters.TryGetValue(CInt(value), filter)
+                    If filter Is Nothing Then Exit Sub
+                End If
+                Select Case pCurr.foundcmds(5)
+                    Case "in"
+                        If no Then peer.ClearInboundFilterList() Else peer.SetInboundFilterList(filter)
+                    Case "out"
+                        If no Then peer.ClearOutboundFilterList() Else peer.SetOutboundFilterList(filter)
+                    Case Else
+                        Invalid_Input()
+                End Select
             Case Else
                 Invalid_Input()
         End Select

@@ -52,6 +52,26 @@ Partial Module execute_cmd
                 If no Then entry.RemoveLocalPreferences(numbers) Else entry.AddLocalPreferences(numbers)
             Case "match as-path"
                 If no Then entry.RemoveAsPathLists(numbers) Else entry.AddAsPathLists(numbers)
+            Case "match interface"
+                ' match interface NAME...: each interface as it is named in the configuration; one
+                ' typed as two words ("serial 0/0") takes the number that follows it.
+                Dim names As New List(Of String)
+                For i As Integer = 3 To UBound(curr.cmds) - 1
+                    If curr.cmds(i) = "" OrElse IsNumeric(Left(curr.cmds(i), 1)) Then Continue For
+                    Dim number As Short = Return_Routers_Interface_number(curr.cmds(i), If(IsNumeric(Left(curr.cmds(i + 1), 1)), curr.cmds(i + 1), ""))
+                    If number > 0 Then names.Add(temp_router.interface(number).interface_name_pretty.Replace(" ", ""))
+                Next
+                entry.ConfigureMatchInterfaces(New RouteFilters.InterfacePolicy With {.Negated = no, .InterfaceNames = names})
+            Case "set ip"
+                ' set ip next-hop A.B.C.D (the verify-availability form needs a track object).
+                If curr.foundcmds(3) <> "next-hop" Then Return False
+                If no Then
+                    entry.ConfigureNextHop(New RouteFilters.TrackedAddress With {.Negated = True})
+                ElseIf Ip_Routines.Is_Ip_Valid(curr.cmds(4)) Then
+                    entry.ConfigureNextHop(New RouteFilters.TrackedAddress With {.Address = New IPv4Address(curr.cmds(4))})
+                Else
+                    Invalid_Input()
+                End If
             Case "set metric"
                 If no OrElse IsNumeric(curr.cmds(3)) Then entry.ConfigureMetric(New RouteFilters.MetricSetting With {.Negated = no, .Metric = CInt(Val(curr.cmds(3)))})
             Case "set metric-type"

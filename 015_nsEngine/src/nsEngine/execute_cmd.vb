@@ -233,6 +233,7 @@ Partial Module execute_cmd
                 If curr.a_NO_command Then
                     Api.OspfCommandHandler.RemoveOspfProcess2(temp_router, temp_router.rtr.OspfV2, CDbl(curr.cmds(3)))
                 Else
+                    temp_router.rtr.ospf_enabled = True
                     Api.OspfCommandHandler.AddOspfProcess2(temp_router, temp_router.rtr.OspfV2, CDbl(curr.cmds(3)))
                     temp_router.rtr.OspfCurrentProcess = CDbl(curr.cmds(3))
                     Set_Mode(OspfMode)
@@ -570,6 +571,19 @@ Partial Module execute_cmd
                 Else
                     Return False
                 End If
+            Case "tacacs"
+                ' tacacs add NAME password PASS [enable PASS] | delete NAME password PASS | list:
+                ' the TACACS+ user database of the device.
+                Select Case curr.foundcmds(2)
+                    Case "add"
+                        Add_Tacacs_User(curr)
+                    Case "delete"
+                        Delete_Tacacs_User(curr)
+                    Case "list"
+                        List_Tacacs_Users()
+                    Case Else
+                        Return False
+                End Select
             Case "username"
                 If Not curr.a_NO_command Then Return False
                 Remove_Username()
