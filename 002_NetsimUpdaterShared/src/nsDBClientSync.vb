@@ -57,6 +57,7 @@ Public Class nsDBClientSync
 		log.Info("THIS IS A TEST LOG MESSAGE")
 		Dim clientDB As List(Of nsDBDescriptor)
 		Dim RecordsToUpdate As List(Of List(Of String)) = New List(Of List(Of String))
+		_RecordsToDelete = New List(Of List(Of String))
 		Try
 			For I As Integer = 0 To _TableNames.Count() - 1
 				RecordsToUpdate.Add(New List(Of String))

@@ -557,6 +557,7 @@ Public Class DataManagement
             Dim lProductEntity As New Entities.Product
             lProductEntity.ID = Guid.NewGuid
             lProductEntity.Sku = pProductSku
+            mContext.Products.AddObject(lProductEntity)
             Return New Product(lProductEntity)
 
         End If
@@ -571,6 +572,7 @@ Public Class DataManagement
 
         Dim lProduct As Product
         lProduct = GetProductBySku(pProductSku)
+        If lProduct Is Nothing Then lProduct = GetNewProductForSku(pProductSku)
 
         If lProduct IsNot Nothing Then
 
@@ -780,6 +782,7 @@ Public Class DataManagement
 
         Dim lProduct As Entities.Product
         lProduct = mContext.Products.Where(Function(p) p.Sku = pSku).SingleOrDefault
+        If lProduct Is Nothing Then Return Nothing
         Return New Product(lProduct)
 
     End Function
@@ -916,6 +919,7 @@ Public Class DataManagement
 
         Dim lLabEntity As Entities.Lab
         lLabEntity = mContext.Labs.Where(Function(l) l.ID = pLabID).SingleOrDefault
+        If lLabEntity Is Nothing Then Return Nothing
         Return New Lab(lLabEntity)
 
     End Function

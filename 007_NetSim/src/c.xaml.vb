@@ -59,7 +59,7 @@ Partial Public Class MainWindow
                 mCustomDM.DeleteSection(lSection)
             ElseIf mSelectedLab <> Guid.Empty Then
                 Dim lSection = mCustomDM.GetSectionByID(mSelectedParent)
-                Dim lLab = mCustomDM.GetLabByID(mSelectedLab)
+                Dim lLab = mCustomDM.GetLabFromSectionByID(mSelectedLab, mSelectedParent)
 
                 lSection.Labs.Remove(lLab)
                 mCustomDM.DeleteLab(lLab)
@@ -334,8 +334,7 @@ Partial Public Class MainWindow
             Dim lSection = mCustomDM.GetSectionByID(mSelectedSection)
             lLabPack.Sections.MoveItemUp(lSection)
         ElseIf mSelectedLab <> Guid.Empty Then
-            ' The lab is looked up within its parent section, where Delete looks it up by ID
-            ' alone.
+            ' The lab is looked up within its parent section, as Delete does.
             Dim mSection = mCustomDM.GetSectionByID(mSelectedParent)
             Dim lLab = mCustomDM.GetLabFromSectionByID(mSelectedLab, mSelectedParent)
             mSection.Labs.MoveItemUp(lLab)

@@ -109,6 +109,8 @@ Public Class nsLabUpdater
         Set(ByVal value As nsProxy)
             _proxy = value
             If Not _proxy Is Nothing Then
+                ' The LabAccess client's binding takes the default web proxy.
+                WebRequest.DefaultWebProxy = _proxy.Proxy
             End If
         End Set
     End Property

@@ -157,7 +157,7 @@ Public Class DownloadUpdates
             status = "Operation complete."
         End If
 
-        txtDownloadStatus.Text = txtDownloadStatus.Text & Environment.NewLine
+        txtDownloadStatus.Text = txtDownloadStatus.Text & status & Environment.NewLine
 
         'reset the cursor
         Me.Cursor = Cursors.Default

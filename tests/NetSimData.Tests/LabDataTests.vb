@@ -121,4 +121,40 @@ Public Class LabDataTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub UnknownLabID_GivesNothing()
+        Using db As New LabDatabase
+            Assert.Null(New DataManagement(db.ConnectionString).GetSimByLabID(Guid.NewGuid))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewCustomDatabase_FirstLabPackMakesTheCustomProduct()
+        Using db As New LabDatabase
+            Dim dm As New DataManagement(db.ConnectionString)
+            Dim sku As String = DataManagement.GetCustomRootSku
+            Assert.Null(dm.GetProductBySku(sku))
+            Dim pack As LabPack = dm.GetNewLabPackForProduct(sku)
+            dm.Save()
+            Assert.Equal(pack.ID, New DataManagement(db.ConnectionString).GetProductBySku(sku).LabPacks.Single.ID)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeletedLab_LeavesItsSectionInOrder()
+        Using db As New LabDatabase
+            Dim ids = db.AddProduct(CCNA, Lab("Default routes", "", False), Lab("Second", "", False), Lab("Third", "", False))
+            Dim dm As New DataManagement(db.ConnectionString)
+            Dim sectionID As Guid = dm.GetProductBySku(CCNA).LabPacks(0).Sections(0).ID
+            ' As the lab compiler's Delete does it: the lab as its section holds it.
+            Dim victim As NetSim.Data.Lab = dm.GetLabFromSectionByID(ids(1), sectionID)
+            dm.GetSectionByID(sectionID).Labs.Remove(victim)
+            dm.DeleteLab(victim)
+            dm.Save()
+
+            Dim labs = New DataManagement(db.ConnectionString).GetSectionByID(sectionID).Labs
+            Assert.Equal({"Default routes@0", "Third@1"}, labs.Select(Function(l) l.Name & "@" & CType(l, IOrderable).Ordinal))
+        End Using
+    End Sub
+
 End Class

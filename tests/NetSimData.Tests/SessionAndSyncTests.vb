@@ -102,13 +102,17 @@ Public Class SessionAndSyncTests
             records(7).Add(New Object() {added, "ADDED", 1})
             sync.UpdateDatabase(records)
 
-            Assert.Empty(errors)
             Dim skus As New List(Of String)
             For Each id As Guid In {kept, changed, removed, added}
                 skus.Add(If(db.Execute("SELECT Sku || ':' || ModifiedUtc FROM Products WHERE ID = @p0", id), "-").ToString)
             Next
             Assert.Equal({"KEPT:1", "NEW:2", "-", "ADDED:1"}, skus)
+            ' A second round with nothing changed deletes nothing.
             Assert.Empty(sync.ProcessDBDescription(description)(7))
+            records(7).Clear()
+            sync.UpdateDatabase(records)
+            Assert.Equal("NEW", db.Execute("SELECT Sku FROM Products WHERE ID = @p0", changed))
+            Assert.Empty(errors)
         End Using
     End Sub
 
