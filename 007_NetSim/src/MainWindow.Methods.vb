@@ -242,7 +242,7 @@ Partial Public Class MainWindow
 
         Application.Logger.InfoFormat("Loading selected lab; LabID='{0}'", labToLoad.ToString())
 
-        LoadLab(pContext.GetSimByLabID(labToLoad))
+        If Not LoadLab(pContext.GetSimByLabID(labToLoad)) Then Return
 
         ' SKU requirements are looked up in mStandardDM, so custom labs skip this check.
         If pContext IsNot mCustomDM Then
