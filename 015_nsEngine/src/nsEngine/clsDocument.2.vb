@@ -635,6 +635,9 @@ finish_bpdu:
 
 
                             Send_Packet_Out_Interface_To_Network(packet, z)
+                            For ii = 0 To packet.STP_Instance_Num_of
+                                Router.interface(z).STP_Int(ii).BPDU_Sent_Count += 1
+                            Next
                         End If
 
                     End If

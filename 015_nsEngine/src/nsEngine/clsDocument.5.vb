@@ -212,6 +212,11 @@ Partial Public Class clsDocument
                 End If
 
                 Router.Function = ""
+                ' With no Username: or Password: prompt the new exec starts in user mode.
+                If Router.getpass = GetPass_None Then
+                    Router.mode = UserMode
+                    Router.curr_prompt = prompts(UserMode)
+                End If
 
             Else
                 UpdateInText("", False)

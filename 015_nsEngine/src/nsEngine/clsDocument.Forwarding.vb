@@ -244,6 +244,8 @@ Partial Public Class clsDocument
             Next
         End If
         With Router.interface(pPort)
+            ' A recalculating port waits out its forward delay (Switch_Interface_Up_And_Allowing_Packets).
+            If .STP_Int IsNot Nothing AndAlso UBound(.STP_Int) >= instance AndAlso .STP_Int(instance).STP_Recalculating AndAlso .STP_Int(instance).STP_Delayed_Timer > Krang_Time Then Return True
             Return .STP_Int IsNot Nothing AndAlso UBound(.STP_Int) >= instance AndAlso .STP_Int(instance).STP_Shutdown
         End With
     End Function
@@ -433,6 +435,8 @@ Partial Public Class clsDocument
         output.Append(vbCrLf)
         Router.show_output = output.ToString()
         Router.show_output_exist = True
+        ' Done: the next key must not send the ping again.
+        Router.Function = ""
     End Sub
 
     ''' <summary>
@@ -469,6 +473,7 @@ Partial Public Class clsDocument
         Next
         Router.show_output = output.ToString()
         Router.show_output_exist = True
+        Router.Function = ""
     End Sub
 
     ''' <summary>
@@ -509,6 +514,7 @@ Partial Public Class clsDocument
         UpdateLinkStates()
         ' Switches send their BPDUs every hello time (2 seconds).
         If VB.Left(Router.Device_Type, 6) = "Switch" AndAlso Krang_Time Mod 2 = 0 Then Send_STP_BPDU_Packets()
+        If VB.Left(Router.Device_Type, 6) = "Switch" Then End_Stp_Forward_Delays()
         Send_Hsrp_Vrrp_Glbp_Hellos()
         ' RIP and RIPng updates every 30 seconds, IGRP every 90, NTP polls every 64.
         If Krang_Time Mod 30 = 0 Then Send_Routing_Updates("RIP")

@@ -62,6 +62,27 @@ Partial Public Class clsDocument
     End Function
 
     ''' <summary>
+    ''' Ports whose forward delay (STP_Delayed_Timer) has run out while they recalculate: the roles
+    ''' of their instance are worked out again from what the ports have learned, so that a port
+    ''' that no BPDU reached does not stay blocked. Run on the one-second timer.
+    ''' </summary>
+    Private Sub End_Stp_Forward_Delays()
+        For t As Integer = 0 To Router.STP_Instance_Num_of
+            Dim ended As Integer = 0
+            For z As Integer = 1 To Router.number_of_interfaces + Router.number_of_Created_Interfaces
+                If Not IsStpPort(z, t) Then Continue For
+                With Router.interface(z).STP_Int(t)
+                    If .STP_Recalculating AndAlso .STP_Delayed_Timer <= Krang_Time Then
+                        .STP_Recalculating = False
+                        ended = z
+                    End If
+                End With
+            Next
+            If ended > 0 Then newswitch.Find_STP_DP_RP(ended, t, Router)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' A BPDU received on pPort: each instance it carries updates what the port has learned (the
     ''' root, its cost and the neighbour) and the roles are worked out again. A topology change
     ''' flushes the learned MAC addresses and is passed on towards the root.

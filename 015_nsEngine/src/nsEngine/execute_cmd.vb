@@ -17,6 +17,8 @@ Partial Module execute_cmd
 
     Public Sub exec_cmd()
         Dim handled As Boolean
+        ' The line as dispatched, for the builders that run after the command (build_mac_table).
+        backupCurr = curr
         If temp_router.Device_Type = "Switch5000" Then
             handled = Exec_Cat_Command()
         ElseIf Left(temp_router.Device_Type, 6) = "Switch" Then
@@ -191,10 +193,13 @@ Partial Module execute_cmd
                 Set_Mode(GlobMode)
             Case "logout"
                 Set_Mode(NoLogMode)
+                temp_router.Function = "WAITING-FOR-A-RETURN"
             Case "exit"
                 Select Case temp_router.mode
                     Case UserMode, PrivMode
                         Set_Mode(NoLogMode)
+                        ' clsDocument waits for Enter, then starts a new exec.
+                        temp_router.Function = "WAITING-FOR-A-RETURN"
                     Case GlobMode, VlanMode
                         Set_Mode(PrivMode)
                     Case PmapModeC
@@ -473,6 +478,13 @@ Partial Module execute_cmd
                     temp_router.hostname = curr.cmds_with_case(2)
                 End If
             Case "clock"
+                If curr.foundcmds(2) = "rate" AndAlso temp_router.current_interface_number <> 0 Then
+                    ' The serial interface's clock; the running config shows it on a DCE end.
+                    For Each n In temp_router.CurrentInterfaceToConfigure
+                        temp_router.interface(n).clock_rate = If(curr.a_NO_command, "", curr.cmds(3))
+                    Next
+                    Return True
+                End If
                 If curr.foundcmds(2) <> "set" Then Return False
                 ' clock set hh:mm:ss day month year
                 SetDeviceClock(temp_router, curr.cmds(3) & ":" & curr.cmds(4) & ":" & StrConv(curr.cmds(5), VbStrConv.ProperCase) & ":" & curr.cmds(6))
@@ -498,6 +510,15 @@ Partial Module execute_cmd
             Case "ping", "traceroute"
                 If curr.a_NO_command Then Return False
                 Start_Ping(curr.foundcmds(1) = "traceroute")
+            Case "tracert"
+                ' A PC's traceroute.
+                If curr.a_NO_command Then Return False
+                Start_Ping(True)
+            Case "ipconfig"
+                ' A PC's DHCP client: /renew asks for a lease, /release gives it back; the request
+                ' goes out after the command (Send_DHCP_REQUEST reads which one from curr).
+                If curr.a_NO_command Or curr.foundcmds(2) = "" Then Return False
+                temp_router.Function = If(Right(curr.foundcmds(2), 1) = "6", "DHCPV6_REQUEST", "DHCP_REQUEST")
             Case "setup"
                 temp_router.Function = "INIT-SETUP-WIZARD"
             Case "resume"
@@ -828,6 +849,11 @@ Partial Module execute_cmd
                 End Select
             Case "ip"
                 Select Case curr.foundcmds(3)
+                    Case "route"
+                        Output(cmds_show.build_show_ip_route(temp_router))
+                    Case "interface"
+                        If curr.foundcmds(4) <> "brief" Then Return False
+                        Output(vbCrLf & cmds_show.build_show_ip_int_brief(temp_router))
                     Case "dhcp"
                         Select Case curr.foundcmds(4)
                             Case "binding"

@@ -28,7 +28,8 @@ Partial Module newswitch
     ''' is the lowest (priority, MAC) of this switch and all learned roots; the root port is the
     ''' port with the lowest cost to it (then the lowest neighbour bridge, then the lowest port);
     ''' any other port is designated when this switch offers its segment a lower cost to the root
-    ''' than the neighbour does (or the same cost and a lower bridge), and blocks otherwise. The
+    ''' than the neighbour does (or the same cost and a lower bridge), or when it has heard no BPDU
+    ''' (no neighbour), and blocks otherwise. The
     ''' instance's root address, priority, cost and port are kept on the switch. int_num is the
     ''' port whose news started the calculation; all ports of the instance are decided.
     ''' </summary>
@@ -45,7 +46,7 @@ Partial Module newswitch
         For z As Integer = 1 To pRouter.number_of_interfaces + pRouter.number_of_Created_Interfaces
             If Not IsStpPortActive(pRouter, z, instance) Then Continue For
             With pRouter.interface(z).STP_Int(instance)
-                If String.IsNullOrEmpty(.Best_Learned_mac) Then Continue For
+                If String.IsNullOrEmpty(.Best_Learned_mac) OrElse String.IsNullOrEmpty(.neighbor_mac) Then Continue For
                 Dim cost As Integer = .Best_Learned_Cost + If(.cost > 0, .cost, DefaultStpPortCost)
                 Dim better As Boolean
                 If .Best_Learned_Priority <> rootPriority OrElse Not String.Equals(.Best_Learned_mac, rootMac, StringComparison.OrdinalIgnoreCase) Then
@@ -73,7 +74,7 @@ Partial Module newswitch
                 .Is_Root_Port = (z = rootPort)
                 If z = rootPort Then
                     .is_Designated_port = False
-                ElseIf String.IsNullOrEmpty(.Best_Learned_mac) OrElse rootCost < .Best_Learned_Cost Then
+                ElseIf String.IsNullOrEmpty(.Best_Learned_mac) OrElse String.IsNullOrEmpty(.neighbor_mac) OrElse rootCost < .Best_Learned_Cost Then
                     .is_Designated_port = True
                 ElseIf rootCost = .Best_Learned_Cost Then
                     .is_Designated_port = IsLowerBridgeId(ownPriority, ownMac, .neighbor_priority, .neighbor_mac)
