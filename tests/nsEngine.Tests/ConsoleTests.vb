@@ -22,22 +22,6 @@ Public Class ConsoleTests
         Return r
     End Function
 
-    Private Shared Sub Run(ByRef r As [global].router_type, ByVal text As String)
-        curr.Initialize()
-        curr.full_cmd = text
-        curr.a_NO_command = False
-        Dim words() As String = Split(text, " ")
-        For i As Integer = 0 To UBound(words)
-            curr.cmds_with_case(i + 1) = words(i)
-            curr.cmds(i + 1) = LCase(words(i))
-            curr.foundcmds(i + 1) = LCase(words(i))
-        Next
-        r.show_output = ""
-        temp_router = r
-        execute_cmd.exec_cmd()
-        r = temp_router
-    End Sub
-
     Private Function Runs(ByVal line As String) As Boolean
         mParser.Parse_Commands(line, False)
         Return mParser.Should_Execute
@@ -46,11 +30,11 @@ Public Class ConsoleTests
     <Fact>
     Public Sub ExitAndLogout_AtTheExecPrompts_WaitForEnter()
         Dim r = NewDevice("Switch2900", UserMode)
-        Run(r, "exit")
+        DispatcherTests.Run(r, "exit")
         Assert.Equal(NoLogMode, r.mode)
         Assert.Equal("WAITING-FOR-A-RETURN", r.Function)
         r = NewDevice("router", PrivMode)
-        Run(r, "logout")
+        DispatcherTests.Run(r, "logout")
         Assert.Equal("WAITING-FOR-A-RETURN", r.Function)
     End Sub
 
@@ -68,7 +52,7 @@ Public Class ConsoleTests
         r.interface(1).line_state = "up"
         r.interface(1).protocol_state = "up"
         r.interface(2).shutdown_state = True
-        Run(r, "show ip interface brief")
+        DispatcherTests.Run(r, "show ip interface brief")
         Assert.Contains(vbCrLf & "Interface                  IP-Address      OK? Method Status                Protocol" & vbCrLf &
                         "FastEthernet0/0            10.0.0.1        YES manual up                    up" & vbCrLf &
                         "Serial0/0                  unassigned      YES unset  administratively down down" & vbCrLf, r.show_output)
@@ -84,7 +68,7 @@ Public Class ConsoleTests
             RouteTable.AddCandidateRoute(r, New [global].routing_table_mail_type With {.route = w(0), .Mask = w(1), .Protocol = w(2), .admin_distance = CShort(w(3)), .metric1 = CInt(w(4)),
                 .next_hop = If(w.Length > 5, w(5), "10.1.1.2"), .outgoing_interface = If(w(2) = "O", "Serial0/0", ""), .time_added = Krang_Time})
         Next
-        Run(r, "show ip route")
+        DispatcherTests.Run(r, "show ip route")
         Assert.StartsWith(vbCrLf & "Codes: C - connected, S - static, R - RIP, M - mobile, B - BGP" & vbCrLf, r.show_output)
         Assert.EndsWith(vbCrLf & vbCrLf & "Gateway of last resort is 10.1.1.2 to network 0.0.0.0" & vbCrLf & vbCrLf &
                         "S*   0.0.0.0/0 [1/0] via 10.1.1.2" & vbCrLf &
@@ -100,7 +84,7 @@ Public Class ConsoleTests
     <Fact>
     Public Sub ShowMacAddressTable_KeepsTheLineForTheTableBuiltAfterIt()
         Dim s = NewDevice("Switch3550", PrivMode, "FastEthernet0/1")
-        Run(s, "show mac-address-table dynamic")
+        DispatcherTests.Run(s, "show mac-address-table dynamic")
         Assert.Equal("MAC-TABLE", s.Function)
         Assert.Equal("dynamic", backupCurr.foundcmds(3))
     End Sub
@@ -132,7 +116,7 @@ Public Class ConsoleTests
         Dim r = NewDevice("router", SeriMode, "Serial0/0")
         r.interface(1).is_DCE = True
         r.SetCurrentInterfaceNumber(1)
-        Run(r, "clock rate 64000")
+        DispatcherTests.Run(r, "clock rate 64000")
         Assert.Equal("64000", r.interface(1).clock_rate)
         Assert.Contains(vbCrLf & " clock rate 64000" & vbCrLf, cmds_show.Build_Running_Config())
     End Sub
@@ -144,12 +128,12 @@ Public Class ConsoleTests
         Assert.True(Runs("pc usermode ipconfig /renew"))
         Assert.False(Runs("pc usermode ipconfig"))
         Dim pc = NewDevice("pc", UserMode, "Ethernet0")
-        Run(pc, "tracert 10.0.0.1")
+        DispatcherTests.Run(pc, "tracert 10.0.0.1")
         Assert.Equal("TRACEROUTE", pc.Function)
         Assert.Equal("10.0.0.1", pc.do_ping_packet.ip_dest_address)
-        Run(pc, "ipconfig /renew")
+        DispatcherTests.Run(pc, "ipconfig /renew")
         Assert.Equal("DHCP_REQUEST", pc.Function)
-        Run(pc, "ipconfig /release6")
+        DispatcherTests.Run(pc, "ipconfig /release6")
         Assert.Equal("DHCPV6_REQUEST", pc.Function)
     End Sub
 

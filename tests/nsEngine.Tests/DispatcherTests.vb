@@ -8,7 +8,7 @@ Imports AccessLists
 Public Class DispatcherTests
 
     ''' <summary>The device under the BGP process: router ID 1.1.1.1, nothing sent.</summary>
-    Private Class Device
+    Friend Class Device
         Implements DeviceBase
 
         Public Event InterfaceAddressChanged As EventHandler(Of InterfaceAddressEventArgs) Implements DeviceBase.InterfaceAddressChanged
@@ -51,7 +51,7 @@ Public Class DispatcherTests
     End Function
 
     ''' <summary>Runs one line as clsDocument does: in BGP mode through ExecuteBgpCommand.</summary>
-    Private Shared Sub Run(ByRef r As [global].router_type, ByVal text As String, Optional ByVal no As Boolean = False)
+    Friend Shared Sub Run(ByRef r As [global].router_type, ByVal text As String, Optional ByVal no As Boolean = False)
         curr.Initialize()
         curr.full_cmd = text
         curr.a_NO_command = no
@@ -71,7 +71,7 @@ Public Class DispatcherTests
         End If
     End Sub
 
-    Private Shared Function BgpConfig(ByVal process As BgpProcess) As String
+    Friend Shared Function BgpConfig(ByVal process As BgpProcess) As String
         Dim output As New Api.ConfigBuilder
         process.GetOutputBuilderFactory().GetDefaultRoute().WriteRoutes(output)
         Return output.ToString()

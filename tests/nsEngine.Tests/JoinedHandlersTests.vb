@@ -5,41 +5,6 @@
 ''' </summary>
 Public Class JoinedHandlersTests
 
-    ''' <summary>The device under the BGP process: router ID 1.1.1.1, nothing sent.</summary>
-    Private Class Device
-        Implements AccessLists.DeviceBase
-
-        Public Event InterfaceAddressChanged As EventHandler(Of AccessLists.InterfaceAddressEventArgs) Implements AccessLists.DeviceBase.InterfaceAddressChanged
-        Public Event InterfaceProtocolStateChanged As EventHandler(Of AccessLists.InterfaceProtocolStateEventArgs) Implements AccessLists.IInterfaceStateNotifier.InterfaceProtocolStateChanged
-        Public ReadOnly Property Logger As Logging.ILogger Implements AccessLists.DeviceBase.Logger
-        Public Function GetRouterID() As nsEngine.IPv4Address Implements AccessLists.DeviceBase.GetRouterID
-            Return New nsEngine.IPv4Address("1.1.1.1")
-        End Function
-        Public Function GetIPv4SourceAddress(ByVal interfaceName As String) As nsEngine.IPv4Address Implements AccessLists.DeviceBase.GetIPv4SourceAddress
-            Return Nothing
-        End Function
-        Public Function GetLocalSourceAddressForDestinationAddress(ByVal address As nsEngine.IPv4Address) As nsEngine.IPv4Address Implements AccessLists.DeviceBase.GetLocalSourceAddressForDestinationAddress
-            Return Nothing
-        End Function
-        Public Function IsPeerDirectlyConnected(ByVal peer As nsEngine.IPv4Address) As Boolean Implements AccessLists.DeviceBase.IsPeerDirectlyConnected
-            Return True
-        End Function
-        Public Sub SendPacket(ByVal packet As Forwarding.DataPacket) Implements AccessLists.DeviceBase.SendPacket
-        End Sub
-        Public Function GetInterfaceAddress(ByVal interfaceName As String) As nsEngine.IPv4Address Implements AccessLists.IInterfaceInfoProvider.GetInterfaceAddress
-            Return Nothing
-        End Function
-        Public Function GetInterfaceMask(ByVal interfaceName As String) As nsEngine.IPv4Mask Implements AccessLists.IInterfaceInfoProvider.GetInterfaceMask
-            Return Nothing
-        End Function
-        Public Function GetInterfaceProtocolState(ByVal interfaceName As String) As AccessLists.InterfaceProtocolState Implements AccessLists.IInterfaceInfoProvider.GetInterfaceProtocolState
-            Return AccessLists.InterfaceProtocolState.Up
-        End Function
-        Public Function GetProtocolUpInterfaces() As IEnumerable(Of String) Implements AccessLists.IInterfaceInfoProvider.GetProtocolUpInterfaces
-            Return New String() {}
-        End Function
-    End Class
-
     ''' <summary>A router in mode pMode with Fa0/0 10.0.0.1/24 and Fa0/1 192.168.1.1/24.</summary>
     Private Shared Function NewRouter(ByVal pMode As Short) As nsEngine.[global].router_type
         Dim r As nsEngine.[global].router_type = nsEngine.main_bas.init_router()
@@ -55,29 +20,6 @@ Public Class JoinedHandlersTests
         nsEngine.IP_Functions.ip_address_set_interface(r, 2, "192.168.1.1", "255.255.255.0")
         Return r
     End Function
-
-    ''' <summary>Runs one line as clsDocument does for a found command (every word in full).</summary>
-    Private Shared Sub Run(ByRef r As nsEngine.[global].router_type, ByVal text As String, Optional ByVal no As Boolean = False)
-        With nsEngine.[global].curr
-            .Initialize()
-            .full_cmd = text
-            .a_NO_command = no
-            Dim words() As String = Split(text, " ")
-            For i As Integer = 0 To UBound(words)
-                .cmds_with_case(i + 1) = words(i)
-                .cmds(i + 1) = LCase(words(i))
-                .foundcmds(i + 1) = LCase(words(i))
-            Next
-        End With
-        r.show_output = ""
-        If r.mode = nsEngine.[global].BgpMode Then
-            nsEngine.execute_cmd.ExecuteBgpCommand(r, nsEngine.[global].curr)
-        Else
-            nsEngine.[global].temp_router = r
-            nsEngine.execute_cmd.exec_cmd()
-            r = nsEngine.[global].temp_router
-        End If
-    End Sub
 
     <Fact>
     Public Sub RunningConfig_WritesEachEigrpAsThroughItsFamily_WithIpv6Processes()
@@ -113,37 +55,33 @@ Public Class JoinedHandlersTests
     <Fact>
     Public Sub RouteMap_SetIpNextHopAndMatchInterface_GoToTheEntry()
         Dim r = NewRouter(nsEngine.[global].GlobMode)
-        Run(r, "route-map RM1 permit 10")
-        Run(r, "match interface fastethernet0/1 serial 0/9")
-        Run(r, "set ip next-hop 10.0.0.2")
+        DispatcherTests.Run(r, "route-map RM1 permit 10")
+        DispatcherTests.Run(r, "match interface fastethernet0/1 serial 0/9")
+        DispatcherTests.Run(r, "set ip next-hop 10.0.0.2")
         Dim config As String = nsEngine.cmds_show.RunningConfigRouteMaps(r)
         Assert.Contains(" match interface FastEthernet0/1" & Environment.NewLine, config)
         Assert.Contains(" set ip next-hop 10.0.0.2", config)
 
-        Run(r, "set ip next-hop", True)
-        Run(r, "match interface", True)
+        DispatcherTests.Run(r, "set ip next-hop", True)
+        DispatcherTests.Run(r, "match interface", True)
         Assert.Equal("route-map RM1 permit 10" & vbCrLf & "!" & vbCrLf, nsEngine.cmds_show.RunningConfigRouteMaps(r))
     End Sub
 
     <Fact>
     Public Sub BgpNeighborFilterList_TakesTheAsPathListOfTheDevice()
         Dim r = NewRouter(nsEngine.[global].BgpMode)
-        Dim process As New Routing.Bgp.BgpInstance("100", New Device)
+        Dim process As New Routing.Bgp.BgpInstance("100", New DispatcherTests.Device)
         r.rtr.BgpProcess = process
         Try
             r.rtr.BgpFilters.Add(1, New AccessLists.AccessList(1))
-            Run(r, "neighbor 10.0.0.2 remote-as 200")
-            Run(r, "neighbor 10.0.0.2 filter-list 1 in")
-            Run(r, "neighbor 10.0.0.2 filter-list 2 out")
-            Dim output As New Api.ConfigBuilder
-            process.GetOutputBuilderFactory().GetDefaultRoute().WriteRoutes(output)
-            Assert.Contains(" neighbor 10.0.0.2 filter-list 1 in", output.ToString())
-            Assert.DoesNotContain("filter-list 2", output.ToString())
+            DispatcherTests.Run(r, "neighbor 10.0.0.2 remote-as 200")
+            DispatcherTests.Run(r, "neighbor 10.0.0.2 filter-list 1 in")
+            DispatcherTests.Run(r, "neighbor 10.0.0.2 filter-list 2 out")
+            Assert.Contains(" neighbor 10.0.0.2 filter-list 1 in", DispatcherTests.BgpConfig(process))
+            Assert.DoesNotContain("filter-list 2", DispatcherTests.BgpConfig(process))
 
-            Run(r, "neighbor 10.0.0.2 filter-list 1 in", True)
-            output = New Api.ConfigBuilder
-            process.GetOutputBuilderFactory().GetDefaultRoute().WriteRoutes(output)
-            Assert.DoesNotContain("filter-list", output.ToString())
+            DispatcherTests.Run(r, "neighbor 10.0.0.2 filter-list 1 in", True)
+            Assert.DoesNotContain("filter-list", DispatcherTests.BgpConfig(process))
         Finally
             process.Terminate()
         End Try
@@ -152,14 +90,14 @@ Public Class JoinedHandlersTests
     <Fact>
     Public Sub TacacsUsers_AreAddedListedAndDeleted()
         Dim r = NewRouter(nsEngine.[global].GlobMode)
-        Run(r, "tacacs add alice password secret enable top")
+        DispatcherTests.Run(r, "tacacs add alice password secret enable top")
         Assert.Equal(1S, r.aaa.tacacs_db_count)
         Assert.Equal("top", r.aaa.tacacs_db(1).enable_password)
-        Run(r, "tacacs list")
+        DispatcherTests.Run(r, "tacacs list")
         Assert.Contains("username:  alice", r.show_output)
-        Run(r, "tacacs delete alice password wrong")
+        DispatcherTests.Run(r, "tacacs delete alice password wrong")
         Assert.Contains("User not found.", r.show_output)
-        Run(r, "tacacs delete alice password secret")
+        DispatcherTests.Run(r, "tacacs delete alice password secret")
         Assert.Equal(0S, r.aaa.tacacs_db_count)
     End Sub
 
