@@ -29,9 +29,9 @@ Partial Module newswitch
     ''' port with the lowest cost to it (then the lowest neighbour bridge, then the lowest port);
     ''' any other port is designated when this switch offers its segment a lower cost to the root
     ''' than the neighbour does (or the same cost and a lower bridge), or when it has heard no BPDU
-    ''' (no neighbour), and blocks otherwise. The
-    ''' instance's root address, priority, cost and port are kept on the switch. int_num is the
-    ''' port whose news started the calculation; all ports of the instance are decided.
+    ''' (no neighbour), and blocks otherwise. The instance's root address, priority, cost and port
+    ''' are kept on the switch. int_num is the port whose news started the calculation; all ports
+    ''' of the instance are decided.
     ''' </summary>
     Public Sub Find_STP_DP_RP(ByVal int_num As Integer, ByVal instance As Integer, ByRef pRouter As router_type)
         If instance < 0 OrElse pRouter.stp_Priority Is Nothing OrElse UBound(pRouter.stp_Priority) < instance Then Exit Sub
