@@ -211,8 +211,8 @@ Partial Public Class MainWindow
             Dim lvNewItem As New System.Windows.Controls.TabItem
             lvNewItem.Header = lvHeader
             lvNewItem.Content = newConsole
-            ' New consoles start hidden; they stay hidden until something else makes them visible.
-            lvNewItem.Visibility = Windows.Visibility.Hidden
+            ' New consoles start collapsed, like a closed tab; ConfigureDevice shows them.
+            lvNewItem.Visibility = Windows.Visibility.Collapsed
             lvNewItem.DataContext = Me
 
             ' Console tabs are looked up by DeviceIndex - 1, so devices must be added in order 1,
