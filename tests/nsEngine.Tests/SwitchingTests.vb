@@ -76,4 +76,15 @@ Public Class SwitchingTests
         Assert.False(s.interface(3).STP_Int(0).STP_Shutdown)
     End Sub
 
+    <Fact>
+    Public Sub VlanInterface_TakesTheMacOneBelowPortOne_InFourDigitGroups()
+        Dim s As [global].router_type = main_bas.init_router()
+        s.number_of_interfaces = 1
+        ReDim s.interface(1)
+        s.interface(1).Initialize()
+        s.interface(1).mac_address = "00D0.0003.0002"
+        Various_Functions.InitializeCreatedVlanInterfaceForSwitch(s)
+        Assert.Equal("00D0.0003.0001", s.interface(2).mac_address)
+    End Sub
+
 End Class

@@ -125,8 +125,8 @@ foundit:
             Call LogError(String.Format("Invalid mac address. Expected address with three octets delimitted by periods (.); '{0}'", pSwitch.interface(1).mac_address), "Various_Functions::InitializeCreatedVlanInterfaceForSwitch()")
         Else
             Dim lastOctet As Integer
-            ' The last group is parsed as hex. The result goes through Hex(), which writes
-            ' uppercase and drops leading zeros, so 0010 becomes F.
+            ' The last group is parsed as hex. The result is written back as four uppercase hex
+            ' digits, so 0010 becomes 000F.
             If Not Integer.TryParse(macTokens(2), NumberStyles.HexNumber, CultureInfo.CurrentCulture.NumberFormat, lastOctet) Then
                 Call LogError(String.Format("Last octet of mac address is invalid HEX number; '{0}'", macTokens(2)), "Various_Functions::InitializeCreatedVlanInterfaceForSwitch()")
             Else
@@ -135,7 +135,7 @@ foundit:
                 If lastOctet <= 0 Then
                     Call LogError(String.Format("Last octet was less than or equal to zero. We can't find one mac-address lower; '{0}'", macTokens(2)), "Various_Functions::InitializeCreatedVlanInterfaceForSwitch()")
                 Else
-                    pSwitch.interface(actInt).mac_address = String.Join(".", {macTokens(0), macTokens(1), Hex(lastOctet - 1)})
+                    pSwitch.interface(actInt).mac_address = String.Join(".", {macTokens(0), macTokens(1), Hex(lastOctet - 1).PadLeft(4, "0"c)})
                 End If
             End If
         End If

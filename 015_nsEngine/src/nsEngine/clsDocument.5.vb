@@ -1045,6 +1045,7 @@ question_mark_pressed_on_5000:
             If Router.Switch.vtp_mode = "Server" Then
             End If
             Send_VTP_Packet()
+            Router.Function = ""
 
         ElseIf Router.Function = "RESUME-TELNET" Then
             Return_To_Telnet_Session(curr.cmds(2))
