@@ -10,8 +10,9 @@ Public Class SwitchingTests
     End Sub
 
     ''' <summary>
-    ''' A switch with bridge priority 32768 and MAC 0000.0000.0005 and three cabled ports, each
-    ''' having learned root (priority, MAC), the neighbour's cost to it and the neighbour.
+    ''' A switch with bridge priority 32768 and MAC 0000.0000.0005 and three cabled ports of port
+    ''' priority 128, each having learned root (priority, MAC), the cost to it through the port and
+    ''' the neighbour (port priority 128, MAC), as a BPDU carries them.
     ''' </summary>
     Private Shared Function BuildSwitch() As [global].router_type
         Dim s As [global].router_type = main_bas.init_router()
@@ -31,6 +32,7 @@ Public Class SwitchingTests
             s.interface(i).Is_Connected = True
             ReDim s.interface(i).STP_Int(0)
             s.interface(i).STP_Int(0).cost = 19
+            s.interface(i).STP_Int(0).MyPortPriority = 128
         Next
         Return s
     End Function
@@ -39,14 +41,16 @@ Public Class SwitchingTests
         s.interface(port).STP_Int(0).Best_Learned_Priority = 32768
         s.interface(port).STP_Int(0).Best_Learned_mac = rootMac
         s.interface(port).STP_Int(0).Best_Learned_Cost = cost
-        s.interface(port).STP_Int(0).neighbor_priority = 32768
+        s.interface(port).STP_Int(0).neighbor_priority = 128
         s.interface(port).STP_Int(0).neighbor_mac = neighborMac
     End Sub
 
     <Fact>
     Public Sub Stp_OwnLowestBridgeIsRoot_AndAllItsPortsAreDesignated()
         Dim s = BuildSwitch()
-        Learn(s, 1, "0000.0000.0009", 0, "0000.0000.0009")
+        ' Two links to a neighbour that has this switch as root at its cost 19 (19 + 19).
+        Learn(s, 1, "0000.0000.0005", 38, "0000.0000.0009")
+        Learn(s, 2, "0000.0000.0005", 38, "0000.0000.0009")
         newswitch.Find_STP_DP_RP(1, 0, s)
         Assert.Equal("0000.0000.0005", s.stp_designated_root_add(0))
         For i As Integer = 1 To 3
@@ -58,10 +62,10 @@ Public Class SwitchingTests
     <Fact>
     Public Sub Stp_PicksCheapestRootPort_DesignatesOrBlocksTheOthers()
         Dim s = BuildSwitch()
-        ' Port 1 reaches root 0000.0000.0001 directly (cost 0 + 19); port 2 through a neighbour
-        ' at cost 19 (19 + 19); port 3 faces a bridge that is farther from the root than this one.
-        Learn(s, 1, "0000.0000.0001", 0, "0000.0000.0001")
-        Learn(s, 2, "0000.0000.0001", 19, "0000.0000.0002")
+        ' Port 1 reaches root 0000.0000.0001 directly (cost 0 + 19); ports 2 and 3 through
+        ' neighbours at cost 19 (19 + 19).
+        Learn(s, 1, "0000.0000.0001", 19, "0000.0000.0001")
+        Learn(s, 2, "0000.0000.0001", 38, "0000.0000.0002")
         Learn(s, 3, "0000.0000.0001", 38, "0000.0000.0009")
         newswitch.Find_STP_DP_RP(1, 0, s)
 
@@ -69,7 +73,8 @@ Public Class SwitchingTests
         Assert.Equal(19S, s.stp_designated_root_cost(0))
         Assert.Equal("FastEthernet0/1", s.stp_designated_root_port(0))
         Assert.True(s.interface(1).STP_Int(0).Is_Root_Port)
-        ' Port 2's neighbour offers cost 19, this switch 19 too: the neighbour's lower MAC wins.
+        ' Ports 2 and 3: the neighbour offers cost 19, this switch 19 too, at equal port priority;
+        ' the lower MAC wins, port 2's neighbour's and this switch's over port 3's neighbour.
         Assert.False(s.interface(2).STP_Int(0).is_Designated_port)
         Assert.True(s.interface(2).STP_Int(0).STP_Shutdown)
         Assert.True(s.interface(3).STP_Int(0).is_Designated_port)

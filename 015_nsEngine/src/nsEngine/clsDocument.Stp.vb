@@ -84,8 +84,8 @@ Partial Public Class clsDocument
 
     ''' <summary>
     ''' A BPDU received on pPort: each instance it carries updates what the port has learned (the
-    ''' root, its cost and the neighbour) and the roles are worked out again. A topology change
-    ''' flushes the learned MAC addresses and is passed on towards the root.
+    ''' root, its cost through the port and the neighbour) and the roles are worked out again. A
+    ''' topology change flushes the learned MAC addresses and is passed on towards the root.
     ''' </summary>
     Private Sub ProcessStpPacket(ByRef pPacket As packet_type, ByVal pPort As Integer)
         If pPacket.STP Is Nothing OrElse VB.Left(Router.Device_Type, 1) <> "S" Then Exit Sub
@@ -99,7 +99,7 @@ Partial Public Class clsDocument
             With Router.interface(pPort).STP_Int(t)
                 .Best_Learned_Priority = pPacket.STP(t).Best_priority
                 .Best_Learned_mac = pPacket.STP(t).Best_mac
-                .Best_Learned_Cost = pPacket.STP(t).current_cost
+                .Best_Learned_Cost = pPacket.STP(t).current_cost + If(.cost > 0, .cost, newswitch.DefaultStpPortCost)
                 .neighbor_mac = pPacket.STP(t).sending_mac
                 .neighbor_priority = pPacket.STP(t).sending_priority
                 .Age_Time = Krang_Time

@@ -5,7 +5,7 @@ Namespace nsEngine
 Partial Module newswitch
 
     ''' <summary>Cost of a port whose STP cost was never set (a 100 Mb/s link).</summary>
-    Private Const DefaultStpPortCost As Short = 19
+    Friend Const DefaultStpPortCost As Short = 19
 
     Private Function IsStpPortActive(ByRef pRouter As router_type, ByVal pPort As Integer, ByVal pInstance As Integer) As Boolean
         With pRouter.interface(pPort)
@@ -16,7 +16,8 @@ Partial Module newswitch
     End Function
 
     ''' <summary>
-    ''' True when bridge/root identifier (priority, MAC) a is lower, i.e. better, than b.
+    ''' True when (priority, MAC) a is lower, i.e. better, than b: a bridge or root identifier, or
+    ''' a port priority with the MAC of the port's bridge.
     ''' </summary>
     Private Function IsLowerBridgeId(ByVal aPriority As Integer, ByVal aMac As String, ByVal bPriority As Integer, ByVal bMac As String) As Boolean
         If aPriority <> bPriority Then Return aPriority < bPriority
@@ -26,12 +27,12 @@ Partial Module newswitch
     ''' <summary>
     ''' Works out the spanning-tree roles of an instance from what each port has learned: the root
     ''' is the lowest (priority, MAC) of this switch and all learned roots; the root port is the
-    ''' port with the lowest cost to it (then the lowest neighbour bridge, then the lowest port);
-    ''' any other port is designated when this switch offers its segment a lower cost to the root
-    ''' than the neighbour does (or the same cost and a lower bridge), or when it has heard no BPDU
-    ''' (no neighbour), and blocks otherwise. The instance's root address, priority, cost and port
-    ''' are kept on the switch. int_num is the port whose news started the calculation; all ports
-    ''' of the instance are decided.
+    ''' port with the lowest cost to it through the port (then the lowest neighbour port priority
+    ''' and bridge MAC, then the lowest port); any other port is designated when this switch offers
+    ''' its segment a lower cost to the root than the neighbour does (or the same cost and a lower
+    ''' port priority and MAC), or when it has heard no BPDU (no neighbour), and blocks otherwise.
+    ''' The instance's root address, priority, cost and port are kept on the switch. int_num is
+    ''' the port whose news started the calculation; all ports of the instance are decided.
     ''' </summary>
     Public Sub Find_STP_DP_RP(ByVal int_num As Integer, ByVal instance As Integer, ByRef pRouter As router_type)
         If instance < 0 OrElse pRouter.stp_Priority Is Nothing OrElse UBound(pRouter.stp_Priority) < instance Then Exit Sub
@@ -47,7 +48,7 @@ Partial Module newswitch
             If Not IsStpPortActive(pRouter, z, instance) Then Continue For
             With pRouter.interface(z).STP_Int(instance)
                 If String.IsNullOrEmpty(.Best_Learned_mac) OrElse String.IsNullOrEmpty(.neighbor_mac) Then Continue For
-                Dim cost As Integer = .Best_Learned_Cost + If(.cost > 0, .cost, DefaultStpPortCost)
+                Dim cost As Integer = .Best_Learned_Cost
                 Dim better As Boolean
                 If .Best_Learned_Priority <> rootPriority OrElse Not String.Equals(.Best_Learned_mac, rootMac, StringComparison.OrdinalIgnoreCase) Then
                     better = IsLowerBridgeId(.Best_Learned_Priority, .Best_Learned_mac, rootPriority, rootMac)
@@ -72,12 +73,13 @@ Partial Module newswitch
             If Not IsStpPortActive(pRouter, z, instance) Then Continue For
             With pRouter.interface(z).STP_Int(instance)
                 .Is_Root_Port = (z = rootPort)
+                Dim portCost As Integer = If(.cost > 0, .cost, DefaultStpPortCost)
                 If z = rootPort Then
                     .is_Designated_port = False
-                ElseIf String.IsNullOrEmpty(.Best_Learned_mac) OrElse String.IsNullOrEmpty(.neighbor_mac) OrElse rootCost < .Best_Learned_Cost Then
+                ElseIf String.IsNullOrEmpty(.Best_Learned_mac) OrElse String.IsNullOrEmpty(.neighbor_mac) OrElse rootCost + portCost < .Best_Learned_Cost Then
                     .is_Designated_port = True
-                ElseIf rootCost = .Best_Learned_Cost Then
-                    .is_Designated_port = IsLowerBridgeId(ownPriority, ownMac, .neighbor_priority, .neighbor_mac)
+                ElseIf rootCost + portCost = .Best_Learned_Cost Then
+                    .is_Designated_port = IsLowerBridgeId(.MyPortPriority, ownMac, .neighbor_priority, .neighbor_mac)
                 Else
                     .is_Designated_port = False
                 End If
