@@ -22,4 +22,35 @@ Public Class EigrpTests
         Assert.False(family.ShouldSummarize(summary, New EigrpIPRoute With {.mDestination = "172.0.0.0", .mDestinationSubnet = "255.0.0.0"}))
     End Sub
 
+    ''' <summary>R1 (Fa0/0 10.0.0.1/24, line up) with "router eigrp 100" and "network 10.0.0.0".</summary>
+    Private Shared Function RouterWithEigrp() As nsEngine.[global].router_type
+        Dim r = JoinedHandlersTests.NewRouter(nsEngine.[global].GlobMode)
+        r.interface(1).protocol_state = "up"
+        r.rtr.eigrp_AS = New List(Of IRouterConfigurator)
+        DispatcherTests.Run(r, "router eigrp 100")
+        DispatcherTests.Run(r, "network 10.0.0.0")
+        r.mode = nsEngine.[global].GlobMode
+        Return r
+    End Function
+
+    <Fact>
+    Public Sub NoRouterEigrp_LeavesNoProcessInTheRunningConfig()
+        Dim r = RouterWithEigrp()
+        DispatcherTests.Run(r, "router eigrp 100", True)
+        Assert.Equal("", nsEngine.cmds_show.RunningConfigEigrp(r))
+    End Sub
+
+    <Fact>
+    Public Sub RouterEigrp_EnteredAgain_RunsTheStoppedProcessOnItsInterfaces()
+        Dim r = RouterWithEigrp()
+        Assert.True(r.interface(1).eigrp_running(0))
+        DispatcherTests.Run(r, "router eigrp 100", True)
+        Assert.False(r.interface(1).eigrp_running(0))
+
+        DispatcherTests.Run(r, "router eigrp 100")
+        Assert.Equal(nsEngine.[global].EigrpMode, r.mode)
+        Assert.True(r.rtr.eigrp_AS.Single().IsEnabled)
+        Assert.True(r.interface(1).eigrp_running(0))
+    End Sub
+
 End Class

@@ -6,7 +6,7 @@
 Public Class JoinedHandlersTests
 
     ''' <summary>A router in mode pMode with Fa0/0 10.0.0.1/24 and Fa0/1 192.168.1.1/24.</summary>
-    Private Shared Function NewRouter(ByVal pMode As Short) As nsEngine.[global].router_type
+    Friend Shared Function NewRouter(ByVal pMode As Short) As nsEngine.[global].router_type
         Dim r As nsEngine.[global].router_type = nsEngine.main_bas.init_router()
         r.Device_Type = "router"
         r.mode = pMode

@@ -432,24 +432,16 @@ NextStep:
     End Sub
 
     ''' <summary>
-    ''' GOODBYE is broadcast before the process is disabled. The neighbor list is only logged here,
-    ''' not cleared.
+    ''' GOODBYE is broadcast before the process is disabled. Its interfaces then leave the AS
+    ''' (InterfaceDownAS logs each neighbor down and drops it with its routes), so that a disabled
+    ''' process takes no packets and EnableAutoSummary brings the interfaces up again.
     ''' </summary>
     Public Sub StopEigrpProcess(ByRef router As nsEngine.global.router_type, ByVal asIndex As Integer)
-        Dim debugAll As Boolean = False
         BroadcastEigrpPacketAS3(router, asIndex, "GOODBYE", False, "")
 
-        If router.rtr.eigrp_log_neighbor_change(asIndex) Or router.DebugEigrp.mNeighbor Or debugAll Then
-            Dim j As Integer
-            For j = 0 To router.rtr.eigrp_neighbors(asIndex).Count - 1
-                If router.rtr.eigrp_log_neighbor_change(asIndex) Or debugAll Then
-                    LogRouterEvent(router, "%DUAL-5-NBRCHANGE: IP-EIGRP(0) " & router.rtr.eigrp_AS(asIndex).as_num & ": Neighbor " & router.rtr.eigrp_neighbors(asIndex)(j).ip_Address & " (" & router.rtr.eigrp_neighbors(asIndex)(j).interface & ") is down: interface down")
-                End If
-                If router.DebugEigrp.mNeighbor Or debugAll Then
-                    LogMessage(router, "EIGRP: Neighbor " & router.rtr.eigrp_neighbors(asIndex)(j).ip_Address & " went down on " & router.rtr.eigrp_neighbors(asIndex)(j).interface)
-                End If
-            Next
-        End If
+        For k As Integer = 1 To router.number_of_Created_Interfaces + router.number_of_interfaces
+            If router.interface(k).eigrp_running(asIndex) Then InterfaceDownAS(router, k, asIndex, False)
+        Next
 
         router.rtr.eigrp_AS(asIndex).enabled = False
 

@@ -389,6 +389,7 @@ Partial Module EigrpFunctions
                 ' The array is shrunk only when something was removed, keeping indexes 1 to the
                 ' new count.
                 ReDim Preserve rtr.ip_routes_possible(rtr.ip_routes_possible_number_of)
+                RouteTable.RebuildRouteTable(rtr)
 
             End If
 
@@ -450,10 +451,16 @@ Partial Module EigrpFunctions
 
         Try
 
+            ' EIGRP's routes in the routing table age by one tick. The ones still in the topology
+            ' are offered again below (age 0); ManageEigrpRoutes2 drops those older than one tick.
+            For i As Integer = 1 To rtr.ip_routes_possible_number_of
+                If rtr.ip_routes_possible(i).Protocol = "D" Or rtr.ip_routes_possible(i).Protocol = "D EX" Then rtr.ip_routes_possible(i).age_timer += 1S
+            Next
+
             ' Routes are installed for both address families before hellos are sent and neighbors
             ' are maintained.
-            ManageEigrpRoutes2(rtr, 0)
-            ManageEigrpRoutes2(rtr, 1)
+            ManageEigrpRoutes2(rtr, Common.ChecksumMode.IPv4)
+            ManageEigrpRoutes2(rtr, Common.ChecksumMode.IPv6)
             BroadcastEigrpPacket3(rtr, "HELLO", False)
             MaintainEigrpNeighbors(rtr)
             ApplyRedistributionRouteMaps(rtr)

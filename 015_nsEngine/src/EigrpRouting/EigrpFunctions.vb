@@ -474,13 +474,15 @@ Partial Module EigrpFunctions
 
     End Sub
     ''' <summary>
-    ''' Does nothing if an AS equal to the one built from as_index and afType is already configured.
+    ''' An AS equal to the one built from as_index and afType that is already configured is only
+    ''' enabled again (after StopEigrpProcess).
     ''' </summary>
     Public Sub EnableEigrpProcess(ByRef r As router_type, as_index As Integer, Optional afType As ChecksumMode = ChecksumMode.IPv4)
         Dim temp_as As IRouterConfigurator = AddressFactory.Create(as_index, afType)
 
         'Check if the AS is already enabled.
         If IsEigrpAsConfigured(r, temp_as) Then
+            EnableAutoSummary(r, GetIndexOfEigrpAs(r, as_index, afType))
             Exit Sub
         End If
 

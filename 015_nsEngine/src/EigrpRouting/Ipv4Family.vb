@@ -125,9 +125,10 @@ Friend Class Ipv4Family
     ''' <summary>
     ''' The running configuration of this instance, stored at index of the router's eigrp_AS:
     ''' "router eigrp N" with the lines that differ from the defaults, the networks in address
-    ''' order, and "!". value is not used.
+    ''' order, and "!"; nothing while the instance is not enabled. value is not used.
     ''' </summary>
     Public Function GetConfigLine(ByRef InstanceMembers As router_type, ByVal index As Integer, Optional ByVal value As String = "") As String Implements IRouterConfigurator.GetConfigLine
+        If Not mEnabled Then Return ""
         Dim view As IEigrpProcess = New EigrpProcessView(InstanceMembers, index)
         Dim sb As New System.Text.StringBuilder
         sb.Append("router eigrp " & mNumber & vbCrLf)

@@ -5,9 +5,9 @@ Namespace nsEngine
 Partial Module IP_Functions
 
     ''' <summary>
-    ''' Gives interface int_num its IPv4 address and mask (an empty address removes it) and
-    ''' replaces the interface's connected route: network of the address, administrative distance
-    ''' 0, through the interface (route lookups pass it over while the interface is shut down).
+    ''' Gives interface int_num its IPv4 address, mask and network (an empty address removes
+    ''' them) and replaces the interface's connected route: network of the address, administrative
+    ''' distance 0, through the interface (route lookups pass it over while it is shut down).
     ''' </summary>
     Public Sub ip_address_set_interface(ByRef pRouter As router_type, ByVal int_num As Integer, ByVal ipaddress As String, ByVal submask As String)
         If int_num < 1 OrElse int_num > pRouter.number_of_interfaces + pRouter.number_of_Created_Interfaces Then Exit Sub
@@ -18,6 +18,7 @@ Partial Module IP_Functions
             End If
             .ip_Address = ipaddress
             .subnet_mask = submask
+            .ip_address_network_portion = RouteTable.NetworkOf(ipaddress, submask)
         End With
         ' OSPF learns the new address (or its removal) on the interface.
         If pRouter.rtr.OspfV2 IsNot Nothing AndAlso pRouter.interface(int_num).OspfInterface IsNot Nothing AndAlso Not (String.IsNullOrEmpty(previousAddress) AndAlso String.IsNullOrEmpty(ipaddress)) Then

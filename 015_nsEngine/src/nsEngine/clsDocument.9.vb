@@ -258,9 +258,9 @@ Partial Public Class clsDocument
         End If
         If packet.layer4_protocol = "EIGRP" Then
             ' The packet is skipped only when a VLAN was named but no VLAN interface matched it.
-            ' With no VLAN, current_port is 0 and the packet is queued on port 0.
+            ' With no VLAN (a routed interface), it is queued on the interface it came in on.
             If Not (IsStringEmpty(current_vlan) = False And current_port = 0) Then
-                AddPacketToQueue(Router, current_port, packet)
+                AddPacketToQueue(Router, If(current_port = 0, current_active_interface, current_port), packet)
             End If
         ElseIf packet.layer4_protocol = "BGP" Then
             ' If there is no recursive route to the BGP peer, the calling thread blocks for 100 ms

@@ -497,7 +497,8 @@ Partial Public Class clsDocument
     ''' <summary>
     ''' The device's one-second timer: each tick brings cabled links up or down, sends the
     ''' spanning-tree BPDUs (switches), the HSRP/VRRP/GLBP hellos, RIP, IGRP and RIPng updates and
-    ''' NTP polls, and hands the protocol packets queued by AddPacketToQueue to their protocol.
+    ''' NTP polls, hands the protocol packets queued by AddPacketToQueue to their protocol, and runs
+    ''' the EIGRP processes.
     ''' Commands switch it off and on (DISABLE_1_SEC_TIMER, ENABLE_1_SEC_TIMER).
     ''' </summary>
     Private WithEvents Timer1sec As System.Timers.Timer
@@ -524,6 +525,8 @@ Partial Public Class clsDocument
         ProcessQueuedPackets()
         ' Routes the OSPF processes chose since the last tick go into the routing table.
         If Router.rtr.OspfV2 IsNot Nothing AndAlso Router.rtr.OspfV2.IsChangedRoutes Then Router.rtr.OspfV2.MaintainRoutes()
+        ' EIGRP: hellos, neighbour hold times and the topology's routes into the routing table.
+        If Router.rtr.eigrp_enabled Then EigrpRouting.EigrpFunctions.RunEigrpProcesses2(Router)
     End Sub
 
     ''' <summary>
