@@ -122,11 +122,17 @@ Public Class ProcessControl
             ' not only one launched here. If none match, nothing happens.
             Dim nsProcesses As Process() = Process.GetProcessesByName(processName)
             For Each proc As Process In nsProcesses
-                proc.Kill()
+                Try
+                    proc.Kill()
+                Catch ex As Exception
+                    ' If one Kill fails, the rest of the list is still tried and the COM caller gets
+                    ' no error, only a log entry.
+                    log.Info(ex.ToString)
+                Finally
+                    proc.Dispose()
+                End Try
             Next
         Catch ex As Exception
-            ' If one Kill fails, the rest of the list is skipped and the COM caller gets no error,
-            ' only a log entry.
             log.Info(ex.ToString)
         End Try
     End Sub
@@ -153,8 +159,9 @@ Public Class ProcessControl
                 log.Debug("FileName = " & processStartupInfo.FileName)
 
                 ' With the default shell start, Process.Start can return Nothing. In that case the
-                ' next line throws, and the catch below logs it.
+                ' EnableRaisingEvents line throws, and the catch below logs it.
                 LaunchableProcess = Process.Start(processStartupInfo)
+                LaunchableProcessRunning = LaunchableProcess IsNot Nothing
                 ' Exited is only raised when this is True.
                 LaunchableProcess.EnableRaisingEvents = True
 
@@ -172,9 +179,9 @@ Public Class ProcessControl
     ''' </summary>
     Private Sub LaunchableProcess_Exited(ByVal sender As Object, ByVal e As System.EventArgs) Handles LaunchableProcess.Exited
         LaunchableProcessRunning = False
-        ' After Close the object is still assigned, so ProcessID and ProcessHandle then throw
-        ' rather than return Nothing.
+        ' After Close the object is cleared, so ProcessID and ProcessHandle then return Nothing.
         LaunchableProcess.Close()
+        LaunchableProcess = Nothing
         RaiseEvent ProcessExited()
     End Sub
 
