@@ -41,7 +41,12 @@ Public Class nsDBClientSync
 			For I As Integer = 0 To _TableNames.Count() - 1
 				Cmd.CommandText = "select max(modified_utc) from " & _TableNames(I)
 				Dim ClientLastChange As DateTime
-				DateTime.TryParse(Cmd.ExecuteScalar.ToString, ClientLastChange)
+				Dim oModified As Object = Cmd.ExecuteScalar
+				If TypeOf oModified Is DateTime Then
+					ClientLastChange = DirectCast(oModified, DateTime)
+				Else
+					DateTime.TryParse(oModified.ToString, ClientLastChange)
+				End If
 				If ClientLastChange < pLastServerChange(I) Then
 					Return True 'there are updates to the client! so we can quit the check for updates
 				End If
@@ -194,6 +199,7 @@ Public Class nsDBClientSync
 
 			For x As Integer = 0 To _TableNames.Count - 1
 				Try
+					If Cmd IsNot Nothing Then Cmd.Dispose()
 					Cmd = New SqlCeCommand
 					Cmd.Connection = conn
 					Cmd.CommandType = CommandType.Text
@@ -230,6 +236,7 @@ Public Class nsDBClientSync
 					RecordIds = "'" + Replace(RecordIds, ",", "','") + "'"
 					Cmd.CommandText = "delete from " & _TableNames(I) & " where id in (" & RecordIds & ")"
 					Dim delcount As Integer = Cmd.ExecuteNonQuery
+					Cmd.Dispose()
 					If delcount <> RecordsToDelete.Count Then
 						RaiseEvent ClientSyncError("Error deleting old records.")
 						Return False
@@ -349,6 +356,7 @@ Public Class nsDBClientSync
 
 			For x As Integer = 0 To _TableNames.Count - 1
 				Try
+					If Cmd IsNot Nothing Then Cmd.Dispose()
 					Cmd = New SqlCeCommand
 					Cmd.Connection = Conn
 					Cmd.CommandType = CommandType.Text
@@ -367,11 +375,13 @@ Public Class nsDBClientSync
 				If RecordsToDelete.Count > 0 Then
 					Cmd = New SqlCeCommand
 					Cmd.Connection = Conn
+					Cmd.Transaction = t
 					Cmd.CommandType = CommandType.Text
 					RecordIds = Join(RecordsToDelete, ",")
 					RecordIds = "'" + Replace(RecordIds, ",", "','") + "'"
 					Cmd.CommandText = "delete from " & _TableNames(I) & " where id in (" & RecordIds & ")"
 					Dim delcount As Integer = Cmd.ExecuteNonQuery
+					Cmd.Dispose()
 					If delcount <> RecordsToDelete.Count Then
 						RaiseEvent ClientSyncError("Error deleting old records.")
 					End If
@@ -413,6 +423,7 @@ Public Class nsDBClientSync
 									rs.Insert(rec)
 								Catch ex As Exception
 									log.Debug("Error inserting record. " + ex.ToString)
+									Throw
 								End Try
 							Next
 							rs.Close()
