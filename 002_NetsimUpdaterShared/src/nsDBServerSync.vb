@@ -62,7 +62,12 @@ Public Class nsDBServerSync
 
             For iIndex = 0 To _TableNames.Count - 1
                 nsCmd.CommandText = "select max(modified_utc) from " + _TableNames(iIndex)
-                Date.TryParse(nsCmd.ExecuteScalar.ToString(), dModifiedUtc(iIndex))
+                Dim oModified As Object = nsCmd.ExecuteScalar()
+                If TypeOf oModified Is Date Then
+                    dModifiedUtc(iIndex) = DirectCast(oModified, Date)
+                Else
+                    Date.TryParse(oModified.ToString(), dModifiedUtc(iIndex))
+                End If
             Next
 
         Catch ex As Exception
@@ -139,6 +144,8 @@ Public Class nsDBServerSync
 
         If Not pIDs.Count = _TableNames.Count Then
             RaiseEvent ServerSyncError("Number of tables and size of parameter pIDS does not match.")
+            GetRecords = nsLst
+            Exit Function
         End If
 
 
@@ -243,7 +250,7 @@ Public Class nsDBServerSync
             Try
                 DataManagementHandler = New DataManagement(_ServerConnectionString, DataManagement.RDBMS_Enum.SQL_Server)
             Catch ex As Exception
-                Exit Try
+                Throw
             End Try
 
                 ' Create list of product descriptors
@@ -443,6 +450,7 @@ Public Class nsDBServerSync
         Catch ex As Exception
             RaiseEvent ServerSyncError(ex.ToString)
         Finally
+            nsNs.Close()
             DataManagementHandler = Nothing
         End Try
 
@@ -458,13 +466,13 @@ Public Class nsDBServerSync
     Public Function SerializeObjectToBytes(ByVal obj As Object) As Byte()
         Dim binaryFormatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
         Dim memoryStream As New IO.MemoryStream()
-        Dim z(0) As Byte
 
         Try
             binaryFormatter.Serialize(memoryStream, obj)
             Return memoryStream.ToArray
         Catch ex As Exception
-            Return z
+            RaiseEvent ServerSyncError(ex.ToString)
+            Return Nothing
         Finally
             If memoryStream.CanRead Then
                 memoryStream.Close()
