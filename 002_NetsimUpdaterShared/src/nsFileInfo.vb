@@ -146,7 +146,7 @@ Public Class nsFileInfo
     ''' </summary>
     Public Shared Function getFileHash(ByVal pathToFile As String) As String
         Dim fi As New System.IO.FileInfo(pathToFile)
-        Dim fileStream As System.IO.FileStream
+        Dim fileStream As System.IO.FileStream = Nothing
         Dim strHash As String
         Try
             fileStream = fi.OpenRead()
@@ -158,6 +158,8 @@ Public Class nsFileInfo
 
         Catch e As Exception
             log.Info(e.Message)
+        Finally
+            If fileStream IsNot Nothing Then fileStream.Close()
         End Try
         Return strHash
     End Function
