@@ -313,9 +313,9 @@ Public Class nsFileManifest
     Public Function deserializeXmlToList(serializedXml As String) As List(Of nsFileInfo)
         Dim xml As Byte()
         Try
-            ' Characters outside ASCII become "?". A Nothing input throws here, is caught, and
-            ' makes this method return Nothing.
-            xml = Encoding.ASCII.GetBytes(serializedXml)
+            ' The text is encoded as UTF-8 to match the declared encoding. A Nothing input throws
+            ' here, is caught, and makes this method return Nothing.
+            xml = Encoding.UTF8.GetBytes(serializedXml)
         Catch e As Exception
             log.Info(e.ToString)
         End Try
