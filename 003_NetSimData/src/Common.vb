@@ -38,12 +38,12 @@ Public Module Common
     End Function
 
     ''' <summary>
-    ''' Returns whole seconds from 1970-01-01 converted to local time. DateTime subtraction compares
-    ''' ticks and ignores Kind. Results outside the Int32 range throw OverflowException.
+    ''' Returns whole seconds from 1970-01-01 UTC. A date whose Kind is not Utc is read as local time
+    ''' and converted to UTC first. Results outside the Int32 range throw OverflowException.
     ''' </summary>
     Public Function GetUnixTimestamp(ByVal pDate As DateTime) As Integer
-        Dim myShortDate As Date = pDate
-        Dim start As Date = (New DateTime(1970, 1, 1, 0, 0, 0, 0)).ToLocalTime
+        Dim myShortDate As Date = pDate.ToUniversalTime
+        Dim start As Date = New DateTime(1970, 1, 1, 0, 0, 0, 0, DateTimeKind.Utc)
         Dim diff As TimeSpan = CType(myShortDate - start, TimeSpan)
         ' CType rounds to the nearest integer, with ties going to the even value, so 90.5 gives
         ' 90.
@@ -72,10 +72,10 @@ Public Module Common
     Public Function ReturnNetworkConfigurationDeviceCount(ByVal pFilePath As String) As Integer
         If File.Exists(pFilePath) Then
             Dim doc() As String = File.ReadAllLines(pFilePath)
-            If Left(doc(0), 17) = "Number of Devices" Then
+            If doc.Length > 0 AndAlso Left(doc(0), 17) = "Number of Devices" Then
                 ' This skips the 17 header characters plus two more. For "Number of Devices: 4",
                 ' the length is 20, so Right keeps 1 character: "4".
-                Dim temp As String = Trim(Right(doc(0), Len(doc(0)) - 19))
+                Dim temp As String = Trim(Right(doc(0), Math.Max(Len(doc(0)) - 19, 0)))
                 If IsNumeric(temp) Then
                     Return CType(temp, Integer)
                 Else
