@@ -86,6 +86,7 @@ Public Class Lab
         Set(value As LabFile)
             ' The replaced file is retyped to 101 before it is detached, so a later query for
             ' type 20 cannot match it. The LabText setter does no such retyping.
+            If mTopology Is Nothing Then mTopology = (From f In mEntity.Files Where f.FileType = 20 AndAlso f IsNot value.Entity Select New LabFile(f)).SingleOrDefault
             If Not mTopology Is Nothing Then
                 mTopology.Entity.FileType = 101
                 mEntity.Files.Remove(mTopology.Entity)
@@ -124,6 +125,7 @@ Public Class Lab
             Return mLabText
         End Get
         Set(value As LabFile)
+            If mLabText Is Nothing Then mLabText = (From f In mEntity.Files Where f.FileType = 10 AndAlso f IsNot value.Entity Select New LabFile(f)).SingleOrDefault
             If Not mLabText Is Nothing Then
                 mEntity.Files.Remove(mLabText.Entity)
             End If
@@ -167,7 +169,7 @@ Public Class Lab
                 ' entity again.
                 If mLoadingRtrs.Count = 0 Then mLoadingRtrs = Nothing
             End If
-            Return New ReadOnlyCollection(Of LabFile)(mLoadingRtrs)
+            Return New ReadOnlyCollection(Of LabFile)(If(mLoadingRtrs, New List(Of LabFile)))
         End Get
     End Property
 
@@ -201,7 +203,7 @@ Public Class Lab
                 Next
                 If mCompletedRtrs.Count = 0 Then mCompletedRtrs = Nothing
             End If
-            Return New ReadOnlyCollection(Of LabFile)(mCompletedRtrs)
+            Return New ReadOnlyCollection(Of LabFile)(If(mCompletedRtrs, New List(Of LabFile)))
         End Get
     End Property
 
@@ -344,12 +346,14 @@ Public Class Lab
     Public Function SetLoadingNetworkConfigurations(pNwcFile As LabFile, ByVal pRtrFiles As IEnumerable(Of LabFile)) As Boolean
         ' The old NWC entity is removed before the new one is added. pNwcFile must not be
         ' Nothing.
+        If mLoadingNwc Is Nothing Then mLoadingNwc = (From f In mEntity.Files Where f.FileType = 30 AndAlso f IsNot pNwcFile.Entity Select New LabFile(f)).SingleOrDefault
         If Not mLoadingNwc Is Nothing Then mEntity.Files.Remove(mLoadingNwc.Entity)
         mEntity.Files.Add(pNwcFile.Entity)
         mLoadingNwc = pNwcFile
 
         ' Old router files leave the entity before the new ones are added, so the entity ends
         ' up holding only the new set.
+        If mLoadingRtrs Is Nothing Then mLoadingRtrs = (From f In mEntity.Files Where f.FileType = 50 AndAlso Not pRtrFiles.Any(Function(r) r.Entity Is f) Select New LabFile(f)).ToList
         If mLoadingRtrs.Count > 0 Then
             For Each f As LabFile In mLoadingRtrs
                 mEntity.Files.Remove(f.Entity)
@@ -368,9 +372,11 @@ Public Class Lab
     ''' returns True.
     ''' </summary>
     Public Function SetCompletedNetworkConfigurations(pNwcFile As LabFile, pRtrFiles As IEnumerable(Of LabFile)) As Boolean
+        If mCompletedNwc Is Nothing Then mCompletedNwc = (From f In mEntity.Files Where f.FileType = 40 AndAlso f IsNot pNwcFile.Entity Select New LabFile(f)).SingleOrDefault
         If Not mCompletedNwc Is Nothing Then mEntity.Files.Remove(mCompletedNwc.Entity)
         mEntity.Files.Add(pNwcFile.Entity)
         mCompletedNwc = pNwcFile
+        If mCompletedRtrs Is Nothing Then mCompletedRtrs = (From f In mEntity.Files Where f.FileType = 60 AndAlso Not pRtrFiles.Any(Function(r) r.Entity Is f) Select New LabFile(f)).ToList
         If mCompletedRtrs.Count > 0 Then
             For Each f As LabFile In mCompletedRtrs
                 mEntity.Files.Remove(f.Entity)
