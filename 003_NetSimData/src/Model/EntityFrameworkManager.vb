@@ -129,6 +129,7 @@ Namespace Model
             Public Function GetDocumentByLab(labID As System.Guid) As IFile Implements IFileManager.GetDocumentByLab
                 ' SingleOrDefault throws if the lab has more than one FileType 10 file.
                 Dim file As Entities.File = (From f In mContext.Files Where f.LabID = labID And f.FileType = 10).SingleOrDefault
+                If file Is Nothing Then Return Nothing
                 Return New LabFile(file)
             End Function
 
@@ -151,6 +152,7 @@ Namespace Model
             Public Function GetTopologyByLab(labID As System.Guid) As IFile Implements IFileManager.GetTopologyByLab
                 ' SingleOrDefault throws if the lab has more than one FileType 20 file.
                 Dim file As Entities.File = (From f In mContext.Files Where f.LabID = labID And f.FileType = 20).SingleOrDefault
+                If file Is Nothing Then Return Nothing
                 Return New LabFile(file)
             End Function
 
@@ -213,6 +215,7 @@ Namespace Model
 
             Public Function GetLab(id As System.Guid) As Lab Implements ILabManager.GetLab
                 Dim datalab As Entities.Lab = (From l In mContext.Labs Where l.ID = id).SingleOrDefault
+                If datalab Is Nothing Then Return Nothing
                 Return New Lab(datalab)
             End Function
 
@@ -306,6 +309,7 @@ Namespace Model
 
             Public Function GetSection(id As System.Guid) As Section Implements ISectionManager.GetSection
                 Dim section As Entities.Section = (From s In mContext.Sections Where s.ID = id).SingleOrDefault
+                If section Is Nothing Then Return Nothing
                 Return New Section(section)
             End Function
 
@@ -364,6 +368,7 @@ Namespace Model
 
             Public Function GetLabPack(id As System.Guid) As LabPack Implements ILabPackManager.GetLabPack
                 Dim datalabpack As Entities.LabPack = (From lp In mContext.LabPacks Where lp.ID = id).SingleOrDefault
+                If datalabpack Is Nothing Then Return Nothing
                 Return New LabPack(datalabpack)
             End Function
 
@@ -420,6 +425,7 @@ Namespace Model
             Public Function GetProductBySku(sku As String) As Product Implements IProductManager.GetProductBySku
                 ' SingleOrDefault throws if two products share a sku.
                 Dim product As Entities.Product = (From p In mContext.Products Where p.Sku = sku).SingleOrDefault
+                If product Is Nothing Then Return Nothing
                 Return New Product(product)
             End Function
 
@@ -438,6 +444,7 @@ Namespace Model
 
             Public Function GetProduct(id As System.Guid) As Product Implements IProductManager.GetProduct
                 Dim product As Entities.Product = (From p In mContext.Products Where p.ID = id).SingleOrDefault
+                If product Is Nothing Then Return Nothing
                 Return New Product(product)
             End Function
 
@@ -472,6 +479,7 @@ Namespace Model
 
             Public Function GetCurriculum(id As System.Guid) As Curriculum Implements ICurriculumManager.GetCurriculum
                 Dim curriculum As Entities.Curriculum = (From c In mContext.Curriculums Where c.ID = id).SingleOrDefault
+                If curriculum Is Nothing Then Return Nothing
                 Return New Curriculum(curriculum)
             End Function
 
