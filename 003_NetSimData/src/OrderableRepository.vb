@@ -57,10 +57,9 @@ Public Class OrderableRepository(Of T As IOrderable)
         If MyBase.Contains(pItem) Then
             MyBase.Items.Remove(pItem)
             Dim ord As Integer = pItem.Ordinal
-            For i = ord To MyBase.Items.Count - 1
+            For i = 0 To MyBase.Items.Count - 1
                 Dim x As T = MyBase.Items(i)
-                Dim y As T = MyBase.Items(i)
-                x.Ordinal = y.Ordinal - 1
+                If x.Ordinal > ord Then x.Ordinal = x.Ordinal - 1
             Next
             RaiseEvent RemoveEntity(pItem)
             Return True
