@@ -126,6 +126,10 @@ Partial Public Class ExistingConnections
 					'Grab the isdn data for both sides of the selected connection
 					objBRI1 = CType(oConnection.InterfaceOnThisNode(1), BriInterface)
 					objBRI2 = CType(oConnection.InterfaceOnThisNode(2), BriInterface)
+					If objBRI2.ParentDevice Is Me.m_CallingDevice Then
+						objBRI1 = CType(oConnection.InterfaceOnThisNode(2), BriInterface)
+						objBRI2 = CType(oConnection.InterfaceOnThisNode(1), BriInterface)
+					End If
 
 					With objBRI1
 						Me.txtDialerString_Node1.Text = .DialerString
@@ -244,14 +248,14 @@ Partial Public Class ExistingConnections
 					Case ConnectorTypes.ISDN.ToString.ToLower
 						'Set the local device's data
 						Dim objLocalBri As BriInterface = CType(oLocalDevice.GetThisInterface(Me.m_SelectedLocalInterface.Caption), BriInterface)
-						' SelectedValue must not be Nothing here, or ToString throws; this
-						' happens when no switch type is selected.
-						Dim cmdSetLocalBri As New Command_SetInterfaceISDNSettings(objLocalBri, Me.txtDialerString_Node1.Text, Me.txtSPID1_Node1.Text, Me.txtSPID2_Node1.Text, Me.cboISDNSwitchType.SelectedValue.ToString, False)
+						' SelectedValue is Nothing when no switch type is selected; it is then
+						' passed as an empty string.
+						Dim cmdSetLocalBri As New Command_SetInterfaceISDNSettings(objLocalBri, Me.txtDialerString_Node1.Text, Me.txtSPID1_Node1.Text, Me.txtSPID2_Node1.Text, Convert.ToString(Me.cboISDNSwitchType.SelectedValue), False)
 						.InsertCommand(cmdSetLocalBri)
 
 						'Set the remote device's data
 						Dim objRemoteBri As BriInterface = CType(oRemoteDevice.GetThisInterface(Me.m_SelectedRemoteInterface.Caption), BriInterface)
-						Dim cmdSetRemoteBri As New Command_SetInterfaceISDNSettings(objRemoteBri, Me.txtDialerString_Node2.Text, Me.txtSPID1_Node2.Text, Me.txtSPID2_Node2.Text, Me.cboISDNSwitchType.SelectedValue.ToString, False)
+						Dim cmdSetRemoteBri As New Command_SetInterfaceISDNSettings(objRemoteBri, Me.txtDialerString_Node2.Text, Me.txtSPID1_Node2.Text, Me.txtSPID2_Node2.Text, Convert.ToString(Me.cboISDNSwitchType.SelectedValue), False)
 						.InsertCommand(cmdSetRemoteBri)
 				End Select
 
