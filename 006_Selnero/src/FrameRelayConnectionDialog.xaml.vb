@@ -89,6 +89,7 @@ Partial Public Class FrameRelayConnectionDialog : Inherits Window
         Next
         For C As Integer = 1 To 8
             Dim _ComboBox As ComboBox = GetSourceRouterComboBox(C)
+            _ComboBox.ItemsSource = Nothing
             _ComboBox.ItemsSource = m_ListOfCaptions
             _ComboBox.SelectedIndex = 0
         Next
@@ -117,9 +118,9 @@ Partial Public Class FrameRelayConnectionDialog : Inherits Window
             For Each _addressInterface As DeviceInterface In _Interface.ParentDevice.Interfaces
                 Dim _SerialInterface As SerialInterface = TryCast(_addressInterface, SerialInterface)
                 If _SerialInterface IsNot Nothing Then
-                    ' Interfaces are matched by caption. The saved interface is offered
-                    ' together with every serial interface that has nothing in connector 0.
-                    If _SerialInterface.Caption = _Interface.Caption OrElse _SerialInterface.Connector(0) Is Nothing Then
+                    ' Interfaces are matched by caption. The free serial interfaces are already
+                    ' listed, so only the saved, connected interface is added here.
+                    If _SerialInterface.Caption = _Interface.Caption AndAlso _SerialInterface.Connector(0) IsNot Nothing Then
                         _SerialInterface.Detach()
                         _ComboBox.Items.Add(_SerialInterface)
                     End If
