@@ -26,16 +26,16 @@ Public Class Command_DeleteConnectorForInterfaces
     End Sub
 
     ''' <summary>
-    ''' Unlike the add command, both directions mark old and new connector data HiddenByRevisor.
-    ''' Only the data set on the two interfaces changes between undo and redo.
+    ''' Both directions mark the new connector data HiddenByRevisor; undo shows the old connector data again.
+    ''' The data set on the two interfaces and the old data's visibility change between undo and redo.
     ''' </summary>
     Public Sub execute(Optional ByVal _Revert As Boolean = False) Implements Command.execute
         If _Revert = True Then
             m_Interface1(False) = m_OldActiveConnectorData
             m_Interface2(False) = m_OldActiveConnectorData
 
-            m_OldActiveConnectorData.HiddenByRevisor = True
             m_NewActiveConnectorData.HiddenByRevisor = True
+            m_OldActiveConnectorData.HiddenByRevisor = False
         Else
             m_Interface1(False) = m_NewActiveConnectorData
             m_Interface2(False) = m_NewActiveConnectorData
