@@ -30,6 +30,7 @@ Public Class Invoker
     ''' </summary>
     Public Sub InsertCommandDelimiter()
         If (m_AllowFurtherDelimiters = True) Then
+            m_ListOfCommands.RemoveRange(m_Index + 1, m_ListOfCommands.Count - m_Index - 1)
             m_ListOfCommands.Add(m_Delimiter)
             m_Index += 1
         End If
@@ -40,6 +41,7 @@ Public Class Invoker
     ''' </summary>
     Public Sub InsertCommand(ByVal _Command As Command)
 
+        m_ListOfCommands.RemoveRange(m_Index + 1, m_ListOfCommands.Count - m_Index - 1)
         m_ListOfCommands.Add(_Command)
         m_Index += 1
     End Sub
