@@ -204,12 +204,18 @@ Public Class PathManager
                         Case 2
                             _SelectionPoint.Y += Abs(_Rise)
                     End Select
+                    If _SelectionPoint.Y < .LeftAndTopPerimeterForAxis.Y Then
+                        _SelectionPoint.Y = .LeftAndTopPerimeterForAxis.Y
+                    End If
+                    If _SelectionPoint.Y > .RightAndBottomPerimeterForAxis.Y Then
+                        _SelectionPoint.Y = .RightAndBottomPerimeterForAxis.Y
+                    End If
                     If .LeftAndTopPerimeterForAxis.Y > .RightAndBottomPerimeterForAxis.Y Then
                         _SelectionPoint.Y = .LeftAndTopPerimeterForAxis.Y
                         Exit Do
                     End If
                 Loop
-                ' Y is clamped into the perimeter only after the loop.
+                ' Y is clamped into the perimeter again after the loop.
                 If _SelectionPoint.Y < .LeftAndTopPerimeterForAxis.Y Then
                     _SelectionPoint.Y = .LeftAndTopPerimeterForAxis.Y
                 End If
@@ -315,15 +321,15 @@ Public Class PathManager
         End If
     End Function
     ''' <summary>
-    ''' The size is taken from the remote device's perimeter. Width is made positive with Abs;
-    ''' height keeps its sign.
+    ''' The size is taken from the remote device's perimeter. Width and height are made positive
+    ''' with Abs.
     ''' </summary>
     Private ReadOnly Property PerimeterForLocalDevice() As Size
         Get
             With m_RemoteDevice
                 Dim _Width As Double = .RightAndBottomPerimeterForAxis.X - .LeftAndTopPerimeterForAxis.X
                 Dim _Height As Double = .RightAndBottomPerimeterForAxis.Y - .LeftAndTopPerimeterForAxis.Y
-                Return New Size(Abs(_Width), _Height)
+                Return New Size(Abs(_Width), Abs(_Height))
             End With
         End Get
     End Property
