@@ -70,7 +70,7 @@ Namespace NetworkDesigner.TopologyManagement
         Protected m_ID As Integer
         Protected m_ConnectorType As ConnectorTypes
         Protected m_ListOfInterfaces As New ArrayList    'Represents nodes which are connected by a connector
-        Protected m_connectorDataIDManager As New IDManager
+        Protected Shared m_connectorDataIDManager As New IDManager
         Protected m_LinkColor As Brush
         Protected m_Reversed As Boolean = False
         Protected m_HiddenByRevisor As Boolean
