@@ -62,9 +62,11 @@ Namespace NetworkDesigner.TopologyManagement
 
         Private Function IsThisLineTheBeginningOfANewSection(ByVal _Line As String) As Boolean
             Dim l_YesOrNo As Boolean
-            ' Any line containing "]" counts as a section header, including an attribute line
-            ' whose value contains "]".
+            ' A line containing "]" counts as a section header unless an "=" comes before the
+            ' "]", as in an attribute line whose value contains "]".
             Dim intIndex As Integer = InStr(_Line, "]")
+            Dim l_EqIndex As Integer = InStr(_Line, "=")
+            If l_EqIndex > 0 AndAlso l_EqIndex < intIndex Then intIndex = 0
             Select Case intIndex
                 Case Is > 0
                     Return True
@@ -115,9 +117,8 @@ Namespace NetworkDesigner.TopologyManagement
 
         Public Sub ReadTopologyFromByte(ByVal pBytes() As Byte)
             Dim ltmpString As String
-            ' Bytes are decoded as ASCII, so any non-ASCII character (including each byte of a
-            ' UTF-8 multi-byte character) becomes "?".
-            Dim temp As String = Encoding.ASCII.GetString(pBytes)
+            ' Bytes are decoded as UTF-8, matching the encoding used by WriteTopologyToBytes.
+            Dim temp As String = Encoding.UTF8.GetString(pBytes)
             Dim lstFileContents As New List(Of String)
             Dim substring As String
             ' Lines are split on CR only and LF is then stripped. CRLF and CR-only text both work,
