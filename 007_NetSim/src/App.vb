@@ -117,9 +117,11 @@ Class Application
                 mLog.Error(ex.ToString)
             End If
         Catch ex As Exception
+            HandleException(Me, ex)
             If mLog IsNot Nothing Then
                 mLog.Error(ex.ToString)
             End If
+            Me.Shutdown()
         End Try
 
     End Sub
