@@ -105,7 +105,7 @@ Public Class NetSimCacher
             If IO.File.Exists(path) Then
                 Dim PathInfo As New IO.FileInfo(path)
 
-                DestinationFile = IO.Path.Combine(PathInfo.Directory.FullName, $"{PathInfo.Name}_{Date.Now.ToString("yyyy-MM-dd-hhmmss")}", PathInfo.Extension)
+                DestinationFile = IO.Path.Combine(PathInfo.Directory.FullName, $"{PathInfo.Name}_{Date.Now.ToString("yyyy-MM-dd-HHmmss")}", PathInfo.Extension)
 
                 ' An existing copy with the same name is never overwritten.
                 If Not IO.File.Exists(DestinationFile) Then
