@@ -39,7 +39,7 @@ Namespace Caching
                 verb.display.Add("en-US", "launched")
 
                 'create the topology data json.
-                Dim topologyJson = String.Format("{{""http://selnero.com/customTopology/{0}"": ""{1}""}}", Me.TopologyName.Replace(" ", "_"), GetEncodedTopologyData())
+                Dim topologyJson = String.Format("{{{0}: ""{1}""}}", Newtonsoft.Json.JsonConvert.ToString("http://selnero.com/customTopology/" & Me.TopologyName.Replace(" ", "_")), GetEncodedTopologyData())
                 Dim innerJson = Newtonsoft.Json.Linq.JObject.Parse(topologyJson)
 
                 'Add activity extensions.
