@@ -36,12 +36,11 @@ Public Class RunTopology
                         }
                     }
 
-            ' The JSON is built by hand. The topology data is Base64 and cannot contain quotes,
-            ' but TopologyName is not escaped. A quote or backslash in the name makes the parse
-            ' fail, and that failure is caught below.
-            Dim value4 As String = String.Format("{{""http://selnero.example/customTopology/{0}"": ""{1}""}}", TopologyName.Replace(" ", "_"), GetEncodedTopologyData())
-            ' The version keys are added after parsing, into the same object as the topology key.
-            Dim extenstions As Newtonsoft.Json.Linq.JObject = Newtonsoft.Json.Linq.JObject.Parse(value4)
+            ' The JSON object is built through JObject, so the topology name is escaped there.
+            ' A missing topology name gives an empty key suffix.
+            Dim extenstions As New Newtonsoft.Json.Linq.JObject()
+            extenstions.Add("http://selnero.example/customTopology/" & If(TopologyName, String.Empty).Replace(" ", "_"), New Newtonsoft.Json.Linq.JValue(GetEncodedTopologyData()))
+            ' The version keys are added afterwards, into the same object as the topology key.
             'Add Version of NetSim
             AddActivityExtensions(extenstions)
 
