@@ -29,8 +29,8 @@ Public Class Searched
                 {"en-US", "searched"}
             }
             }
-        ' Only spaces in the term are replaced. Characters such as ? or # change how the id URI
-        ' parses, and a null Term throws.
+        ' Spaces in the term are replaced and the result is percent-escaped for the id URI,
+        ' and a null Term throws.
         Dim target As TinCan.Activity
         Dim extensions = New Newtonsoft.Json.Linq.JObject()
         'Add Version of NetSim
@@ -38,7 +38,7 @@ Public Class Searched
         'Add search term
         target = New TinCan.Activity() With
                 {
-                    .id = New Uri(String.Format("http://selnero.example/search/{0}/", Term.Replace(" ", "_"))),
+                    .id = New Uri(String.Format("http://selnero.example/search/{0}/", Uri.EscapeDataString(Term.Replace(" ", "_")))),
                     .definition = New TinCan.ActivityDefinition() With
                     {
                         .type = New Uri("http://selnero.example/search"),
