@@ -27,7 +27,7 @@ Partial Public Class ExternalXpsViewer
             mXpsUri = New Uri("memorystream://" + Guid.NewGuid().ToString + ".xps")
             PackageStore.AddPackage(mXpsUri, vPackage)
 
-            mXpsDocument = New XpsDocument(vPackage, CompressionOption.Maximum, "memorystream://MyXpsDocument.xps")
+            mXpsDocument = New XpsDocument(vPackage, CompressionOption.Maximum, mXpsUri.AbsoluteUri)
 
             Me.DocumentViewer1.Document = mXpsDocument.GetFixedDocumentSequence
             Me.DocumentViewer1.GoToPage(pStartPage)
@@ -69,6 +69,9 @@ Partial Public Class ExternalXpsViewer
             ' Unregisters only the package added by the byte overload. Without this, it stays in
             ' the process-wide store after the window closes.
             PackageStore.RemovePackage(mXpsUri)
+        End If
+        If mXpsDocument IsNot Nothing Then
+            mXpsDocument.Close()
         End If
     End Sub
 
