@@ -21,6 +21,7 @@ Public Class FileAssociationWorker
 
     Public Sub Start() Implements IThreadedOperation.Start
         mWorker = New BackgroundWorker
+        mWorker.WorkerSupportsCancellation = True
         mWorker.RunWorkerAsync()
     End Sub
 
@@ -62,7 +63,7 @@ Public Class FileAssociationWorker
             lAssoc.IconPath = "C:\Projects\NetSim\NetSim.UI\Icons\NetSim_XP_64x64.ico"
             ' The open command passes the clicked file as a quoted first argument, which
             ' NetSimStartupArgs reads as a file to load. The quotes keep paths with spaces intact.
-            lAssoc.AddCommand("open", Reflection.Assembly.GetExecutingAssembly.Location & " ""%1""")
+            lAssoc.AddCommand("open", """" & Reflection.Assembly.GetExecutingAssembly.Location & """ ""%1""")
             lAssoc.Create()
             Return True
         Catch ex As System.UnauthorizedAccessException
