@@ -24,6 +24,7 @@ Public Class FontFetchWorker
 
     Public Sub Start() Implements IThreadedOperation.Start
         mWorker = New BackgroundWorker
+        mWorker.WorkerSupportsCancellation = True
         mWorker.RunWorkerAsync()
     End Sub
 
