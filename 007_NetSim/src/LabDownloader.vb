@@ -129,16 +129,20 @@ Public Class LabDownloader : Implements IProgressOperation
             ' The handler is attached only around the download, so repeated Start calls don't
             ' stack handlers.
             AddHandler _nsLabUpdater.LabUpdateStatusChanged, AddressOf Me.LoadProgressUpdate
-            _nsLabUpdater.DownloadUpdates(xmlData)
-            RemoveHandler _nsLabUpdater.LabUpdateStatusChanged, AddressOf Me.LoadProgressUpdate
+            Try
+                _nsLabUpdater.DownloadUpdates(xmlData)
+            Finally
+                RemoveHandler _nsLabUpdater.LabUpdateStatusChanged, AddressOf Me.LoadProgressUpdate
+            End Try
         End If
     End Sub
     Public Function SetProxy(pProxy As nsProxy) As Boolean
         ' With no updater the proxy is not stored anywhere.
         If _nsLabUpdater IsNot Nothing Then
             _nsLabUpdater.Proxy = pProxy
+            Return True
         End If
-
+        Return False
     End Function
 
     Private Sub LoadProgressUpdate(progress As Integer, status As String)
