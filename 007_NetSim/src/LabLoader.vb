@@ -77,7 +77,11 @@ Public Class LabLoader : Implements IProgressOperation
     End Sub
 
     Private Sub mWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles mWorker.RunWorkerCompleted
-        RaiseEvent Complete()
+        If e.Error IsNot Nothing Then
+            RaiseEvent ErrorOccured(e.Error.Message)
+        Else
+            RaiseEvent Complete()
+        End If
     End Sub
 
     Private Sub mWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles mWorker.DoWork
@@ -103,8 +107,11 @@ Public Class LabLoader : Implements IProgressOperation
 
             'load configurations from array
             AddHandler mEngine.LoadingProgress, AddressOf Me.LoadProgressUpdate
-            mEngine.LoadNetworkConfigurations2(labConfigs)
-            RemoveHandler mEngine.LoadingProgress, AddressOf Me.LoadProgressUpdate
+            Try
+                mEngine.LoadNetworkConfigurations2(labConfigs)
+            Finally
+                RemoveHandler mEngine.LoadingProgress, AddressOf Me.LoadProgressUpdate
+            End Try
         End If
 
         ' Forces the bar to full even with no routers.
