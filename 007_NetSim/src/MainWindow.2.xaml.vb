@@ -170,7 +170,7 @@ Partial Public Class MainWindow2
         {
             .Title = "Save Log Files",
             .Filter = "All Files (*.*)|*.*",
-            .FileName = String.Format("NetSimLogs_{0}_zip", Date.Now.ToString("yyyyMMddHHmm")),
+            .FileName = String.Format("NetSimLogs_{0}.zip", Date.Now.ToString("yyyyMMddHHmm")),
             .InitialDirectory = Common.MyUserNetSimDocumentsDirectory
         }
         If lSaveFileDialog.ShowDialog = Forms.DialogResult.OK Then
