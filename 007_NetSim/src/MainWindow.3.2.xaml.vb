@@ -359,6 +359,7 @@ Partial Public Class MainWindow
 
         ' Routing here follows the same rule as SaveCommandExecuted.
         If ActiveComponent = ActiveComponentType.NetworkDesigner Or (ActiveComponent = ActiveComponentType.Labs AndAlso mTopologyIsRunning) Then
+            If NetDesigner.SelectedTopology Is Nothing Then Return
             Dim lvDialog As New Forms.SaveFileDialog
 
             lvDialog.Title = "Save As"
@@ -432,9 +433,9 @@ Partial Public Class MainWindow
 
         If lvOpenDialog.ShowDialog = Forms.DialogResult.OK Then
             Dim lvExtension = Path.GetExtension(lvOpenDialog.FileName)
-            ' Only an exact lower-case ".lab" picks the lab loader; every other file is opened as
-            ' a network.
-            If lvExtension = ".lab" Then
+            ' A ".lab" extension in any letter case picks the lab loader; every other file is
+            ' opened as a network.
+            If String.Equals(lvExtension, ".lab", StringComparison.OrdinalIgnoreCase) Then
                 If Not LoadLabFromFile(lvOpenDialog.FileName) Then
                     NetSimMessageBox.Show(Me, "NetSim encountered an error opening the lab.", "Selnero NetSim", MessageBoxButton.OK, MessageBoxImage.Error)
                 End If
