@@ -256,9 +256,10 @@ Partial Public Class MainWindow2
                     Try
                         itemObj = mCustomDM.GetNewLabPackForProduct(NetSim.Data.DataManagement.GetCustomRootSku)
                     Catch ex As Exception
-                        ' The exception is only shown to the user. Execution still goes on to
-                        ' the save step below.
+                        ' The exception is shown to the user, and the save step below is
+                        ' skipped.
                         NetSimMessageBox.Show(ex.ToString)
+                        checkForSave = False
                     End Try
                 Case "Section"
                     If mSelectedLabPack = Guid.Empty Then
@@ -653,8 +654,8 @@ Partial Public Class MainWindow2
         End If
         Dim position As Point = e.GetPosition(Nothing)
         Dim dragCheck As Vector = (mDeviceStartingPosition - position)
-        If (Math.Abs(dragCheck.Y) >= SystemParameters.MinimumHorizontalDragDistance Or
-            Math.Abs(dragCheck.X) >= SystemParameters.MinimumVerticalDragDistance) Then
+        If (Math.Abs(dragCheck.Y) >= SystemParameters.MinimumVerticalDragDistance Or
+            Math.Abs(dragCheck.X) >= SystemParameters.MinimumHorizontalDragDistance) Then
             'HACK: Drag and drop is controled in code behind
             Dim treeViewItemObj As TreeViewItem = TryCast(e.OriginalSource, TreeViewItem)
             If treeViewItemObj IsNot Nothing Then
@@ -706,8 +707,8 @@ Partial Public Class MainWindow2
         End If
         Dim position As Point = e.GetPosition(Nothing)
         Dim dragCheck As Vector = (mDeviceStartingPosition - position)
-        If (Math.Abs(dragCheck.Y) > SystemParameters.MinimumHorizontalDragDistance Or
-            Math.Abs(dragCheck.X) > SystemParameters.MinimumVerticalDragDistance) Then
+        If (Math.Abs(dragCheck.Y) > SystemParameters.MinimumVerticalDragDistance Or
+            Math.Abs(dragCheck.X) > SystemParameters.MinimumHorizontalDragDistance) Then
             Dim sourceList As ListBox = CType(sender, ListBox)
 
             ' The hit element is usually a child inside the item, so the walk climbs up to the
