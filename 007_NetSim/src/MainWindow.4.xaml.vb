@@ -284,9 +284,9 @@ Partial Public Class MainWindow2
             mSelectedLabToLoad = e.ID
             mSelectedLabNameToLoad = String.Format("[{0}] {1}", vGenericLabTreeVM.DisplayName, e.Name)
 
-            ' In the compiler, the second tree is selected before loading. GetActiveDataContext
+            ' In the compiler, the custom tree, which is last, is selected before loading. GetActiveDataContext
             ' still returns the custom data there.
-            If ActiveComponent = ActiveComponentType.LabCompiler Then SelectLabTree.SelectedIndex = 1
+            If ActiveComponent = ActiveComponentType.LabCompiler Then SelectLabTree.SelectedIndex = mLabTrees.Count - 1
             LoadLabFromSelected(GetActiveDataContext)
         End If
     End Sub
