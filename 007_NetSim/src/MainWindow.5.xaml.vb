@@ -214,7 +214,7 @@ Partial Public Class MainWindow
 		mLabTrees.Add(New SearchableLabTreeViewModel(StandardeTreeName, New LabTreeDataProvider(mStandardDM, activatedSkus.Intersect(standardSkus).ToList(), standardSkus)))
 		mLabTrees.Add(New SearchableLabTreeViewModel("CCNA Courseware", New LabTreeDataProvider(mStandardDM, activatedSkus.Intersect(coursewareSkus).ToList(), coursewareSkus)))
 		If activatedCoursewareV2Skus.Count > 0 Then
-			mLabTrees.Add(New SearchableLabTreeViewModel("CCNA Courseware", New LabTreeDataProvider(mStandardDM, activatedCoursewareV2Skus, coursewareV2Skus)))
+			mLabTrees.Add(New SearchableLabTreeViewModel(CoursewareV2TreeName, New LabTreeDataProvider(mStandardDM, activatedCoursewareV2Skus, coursewareV2Skus)))
 		End If
 		If activatedCoursewareV3Skus.Count > 0 Then
 			mLabTrees.Add(New SearchableLabTreeViewModel(CoursewareV3TreeName, New LabTreeDataProvider(mStandardDM, activatedCoursewareV3Skus, coursewareV3Skus)))
@@ -251,9 +251,9 @@ Partial Public Class MainWindow
 			mSelectedLabToLoad = e.ID
 			mSelectedLabNameToLoad = String.Format("[{0}] {1}", tree.DisplayName, e.Name)
 			If ActiveComponent = ActiveComponentType.LabCompiler Then
-				' Index 1 always holds the first courseware tree, because that tree is added
-				' second in CreateLabTreeSource.
-				SelectLabTree.SelectedIndex = 1
+				' The last index always holds the custom tree, because that tree is added
+				' last in CreateLabTreeSource.
+				SelectLabTree.SelectedIndex = mLabTrees.Count - 1
 			End If
 			LoadLabFromSelected(GetActiveDataContext())
 		End If
