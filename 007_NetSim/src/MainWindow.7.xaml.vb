@@ -28,11 +28,7 @@ Partial Public Class MainWindow
     Private Const CustomTreeName As String = "Custom"
     Private Const CoursewareTreeName As String = "CCNA Courseware"
     Private Const ExpansionTreeName As String = "McGraw-Hill Education"
-    ''' <summary>
-    ''' This holds the same text as CoursewareTreeName, so a tree found by name alone matches either
-    ''' constant.
-    ''' </summary>
-    Private Const CoursewareV2TreeName As String = "CCNA Courseware"
+    Private Const CoursewareV2TreeName As String = "CCNA Courseware V2"
     Private Const CoursewareV3TreeName As String = "CCNP Courseware"
 
     ' ReSharper disable once RedundantAssignment
@@ -218,16 +214,16 @@ Partial Public Class MainWindow
             Throw New ArgumentException("File path not valid.", "pFilePath")
         End If
 
-        ' Extensions are compared case-sensitively, so "Lab.LAB" or "Net.BSN" falls through to the
-        ' unknown-type warning.
-        If IO.Path.GetExtension(pFilePath) = ".bsn" Then
+        ' Extensions are compared without regard to case, so "Lab.LAB" or "Net.BSN" opens like its
+        ' lower-case form.
+        If String.Equals(IO.Path.GetExtension(pFilePath), ".bsn", StringComparison.OrdinalIgnoreCase) Then
             LoadTopologyFromFile(pFilePath)
-        ElseIf IO.Path.GetExtension(pFilePath) = ".lab" Then
+        ElseIf String.Equals(IO.Path.GetExtension(pFilePath), ".lab", StringComparison.OrdinalIgnoreCase) Then
             LoadLabFromFile(pFilePath)
         Else
             ' A .top file is ignored without a warning. Any other extension only logs and returns;
             ' it does not throw.
-            If IO.Path.GetExtension(pFilePath) = ".top" Then Exit Sub
+            If String.Equals(IO.Path.GetExtension(pFilePath), ".top", StringComparison.OrdinalIgnoreCase) Then Exit Sub
             Application.Logger.Warn($"Launched with unknown file type; '{IO.Path.GetFileName(pFilePath)}'")
         End If
     End Sub
