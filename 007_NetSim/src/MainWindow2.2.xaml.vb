@@ -135,9 +135,9 @@ Partial Public Class MainWindow2
 
             Dim myCommand As BaseCommand
             If commandLine.StartsWith("show", StringComparison.OrdinalIgnoreCase) Then
-                myCommand = New ShowCommand(pIndex, commandLine.Substring(5))
+                myCommand = New ShowCommand(pIndex, commandLine.Substring(Math.Min(5, commandLine.Length)))
             ElseIf commandLine.StartsWith("ping", StringComparison.OrdinalIgnoreCase) Then
-                myCommand = New PingCommand(pIndex, commandLine.Substring(5))
+                myCommand = New PingCommand(pIndex, commandLine.Substring(Math.Min(5, commandLine.Length)))
             Else
                 myCommand = New SimpleCommand(pIndex, commandLine)
             End If
@@ -370,6 +370,9 @@ Partial Public Class MainWindow2
     Private Sub SaveAsCommand_Executed(ByVal sender As Object, ByVal e As System.Windows.Input.ExecutedRoutedEventArgs)
 
         If (Me.ActiveComponent = ActiveComponentType.NetworkDesigner) Or (Me.ActiveComponent = ActiveComponentType.Labs AndAlso mTopologyIsRunning) Then
+            If Me.NetDesigner Is Nothing OrElse Me.NetDesigner.SelectedTopology Is Nothing Then
+                Return
+            End If
             Dim saveDialog As New System.Windows.Forms.SaveFileDialog
             saveDialog.Title = "Save As"
             saveDialog.Filter = "Network (*.bsn)|*.bsn"
@@ -447,9 +450,8 @@ Partial Public Class MainWindow2
         openDialog.Filter = "NetSim Files (*.lab, *.bsn)|*.lab;*.bsn"
         openDialog.InitialDirectory = Common.MyUserSettings().LabFilePath
         If openDialog.ShowDialog = Forms.DialogResult.OK Then
-            ' The comparison is case-sensitive; any other extension, including ".LAB", goes to the
-            ' network loader.
-            If (Path.GetExtension(openDialog.FileName) = ".lab") Then
+            ' The comparison ignores case; any other extension goes to the network loader.
+            If String.Equals(Path.GetExtension(openDialog.FileName), ".lab", StringComparison.OrdinalIgnoreCase) Then
                 If Not LoadLabFromFile(openDialog.FileName) Then
                     NetSimMessageBox.Show(Me, "NetSim encountered an error opening the lab.", "Selnero NetSim", MessageBoxButton.OK, MessageBoxImage.Error)
                 End If
