@@ -117,6 +117,7 @@ Partial Public Class MainWindow2
                 End If
             End If
         Catch ex As Exception
+            Application.Logger.Error("Unable to move to the adjacent device.", ex)
         End Try
     End Sub
 
