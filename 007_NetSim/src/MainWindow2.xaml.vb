@@ -385,7 +385,7 @@ Partial Public Class MainWindow2
                 mCurrentLabID = Lab.DBLabID
 
                 'CAW-801
-                Dim LabName As String
+                Dim LabName As String = mCurrentLabName
                 Try
                     LabName = mStandardDM.GetLabNameByID(Lab.DBLabID)
 
@@ -415,6 +415,8 @@ Partial Public Class MainWindow2
                         mCurrentLabGuide = mCustomDM.GetLabGuideByID(Lab.DBLabID)
                     Else
                         Application.Logger.ErrorFormat("Could not find lab in standard or custom database with GUID '{0}'.", Lab.DBLabID.ToString())
+                        mCurrentLabGuide = Nothing
+                        Return False
                     End If
                 Catch ex As Exception
                     Application.Logger.Error("There was an error fetching the lab document from the database.", ex)
@@ -430,7 +432,7 @@ Partial Public Class MainWindow2
 
                 'make sure it isn't used by other processes.
                 If mXpsViewer IsNot Nothing Then
-                    mXpsViewer.Show(mCurrentLabName, mCurrentLabGuide.Data, 0)
+                    mXpsViewer.Show(LabName, mCurrentLabGuide.Data, 0)
                 Else
                     If Common.MyUserSettings.AutoLoadExternalViewer Then
                         LaunchExternalViewerCommand.Execute(Nothing, Nothing)
@@ -658,12 +660,12 @@ Partial Public Class MainWindow2
         Dim mNewSim As Sim = GetSimFromTopology(pTopology, pFilePath)
 
         ' Saving the running topology also counts as saving the lab state. This flag is
-        ' cleared before the write is attempted.
-        If mTopologyIsRunning And pTopology.IsReadOnly Then
-            mIsUnsavedChanges = False
-        End If
-
+        ' cleared only once the write succeeds.
         If Sim.ToFile(mNewSim, pFilePath) Then
+            If mTopologyIsRunning And pTopology.IsReadOnly Then
+                mIsUnsavedChanges = False
+            End If
+
             ' The new Sim becomes the source of configs for the next save.
             pTopology.ClearHasChangesFlag()
             pTopology.TopFile = mNewSim
