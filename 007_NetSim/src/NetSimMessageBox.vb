@@ -69,7 +69,7 @@ Public NotInheritable Class NetSimMessageBox
                                 ByVal pIcon As MessageBoxImage, ByVal pDefaultResult As MessageBoxResult) As MessageBoxResult
 
 
-        Return ShowContent(pOwner, pText, pCaption, pButtons, pIcon, Nothing, "", MessageBoxResult.OK)
+        Return ShowContent(pOwner, pText, pCaption, pButtons, pIcon, Nothing, "", pDefaultResult)
     End Function
 
     Public Shared Function Show(ByVal pOwner As Window, ByVal pText As String, ByVal pCaption As String, ByVal pButtons As MessageBoxButton, _
