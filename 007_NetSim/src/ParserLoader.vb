@@ -22,6 +22,7 @@ Public Class ParserLoader
 
     Public Sub Start() Implements IThreadedOperation.Start
         mWorker = New BackgroundWorker()
+        mWorker.WorkerSupportsCancellation = True
         mWorker.RunWorkerAsync()
     End Sub
 #End Region
@@ -41,6 +42,7 @@ Public Class ParserLoader
     End Sub
 
     Private Sub mWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles mWorker.RunWorkerCompleted
+        If e.Error IsNot Nothing Then RaiseEvent ErrorOccured(e.Error.Message)
         RaiseEvent Complete()
     End Sub
 
