@@ -637,6 +637,8 @@ Partial Public Class Preferences
         'Grade Settings
         Me.GradeMissingColor = Me.mUserSettings.GradeMissingColor
         Me.GradeExtraColor = Me.mUserSettings.GradeExtraColor
+        LoadSampleGrade()
+        LoadSampleSplitGrade()
         Me.GradeShowOnlyMissing.IsChecked = 0
         Me.GradeHighlightExtra.IsChecked = 1
         Me.GradeHighlightMissing.IsChecked = 1
@@ -707,7 +709,8 @@ Partial Public Class Preferences
     End Sub
 
     Private Function TestWebProxy() As Boolean
-        Dim address As String = "http://" & Me.txtAddress.Text
+        Dim address As String = Me.txtAddress.Text
+        If Not address.StartsWith("http://") Then address = "http://" & address
         Dim username As String = Me.txtUsername.Text
         Dim password As String = Me.txtPassword.Text
         Dim domain As String = Me.txtDomain.Text
