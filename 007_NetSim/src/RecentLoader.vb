@@ -31,6 +31,7 @@ Public Class RecentLoader
 
     Public Sub Start() Implements IThreadedOperation.Start
         mWorker = New BackgroundWorker()
+        mWorker.WorkerSupportsCancellation = True
         mWorker.RunWorkerAsync()
     End Sub
 #End Region
