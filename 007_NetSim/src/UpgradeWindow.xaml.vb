@@ -45,7 +45,9 @@ Partial Public Class UpgradeWindow
         Dim win As New UpgradeWindow(message, setting)
         ' DialogResult is never set, so ShowDialog yields False whichever button closes the
         ' window.
-        Return win.ShowDialog()
+        Dim result = win.ShowDialog()
+        setting = win.IsChecked
+        Return result
     End Function
 
     Public Shared Function Show(ByVal message As String) As Boolean
