@@ -126,6 +126,7 @@ Public Class LabItemEventArgs
         Me.ID = id
         Me.Name = name
         Me.ItemType = itemType
+        Me.IsLocked = isLocked
     End Sub
 End Class
 End Namespace
