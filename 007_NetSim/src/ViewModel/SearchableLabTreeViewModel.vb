@@ -67,6 +67,7 @@ Public Class SearchableLabTreeViewModel
             ' Setting the placeholder schedules no search, so the unfiltered reload is done
             ' directly here.
             SearchText = "Search Labs"
+            If mSearchDelay IsNot Nothing Then mSearchDelay.Stop()
             SetTreeData()
         End If
     End Sub
