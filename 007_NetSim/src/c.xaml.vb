@@ -132,7 +132,7 @@ Partial Public Class MainWindow
             ElseIf lTree.DisplayName = ExpansionTreeName Then
                 lIsExpansionTreeFound = True
                 lTree.Refresh(lUserExpansionTreeSkus)
-            ElseIf lTree.DisplayName = "CCNA Courseware" Then
+            ElseIf lTree.DisplayName = CoursewareV2TreeName Then
                 lIsCcnaCoursewareTreeFound = True
                 lTree.Refresh(lUserCoursewareTree)
             ElseIf lTree.DisplayName = CoursewareV3TreeName Then
@@ -159,7 +159,7 @@ Partial Public Class MainWindow
         If lIsCcnaCoursewareTreeFound = False AndAlso lUserCoursewareTree.Count > 0 Then
             ' This also inserts at index 2. When both optional trees are added in one pass, this
             ' one ends up ahead of the expansion tree.
-            mLabTrees.Insert(2, New SearchableLabTreeViewModel("CCNA Courseware", New LabTreeDataProvider(mStandardDM, lUserCoursewareTree, lCcnaCoursewareV2TreeSkus)))
+            mLabTrees.Insert(2, New SearchableLabTreeViewModel(CoursewareV2TreeName, New LabTreeDataProvider(mStandardDM, lUserCoursewareTree, lCcnaCoursewareV2TreeSkus)))
             AddHandler mLabTrees(2).SelectedItemChanged, AddressOf LabItemSelected
             AddHandler mLabTrees(2).SelectedItemExecuted, AddressOf LabItemExecuted
             NotifyPropertyChanged("LabTrees")
@@ -202,6 +202,7 @@ Partial Public Class MainWindow
                         lLabPack = mCustomDM.GetNewLabPackForProduct(DataManagement.GetCustomRootSku)
                     Catch ex As Exception
                         NetSimMessageBox.Show(ex.ToString())
+                        lContinue = False
                     End Try
                 Case "Section"
                     ' A new section needs a selected lab pack as its parent, and a new lab needs a
@@ -720,8 +721,8 @@ Partial Public Class MainWindow
             ' give (-3,2). With both thresholds at 4 that is below both, so no drag starts.
             Dim lXDifference = mDeviceStartingPosition - lCurrentPosition
             ' A drag starts as soon as either axis reaches its threshold.
-            If Math.Abs(lXDifference.Y) < SystemParameters.MinimumHorizontalDragDistance AndAlso _
-               Math.Abs(lXDifference.X) < SystemParameters.MinimumVerticalDragDistance Then
+            If Math.Abs(lXDifference.Y) < SystemParameters.MinimumVerticalDragDistance AndAlso _
+               Math.Abs(lXDifference.X) < SystemParameters.MinimumHorizontalDragDistance Then
                 Return
             End If
 
@@ -795,7 +796,7 @@ Partial Public Class MainWindow
             Dim lXDifference As Vector = mDeviceStartingPosition - lCurrentPosition
             ' This uses strict greater-than. Movement exactly equal to a threshold starts a drag
             ' in the device tree but not here.
-            If Math.Abs(lXDifference.Y) > System.Windows.SystemParameters.MinimumHorizontalDragDistance OrElse Math.Abs(lXDifference.X) > SystemParameters.MinimumVerticalDragDistance Then
+            If Math.Abs(lXDifference.Y) > System.Windows.SystemParameters.MinimumVerticalDragDistance OrElse Math.Abs(lXDifference.X) > SystemParameters.MinimumHorizontalDragDistance Then
 
                 ' The original source is usually an element inside the list item, so the search
                 ' walks up to the ListBoxItem.
