@@ -313,6 +313,7 @@ Public Class nsApplicationUpdater
                                     End Try
 
                                 Else
+                                    _processUpdatesAndRestart = True
                                     ProcessCriticalUpdates(True)
                                     System.Threading.Thread.Sleep(1000)
                                     Exit Sub
@@ -460,13 +461,14 @@ Public Class nsApplicationUpdater
 
             DataStream.Close()
             ms.Seek(0, 0)
-            ReDim Result(ms.Length)
+            ReDim Result(ms.Length - 1)
             ms.Read(Result, 0, ms.Length)
 
             ms.Close()
 
         Catch ex As Exception
             log.Info("Problem downloading file " & URL & " :: " & ex.ToString)
+            Result = Nothing
             If ms IsNot Nothing Then
                 ms.Close()
             End If
@@ -493,6 +495,7 @@ Public Class nsApplicationUpdater
         Dim localFile As String
         Dim ReadCount As Integer
         Dim totalBytesDownloaded As Int32
+        Dim myReponse As WebResponse = Nothing
         Try
             localFile = Path.GetFileNameWithoutExtension(PathToLocalFile)
             RaiseEvent FileDownloadNameChanged(localFile)
@@ -507,7 +510,7 @@ Public Class nsApplicationUpdater
             If Proxy IsNot Nothing Then
                 request.Proxy = Proxy.Proxy
             End If
-            Dim myReponse As WebResponse = request.GetResponse
+            myReponse = request.GetResponse
             RaiseEvent FileDownLoadSizeChanges((myReponse.ContentLength / 1000)) 'Total expected KB download
             Dim DataStream As Stream = myReponse.GetResponseStream()
 
@@ -535,6 +538,9 @@ Public Class nsApplicationUpdater
             If fstream IsNot Nothing Then
                 fstream.Close()
                 fstream = Nothing
+            End If
+            If myReponse IsNot Nothing Then
+                myReponse.Close()
             End If
             RaiseEvent FileDownloadError(ex)
 
@@ -570,7 +576,7 @@ Public Class nsApplicationUpdater
     End Function
 
     Private Function createServerManifest() As List(Of nsFileInfo)
-        Dim serverFileList As List(Of nsFileInfo)
+        Dim serverFileList As New List(Of nsFileInfo)
         Dim x As New NetsimUpdaterShared.nsFileManifest
         Dim serverManiFestByteString() As Byte
         Try
