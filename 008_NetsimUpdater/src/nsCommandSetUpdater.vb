@@ -335,7 +335,7 @@ Public Class nsCommandSetUpdater
         End Function
 
         Public Overloads Function GetHashCode(ByVal obj As Product) As Integer Implements System.Collections.Generic.IEqualityComparer(Of Product).GetHashCode
-            Return obj.Key.GetHashCode
+            Return StringComparer.OrdinalIgnoreCase.GetHashCode(obj.Key)
         End Function
     End Class
 
@@ -388,6 +388,9 @@ Public Class nsCommandSetUpdater
         If results IsNot Nothing Then
             results.Close()
         End If
+        sqlCeCmd.Dispose()
+        sqlCeConn.Close()
+        sqlCeConn.Dispose()
         Return _credentials
     End Function
 
