@@ -157,7 +157,8 @@ Public Class nsLabUpdater
     End Function
 
     ''' <summary>
-    ''' Each step logs its own failure and the next step still runs. If processing fails, the
+    ''' Each step logs its own failure. If the description cannot be retrieved, the update list is
+    ''' cleared and Nothing is returned; otherwise the next step still runs. If processing fails, the
     ''' previous _updateList is returned and a MessageBox is shown, so this must run where UI is
     ''' allowed.
     ''' </summary>
@@ -195,6 +196,8 @@ Public Class nsLabUpdater
         Catch ex As Exception
             log.Info("Could not retrieve and remote db descriptors")
             log.Debug(ex.ToString())
+            _updateList = Nothing
+            Return _updateList
         End Try
 
         Try
@@ -209,8 +212,8 @@ Public Class nsLabUpdater
     End Function
 
     ''' <summary>
-    ''' Raises status 25, 50, 75, 85, then 100. A failure while serializing or installing raises
-    ''' 0. A failed download exits without raising any status. The elapsed time covers only the
+    ''' Raises status 25, 50, 75, 85, then 100. A failure while serializing, downloading or
+    ''' installing raises 0. The elapsed time covers only the
     ''' server call and is logged only on success.
     ''' </summary>
     Public Sub DownloadUpdatesBulk(ByVal updateList As List(Of List(Of String)))
@@ -234,6 +237,7 @@ Public Class nsLabUpdater
             RaiseEvent LabUpdateStatusChanged(50, "Downloading content...")
             contentBytes = _nsws.GetDBRecordsBytes(serializedUpdateList)
         Catch ex As Exception
+            RaiseEvent LabUpdateStatusChanged(0, "Error Downloading Labs")
             log.Info("Error downloading lab updates. " & ex.ToString())
             Exit Sub
         End Try
