@@ -137,6 +137,9 @@ Public Class nsProxyFormInfo
             If rdr IsNot Nothing Then
                 rdr.Close()
             End If
+            cmd.Dispose()
+            conn.Close()
+            conn.Dispose()
         End Try
         Return newPxyInfo
     End Function
