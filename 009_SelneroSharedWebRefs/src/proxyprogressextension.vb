@@ -202,7 +202,7 @@ Public Class ProgressExtension
         ' A timed report needs a positive percent that differs from the last one reported, and
         ' more than a second since the previous report.
         If currentPercent > 0 AndAlso currentPercent <> _lastPercentReported AndAlso _
-          (currentTime - _previousProgressTime) > TICKS_PER_SECOND Then
+          ((CLng(currentTime) - CLng(_previousProgressTime)) And &HFFFFFFFFL) > TICKS_PER_SECOND Then
 
             _lastPercentReported = currentPercent
             _previousProgressTime = Environment.TickCount
