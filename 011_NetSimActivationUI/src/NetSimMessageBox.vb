@@ -50,7 +50,7 @@ Public NotInheritable Class NetSimMessageBox
     ''' Every overload ends up here.
     ''' </summary>
     Public Shared Function Show(ByVal pOwner As Window, ByVal pText As String, pCaption As String, ByVal pButtons As MessageBoxButton, ByVal pIcon As MessageBoxImage, ByVal pDefaultResult As MessageBoxResult) As MessageBoxResult
-        Return ShowContent(pOwner, pText, pCaption, pButtons, pIcon, MessageBoxResult.OK)
+        Return ShowContent(pOwner, pText, pCaption, pButtons, pIcon, pDefaultResult)
     End Function
 
     ''' <summary>
