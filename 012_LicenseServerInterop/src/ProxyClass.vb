@@ -103,5 +103,6 @@ Public Class ProxyClass
             log.Info(ex.Message)
             Return ""
         End Try
+        Return ""
     End Function
 End Class
