@@ -84,6 +84,7 @@ Public Class ListUpdates
         Dim oAppNode, oCommandNode, oLabNode As System.Windows.Forms.TreeNode
 
         trvwListUpdates.Nodes.Clear()
+        _updatesAvailable = False
 
         Try
             If _nsCommandUpdater.NewCommandSetAvailable Then
@@ -137,8 +138,8 @@ Public Class ListUpdates
             lblUpdatesMessage.Text = "There are no updates available at this time."
         End If
 
-        ' Nodes are added as command set, lab, then application. The child loop below expects the
-        ' application node at index 2.
+        ' Nodes are added as command set, lab, then application. The child loop below adds to the
+        ' application node directly.
         Try
             trvwListUpdates.Nodes.Add(oCommandNode)
         Catch ex As Exception
@@ -166,7 +167,7 @@ Public Class ListUpdates
                 If Not f Is Nothing Then
                     Try
                         oFileNode = New Windows.Forms.TreeNode(f.FileName & " (" & f.FileSize & " KB)")
-                        trvwListUpdates.Nodes(2).Nodes.Add(oFileNode)
+                        oAppNode.Nodes.Add(oFileNode)
                     Catch ex As Exception
                         log.Info("Could not add file child node to tree. " & ex.ToString)
                     End Try
