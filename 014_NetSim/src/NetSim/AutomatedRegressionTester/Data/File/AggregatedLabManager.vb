@@ -31,13 +31,13 @@ Public Class AggregatedLabManager
     Next
 
     For Each script In scriptManager.NsxTestScripts
-      ' An ID already in the dictionary makes Add throw ArgumentException. This includes an ID
-      ' that also appears in NetSim or is repeated here. The constructor does not catch it.
-      _LabManagers.Add(script.ID, nsxLabManager)
+      ' An ID already in the dictionary keeps its first entry. This includes an ID
+      ' that also appears in NetSim or is repeated here.
+      If Not _LabManagers.ContainsKey(script.ID) Then _LabManagers.Add(script.ID, nsxLabManager)
     Next
 
     For Each script In scriptManager.StandAloneTestScripts
-      _LabManagers.Add(script.ID, standAloneLabManager)
+      If Not _LabManagers.ContainsKey(script.ID) Then _LabManagers.Add(script.ID, standAloneLabManager)
     Next
 
   End Sub
