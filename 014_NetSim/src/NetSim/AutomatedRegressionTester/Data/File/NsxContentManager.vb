@@ -118,6 +118,7 @@ Public Class NsxContentManager
         Try
             If _NsxDiscoveredPairs.ContainsKey(id) Then
                 Dim labPath = _NsxDiscoveredPairs(id)
+                If String.IsNullOrEmpty(labPath) Then Return Nothing
                 Dim devCount As Integer
                 Dim setupIni As New NetSim.AutomatedRegressionTester.Ini.IniFile(Path.Combine(labPath, "setup.ini"))
                 Dim topFile As New NetSim.AutomatedRegressionTester.Ini.IniFile(Path.Combine(labPath, setupIni.IniReadValue("Setup", "TopFile")))
@@ -153,6 +154,7 @@ Public Class NsxContentManager
         Try
             If _NsxDiscoveredPairs.ContainsKey(id) Then
                 Dim labPath = _NsxDiscoveredPairs(id)
+                If String.IsNullOrEmpty(labPath) Then Return Nothing
                 Dim setupIni As New NetSim.AutomatedRegressionTester.Ini.IniFile(Path.Combine(labPath, "setup.ini"))
                 Return System.IO.File.ReadAllText(Path.Combine(labPath, setupIni.IniReadValue("Setup", "TopFile")))
             End If
