@@ -36,9 +36,9 @@ Public Class NsxScriptManager
                             script = testDeserializer.ReadFile(testPath)
                             ' Name is the file name as written in the mapping, so two mappings
                             ' naming the same file yield two scripts with the same Name.
-                            script.Name = mapping.TestScriptName
-                            script.ProductType = "ExSim"
                             If script IsNot Nothing Then
+                                script.Name = mapping.TestScriptName
+                                script.ProductType = "ExSim"
                                 scripts.Add(script)
                             End If
                         Else
