@@ -35,8 +35,8 @@ Public Class TestScriptManager
                             script = testDeserializer.ReadFile(testPath)
                             ' Every script file is test.artf, so the mapping folder is used as the
                             ' script name.
-                            script.Name = mapping.Path
                             If script IsNot Nothing Then
+                                script.Name = mapping.Path
                                 scripts.Add(script)
                             End If
                         Else
