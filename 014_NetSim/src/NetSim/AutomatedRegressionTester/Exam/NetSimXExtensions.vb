@@ -3,6 +3,8 @@ Imports NetSim.AutomatedRegressionTester.Exam.NetSimXVO
 
 Namespace NetSim.AutomatedRegressionTester.Exam
 Public Module NetSimXExtensions
+    Private ReadOnly Log As log4net.ILog = log4net.LogManager.GetLogger(GetType(NetSimXExtensions))
+
     Public Class ExcelNsxQuestions
         Public Property Sku As String
         Public Property QuestionID As String
@@ -105,8 +107,7 @@ Public Module NetSimXExtensions
     End Function
 
     ''' <summary>
-    ''' Returns False when QuestionID is empty or reading setup.ini throws. In the throwing case
-    ''' returnQuestionID keeps its previous value.
+    ''' Returns False when QuestionID is empty or reading setup.ini fails; the error is logged.
     ''' </summary>
     Public Function FindQuestionIDInItemDirectory(directory As String, ByRef returnQuestionID As String) As Boolean
         Try
@@ -115,6 +116,7 @@ Public Module NetSimXExtensions
             returnQuestionID = setupIni.IniReadValue("Setup", "QuestionID")
             Return String.IsNullOrEmpty(returnQuestionID) = False
         Catch ex As Exception
+            Log.Error(ex)
 
         End Try
         Return False
