@@ -147,6 +147,10 @@ Namespace NetSim.AutomatedRegressionTester
          ' A new delegate for the same method and instance removes the handler added in the
          ' constructor. This stops output from being collected after completion.
          RemoveHandler Me._Engine.OutputMessage, New nsEngine.clsMain.OutputMessageEventHandler(AddressOf Engine_MessageReceived)
+         If Me._ThreadingTimer IsNot Nothing Then
+            Me._ThreadingTimer.Dispose()
+            Me._ThreadingTimer = Nothing
+         End If
          RaiseEvent CommandCompleted(Me, New CommandCompletedEventArgs With {
             .Command = Me._Command,
             .Result = result,
@@ -211,8 +215,10 @@ Namespace NetSim.AutomatedRegressionTester
       Private Sub ExecuteAfterWait(ByVal milliSeconds As Integer, ByVal callback As TimerCallback)
 
          ' The timer fires once because its period is Infinite. Keeping it in a field stops it
-         ' from being garbage collected before it fires. Each call replaces the previous timer.
-         Me._ThreadingTimer = New Threading.Timer(callback, New AutoResetEvent(False), milliSeconds, Threading.Timeout.Infinite)
+         ' from being garbage collected before it fires. Each call disposes and replaces the
+         ' previous timer.
+         If Me._ThreadingTimer IsNot Nothing Then Me._ThreadingTimer.Dispose()
+         Me._ThreadingTimer = New Threading.Timer(callback, Nothing, milliSeconds, Threading.Timeout.Infinite)
 
       End Sub
 
