@@ -101,9 +101,10 @@ Namespace NetSim.AutomatedRegressionTester.ViewModel
             ' replace them with the command's own values.
             Me.RetryAttempts = pCommand.PingRetries.ToString
             Me.SecondsToConverge = pCommand.SecondsToConverge.ToString
-            ' This runs after the values are copied, and it always sets the expected result to
-            ' "Success", whatever the command held.
+            ' This sets the expected result to "Success"; the next line puts back the command's
+            ' own expected result, unless it has none yet (a new ping).
             InitializeValuesToDefault()
+            If pCommand.ExpectedResult <> PingCommand.PingResultType.None Then mExpectedResult = pCommand.ExpectedResult.ToString
         End Sub
 
 #End Region
