@@ -107,7 +107,7 @@ Namespace NetSim.AutomatedRegressionTester.ViewModel
             ' The limit must be a whole number of seconds from 1 to 120, because 60 * 2 + 1 = 121
             ' is excluded. "15" and "120" pass; "0" and "121" fail. AndAlso runs CInt only when
             ' the text is numeric.
-            Return (IsNumeric(mSecondsToConverge) AndAlso CInt(mSecondsToConverge) > 0 AndAlso CInt(mSecondsToConverge) < 60 * 2 + 1)
+            Return (IsNumeric(mSecondsToConverge) AndAlso CDbl(mSecondsToConverge) > 0 AndAlso CDbl(mSecondsToConverge) < 60 * 2 + 1 AndAlso CInt(mSecondsToConverge) > 0 AndAlso CInt(mSecondsToConverge) < 60 * 2 + 1)
         End Function
 
 #End Region
