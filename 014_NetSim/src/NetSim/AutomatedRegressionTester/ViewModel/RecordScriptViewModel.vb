@@ -27,6 +27,8 @@ Namespace NetSim.AutomatedRegressionTester.ViewModel
         ''' </summary>
         Private mDeviceIndex As String = "0"
         Private mRecordCommandWindow As RecordCommandView
+        Private mCommandWindows As New Dictionary(Of RecordCommandViewModel, RecordCommandView)
+        Private mEditedCommands As New Dictionary(Of RecordCommandViewModel, BaseCommand)
         ''' <summary>
         ''' Nothing here is Guid.Empty. That is the ID written into scripts and mappings unless the
         ''' Guid constructor or Open sets a real one.
@@ -647,9 +649,9 @@ Namespace NetSim.AutomatedRegressionTester.ViewModel
             If model.IsValidCommand() Then
                 mCommands.Add(model.GetCommandRecord())
             End If
-            ' This closes whichever window ManageCommand opened last, and it runs even when the
+            ' This closes the window ManageCommand opened for this model, and it runs even when the
             ' command is invalid.
-            mRecordCommandWindow.Close()
+            CloseCommandWindow(model)
             ' The handler is detached so that a later RequestClose from this model cannot add the
             ' command twice.
             RemoveHandler model.RequestClose, AddressOf AddCommandWindowRequestClose
@@ -663,22 +665,28 @@ Namespace NetSim.AutomatedRegressionTester.ViewModel
                 ' ArgumentOutOfRangeException.
                 mCommands.Insert(Me.SelectedIndex, model.GetCommandRecord())
             End If
-            mRecordCommandWindow.Close()
+            CloseCommandWindow(model)
             RemoveHandler model.RequestClose, AddressOf InsertCommandWindowRequestClose
         End Sub
 
         Private Sub EditCommandWindowRequestClose(ByVal sender As Object, ByVal e As EventArgs)
             Dim model As RecordCommandViewModel = DirectCast(sender, RecordCommandViewModel)
             ' The index is taken before the list changes, so RemoveAt followed by Insert puts the
-            ' edited command back in the same position. If the selected command is no longer in
+            ' edited command back in the same position. If the edited command is no longer in
             ' the list, IndexOf returns -1 and RemoveAt throws.
-            Dim index As Integer = mCommands.IndexOf(mSelectedCommand)
+            Dim index As Integer = mCommands.IndexOf(mEditedCommands(model))
             If model.IsValidCommand() Then
                 mCommands.RemoveAt(index)
                 mCommands.Insert(index, model.GetCommandRecord())
             End If
-            mRecordCommandWindow.Close()
+            CloseCommandWindow(model)
             RemoveHandler model.RequestClose, AddressOf EditCommandWindowRequestClose
+        End Sub
+
+        Private Sub CloseCommandWindow(ByVal model As RecordCommandViewModel)
+            mCommandWindows(model).Close()
+            mCommandWindows.Remove(model)
+            mEditedCommands.Remove(model)
         End Sub
 
         ''' <summary>
@@ -691,6 +699,8 @@ Namespace NetSim.AutomatedRegressionTester.ViewModel
             Dim model As New RecordCommandViewModel(recorder)
             Me.mRecordCommandWindow = New RecordCommandView
             mRecordCommandWindow.DataContext = model
+            mCommandWindows(model) = mRecordCommandWindow
+            mEditedCommands(model) = command
             AddHandler model.RequestClose, handle
             mRecordCommandWindow.Show()
         End Sub
