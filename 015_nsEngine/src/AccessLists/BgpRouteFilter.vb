@@ -83,7 +83,7 @@ Friend Class AccessListEntry
     End Function
 
     Public Overrides Function GetHashCode() As Integer
-        Return MyBase.GetHashCode()
+        Return If(_filterLine, String.Empty).GetHashCode() Xor _filterType.GetHashCode()
     End Function
 
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
