@@ -338,6 +338,7 @@ Namespace AccessLists
                 _UpdateTimer.Enabled = False
                 _UpdateTimer = Nothing
                 _DebugCheckTimer.Enabled = False
+                RemoveHandler _hostProtocol.RouterIdChanged, AddressOf HostProtocolRouterIDChanged
                 _isTerminated = True
             End If
         End Sub
@@ -521,8 +522,8 @@ Namespace AccessLists
         ''' <param name="e"></param>
         ''' <remarks></remarks>
         Private Sub OpenTimerElapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles _OpenTimer.Elapsed
-            ' Exceptions are swallowed inside the timer callback. If SendOpen throws, the timer is
-            ' not re-armed and opens stop.
+            ' Exceptions are swallowed inside the timer callback. If SendOpen throws, the catch
+            ' re-arms the timer while Idle or Active.
             Try
                 If Not _isTerminated Then
 
@@ -552,6 +553,10 @@ Namespace AccessLists
                 End If
             Catch ex As Exception
                 ' should not fail!
+                If Not _isTerminated AndAlso (_state = PeerState.Idle OrElse _state = PeerState.Active) Then
+                    _OpenTimer.Interval = 5000
+                    _OpenTimer.Enabled = True
+                End If
             End Try
         End Sub
 
@@ -626,7 +631,7 @@ Namespace AccessLists
         ''' <remarks></remarks>
         Private Sub RxmitTimerElapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles _RetransmitTimer.Elapsed
 
-            Dim mycopy As New SortedList(Of Integer, UpdateMessage) ' list of updates sorted by order
+            Dim mycopy As New List(Of UpdateMessage) ' list of updates sorted by order
 
             Try
                 If Not _isTerminated Then
@@ -638,18 +643,17 @@ Namespace AccessLists
 
                         ' The outstanding updates are copied under the lock and sent outside it,
                         ' so an ack that removes an entry during a round cannot disturb the
-                        ' enumeration. SortedList.Add throws on two updates with the same
-                        ' SequenceNumber; the catch then ends the round without re-arming the
-                        ' timer.
+                        ' enumeration. The copy is then sorted by SequenceNumber.
                         For Each x As UpdateMessage In _outstandingUpdates.Values
-                            mycopy.Add(x.SequenceNumber, x)
+                            mycopy.Add(x)
                         Next
+                        mycopy.Sort(Function(a, b) a.SequenceNumber.CompareTo(b.SequenceNumber))
                     End SyncLock
 
                     ' Updates go out in ascending sequence order, whatever the dictionary order
                     ' is. After each round the one-shot timer is started again, so resends repeat
                     ' every 5000 ms until acks empty the list and stop it.
-                    For Each x As UpdateMessage In mycopy.Values
+                    For Each x As UpdateMessage In mycopy
                         If _debugFlags.Events Or _debugFlags.RibEvent Then
                             _hostProtocol.Logger.LogDebuggingFormat("BGP: re sending update to peer {0} ({1}) #{2}", Identifier, x.UpdateId, x.SequenceNumber)
 
@@ -673,6 +677,9 @@ Namespace AccessLists
                 End If
             Catch ex As Exception
                 ' should not happen
+                If Not _isTerminated Then
+                    _RetransmitTimer.Start()
+                End If
             End Try
 
         End Sub
@@ -949,12 +956,13 @@ Namespace AccessLists
 
         Protected Overridable Sub HostProtocolRouterIDChanged(ByVal sender As Object, ByVal e As RouterIdChangedEventArgs)
             ' A change is assumed whenever either ID is Nothing; otherwise the string forms are
-            ' compared. A close and a new open are sent, but this peer's own state and timers stay
-            ' as they are.
+            ' compared. A close is sent, the session is reset to Idle, and a new open is sent.
             If e.OldRouterId Is Nothing OrElse e.NewRouterId Is Nothing OrElse e.OldRouterId.ToString() <> e.NewRouterId.ToString() Then
                 SendClose()
                 _hostProtocol.Logger.LogNoticeFormat("%BGP-5-ADJCHANGE: neighbor {0} Down Router ID changed", Identifier)
                 _hostProtocol.Logger.LogNoticeFormat("%BGP_SESSION-5-ADJCHANGE: neighbor {0} IPv4 Unicast topology base removed from session  Router ID changed", Identifier)
+                OnStateToDown(DownReason.Cleared)
+                OnStateToIdle()
                 SendOpen()
             End If
         End Sub
