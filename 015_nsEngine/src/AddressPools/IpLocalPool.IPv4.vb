@@ -127,9 +127,14 @@ Namespace AddressPools
          output.AppendLine().Append("Inuse addresses:")
          If Me.mIpLocalPoolIPv4.InUseAddresses.Count > 0 Then
             For Each Address As IPv4Address In Me.mIpLocalPoolIPv4.InUseAddresses
-               ' Every in-use address is expected to have a recorded entry; a Nothing from
-               ' FindEntry here would throw.
-               output.AppendLine().AppendFormat("   {0,-19} {1}", New Object() {Address, Me.mIpLocalPoolIPv4.FindEntry(Address).SessionName})
+               ' Every in-use address is expected to have a recorded entry; one without an
+               ' entry prints the address alone.
+               gEntry = Me.mIpLocalPoolIPv4.FindEntry(Address)
+               If gEntry Is Nothing Then
+                  output.AppendLine().AppendFormat("   {0}", New Object() {Address})
+               Else
+                  output.AppendLine().AppendFormat("   {0,-19} {1}", New Object() {Address, gEntry.SessionName})
+               End If
             Next
          Else
             output.AppendLine().Append("   None")
