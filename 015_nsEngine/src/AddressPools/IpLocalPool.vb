@@ -71,7 +71,7 @@ Namespace AddressPools
       End Sub
 
       ''' <summary>
-      ''' An added range puts every address into both AllAddresses and FreeAddressList. A removed
+      ''' An added range puts every address into AllAddresses, and each one not in use into FreeAddressList. A removed
       ''' range drops its addresses from those lists and from EntriesByAddress, but leaves
       ''' InUseAddressList as it is.
       ''' </summary>
@@ -83,7 +83,11 @@ Namespace AddressPools
                ' Built once because the same addresses are appended to two lists.
                gFullRange = New List(Of TAddressFamily)(NewItem.GetAddresses)
                AllAddresses.AddRange(gFullRange)
-               FreeAddressList.AddRange(gFullRange)
+               For Each Address As TAddressFamily In gFullRange
+                  If Not InUseAddressList.Contains(Address) Then
+                     FreeAddressList.Add(Address)
+                  End If
+               Next
             Next
          End If
 
