@@ -56,6 +56,8 @@ Namespace Severities
 
             ' Reset
             Me.head = New List(Of String)
+            Me.lastLine = Nothing
+            Me.lastLineAdded = False
 
             ' Compare
             diff.Run()
@@ -95,7 +97,7 @@ Namespace Severities
             If e.Kind <> Severity.Unchanged Then
 
                 ' Add the parent line before an indented line
-                If (LTrim(e.Text) <> e.Text) And (Not Me.lastLineAdded) Then
+                If (LTrim(e.Text) <> e.Text) And (Not Me.lastLineAdded) And (Me.lastLine IsNot Nothing) Then
                     ' The parent is written at most once per block, using its own kind. An
                     ' unchanged parent gets no prefix.
                     head.Add(FormatLine(Me.lastLine))
@@ -328,7 +330,7 @@ Namespace Severities
 
             While Me.skipTail < leftEnd
                 ' Stop at left's end, at right's end or at uncommon line
-                If (Me.skipTail >= rightEnd) OrElse (Me.skipTail >= (leftEnd - skipHead)) _
+                If (Me.skipTail >= (rightEnd - skipHead)) OrElse (Me.skipTail >= (leftEnd - skipHead)) _
                     OrElse (Not Compare(Me.left(leftEnd - Me.skipTail - 1), Me.right(rightEnd - Me.skipTail - 1))) Then
                     Exit While
                 End If
@@ -346,8 +348,8 @@ Namespace Severities
         ''' <remarks></remarks>
         Private Sub BuildDiff(ByVal indexLeft As Integer, ByVal indexRight As Integer)
 
-            ' indexRight is negative only when skipHead + skipTail is larger than right's length.
-            ' The recursion then continues with 0, which reports the remaining left lines as
+            ' SanitizeTail stops before the lines skipHead covers, so indexRight is not negative
+            ' here. A negative value would continue with 0 and report the remaining left lines as
             ' deleted.
             If (indexLeft > 0) And (indexRight < 0) Then
 
