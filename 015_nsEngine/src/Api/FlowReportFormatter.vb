@@ -15,7 +15,7 @@ Module FlowReportFormatter
             If e.[interface](j).IpFlow IsNot Nothing AndAlso
             (e.[interface](j).IpFlow.EgressEnabled Or
             e.[interface](j).IpFlow.IngressEnabled) Then
-                pi &= nsEngine.[global].temp_router.[interface](j).interface_name_pretty & vbCrLf
+                pi &= e.[interface](j).interface_name_pretty & vbCrLf
                 If e.[interface](j).IpFlow.IngressEnabled Then
                     pi &= "  ip flow ingress" & vbCrLf
                 End If
