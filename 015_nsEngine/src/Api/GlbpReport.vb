@@ -69,24 +69,25 @@ Module GlbpReport
     Public Function BuildGlbpSummary(router As nsEngine.global.router_type) As String
         Dim str As String = String.Empty
         Dim int As Integer
-        Dim temp_interface() As nsEngine.global.int_type
+        Dim temp_interface(0) As nsEngine.global.int_type
         Try
-            ' Interfaces are read from nsEngine.global.temp_router starting at 1, so slot 0 of
+            ' Interfaces are read from router starting at 1, so slot 0 of
             ' temp_interface is never filled.
-            For int = 1 To nsEngine.global.temp_router.number_of_interfaces +
-            nsEngine.global.temp_router.number_of_Created_Interfaces
+            For int = 1 To router.number_of_interfaces +
+            router.number_of_Created_Interfaces
                 ReDim Preserve temp_interface(int)
                 'Copy the interface with the data from a global array
                 Dim index As Integer = temp_interface.Length - 1
                 ' Vlan interfaces are inserted before the first placed vlan with a higher number.
                 ' Other interfaces keep their order. For example, Vlan20 then Vlan10 ends as
                 ' Vlan10, Vlan20.
-                If nsEngine.global.temp_router.interface(int).interface_name_pretty.ToLower.Contains("vlan") Then
+                If router.interface(int).interface_name_pretty IsNot Nothing AndAlso
+                router.interface(int).interface_name_pretty.ToLower.Contains("vlan") Then
                     ' The bound stops before the slot just added by ReDim, which is still empty.
                     For int2 = 1 To temp_interface.Length - 2
                         If temp_interface(int2).interface_name_pretty IsNot Nothing AndAlso
                         temp_interface(int2).interface_name_pretty.ToLower.Contains("vlan") AndAlso
-                        temp_interface(int2).vlan > nsEngine.global.temp_router.interface(int).vlan Then
+                        temp_interface(int2).vlan > router.interface(int).vlan Then
                             'We have found an interface with a higher vlan. We should put current at this position
                             index = int2
                             Exit For
@@ -99,10 +100,11 @@ Module GlbpReport
                     ' upward does not overwrite entries before they move.
                     Array.Copy(temp_interface, index, temp_interface, index + 1, (temp_interface.Length - 1) - index)
                 End If
-                temp_interface(index) = nsEngine.global.temp_router.interface(int)
+                temp_interface(index) = router.interface(int)
             Next
-        Catch
-
+        Catch ex As Exception
+            Dim a As String = ex.ToString : Dim b As String = "BuildGlbpSummary"
+            nsEngine.global.LogError(a, b)
         End Try
         ' The header spacing gives columns of 12, 5, 4, 4, 9, 16 and 16 characters. Keep it in
         ' step with the FormatString widths below.
@@ -248,7 +250,7 @@ Module GlbpReport
             Return "Speak"
         ElseIf HasIP And Not Up Then
             Return "Init"
-        ElseIf Up And Not HasIP Then
+        Else
             Return "Disabled"
         End If
 
