@@ -72,6 +72,9 @@ Namespace Api
         Public Function ParseSingleInterface(ByVal text As String) As Boolean
 
             mResults.Clear()
+            If Not String.IsNullOrEmpty(text) Then
+                text = NormalizePortChannel(text.ToLower())
+            End If
 
             Return AddInterface(text, mResults)
 
@@ -89,6 +92,8 @@ Namespace Api
                     candidates.Add(candidate)
                 End If
             Next
+
+            If candidates.Count = 0 Then Return False
 
             If candidates.Count = 1 Then
                 ' Example: "gi1/0" has the prefix "gi", which leaves "1/0" and gives
@@ -145,7 +150,7 @@ Namespace Api
             Dim expanded As New List(Of String)
 
             If Not AddInterface(parts(0), expanded) Then Return False
-            ' AddInterface reports success even when the prefix matched no type or several types.
+            ' AddInterface reports success even when the prefix matched several types.
             ' An empty list is the only sign that the start of the range was not recognised.
             If expanded.Count = 0 Then Return False
 
