@@ -186,7 +186,7 @@ bye:
                                         Call OspfCommandHandler.OspfAddressChanged2(device, device.rtr.OspfV3, i, "")
                                     End If
                                     If Not String.IsNullOrEmpty(packet.ipv6_router_advertisement.cut) Then
-                                        IP_Functions.AddIPNameServer(temp_router, New IPv6Address(packet.ipv6_router_advertisement.cut))
+                                        IP_Functions.AddIPNameServer(device, New IPv6Address(packet.ipv6_router_advertisement.cut))
                                     End If
 
                                     If Not String.IsNullOrEmpty(packet.ipv6_router_advertisement.cuu) Then
