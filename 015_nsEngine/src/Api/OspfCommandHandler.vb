@@ -103,6 +103,7 @@ Namespace Api
                         wildcard = command.cmds(3)
                     Else
                         Invalid_Input()
+                        Exit Select
                     End If
 
                     If IPv4Address.IsValidAddress(command.cmds(2)) And IsNumeric(command.cmds(5)) Then
