@@ -92,9 +92,9 @@ Namespace App.IpsecProfiles
         ''' <param name="e"></param>
         ''' <remarks></remarks>
         Public Sub OnTransformSetDeleted(ByVal sender As Object, ByVal e As TransformSetEventArgs)
-            ' Removes only the first matching name, and does nothing if the profile doesn't use
+            ' Removes every matching name, and does nothing if the profile doesn't use
             ' that set.
-            _transformSets.Remove(e.TransformSet.Name)
+            _transformSets.RemoveAll(Function(n) String.Equals(n, e.TransformSet.Name))
         End Sub
     End Class
 #End Region
