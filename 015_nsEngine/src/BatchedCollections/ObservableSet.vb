@@ -91,9 +91,10 @@ Class BatchedSortedCollection(Of T) : Implements IBatchedCollection(Of T)
     End Sub
 
     Public Overridable Function Remove(ByVal item As T) As Boolean Implements ICollection(Of T).Remove
+        Dim lWasPresent As Boolean = mItems.Contains(item)
         RemovePending(item, True)
-        ' Always returns False, even when the item was removed.
-        Return False
+        ' Returns whether the item was present in the pending items.
+        Return lWasPresent
     End Function
 
     Public Function GetCommittedEnumerator() As System.Collections.Generic.IEnumerator(Of T)
