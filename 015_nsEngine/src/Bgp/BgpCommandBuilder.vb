@@ -118,9 +118,9 @@ Namespace Bgp
                 builder.AppendLine().AppendFormat(" neighbor {0} update-source {1}", _neighbor.Neighbor.ToString(), _neighbor.UpdateSource.ToString())
             End If
 
-            ' One timers line holds keepalive then holdtime, and it is written when either one is
+            ' One timers line holds keepalive then holdtime, and it is written when both are
             ' set.
-            If (_neighbor.Keepalive IsNot Nothing OrElse _neighbor.Holdtime IsNot Nothing) Then
+            If (_neighbor.Keepalive IsNot Nothing AndAlso _neighbor.Holdtime IsNot Nothing) Then
                 builder.AppendLine().AppendFormat(" neighbor {0} timers {1} {2}", _neighbor.Neighbor.ToString(), _neighbor.Keepalive.ToString(), _neighbor.Holdtime.ToString())
             End If
 
