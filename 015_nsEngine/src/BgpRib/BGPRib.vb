@@ -418,6 +418,9 @@ Namespace BgpRib
 
         Private ReadOnly Property IRouteAttributes_RouteSourceAddress() As IPv4Address Implements RouteFilters.IRouteAttributes.RouteSourceAddress
             Get
+                If Me.LearnedFromPeer Is Nothing Then
+                    Return New IPv4Address("0.0.0.0")
+                End If
                 Return Me.LearnedFromPeer.Neighbor
             End Get
         End Property
@@ -554,13 +557,17 @@ Namespace BgpRib
             End If
 
             '.10. Lowest router ID of advertising BGP router
-            Dim router_id As Integer = x.LearnedFromPeer.RouterId.CompareTo(y.LearnedFromPeer.RouterId)
+            Dim x_router_id As IPv4Address = If(x.LearnedFromPeer Is Nothing, New IPv4Address("0.0.0.0"), x.LearnedFromPeer.RouterId)
+            Dim y_router_id As IPv4Address = If(y.LearnedFromPeer Is Nothing, New IPv4Address("0.0.0.0"), y.LearnedFromPeer.RouterId)
+            Dim router_id As Integer = x_router_id.CompareTo(y_router_id)
             If router_id <> 0 Then
                 Return router_id
             End If
 
             '.11. Lowest neighbor address of session
-            Return x.LearnedFromPeer.Neighbor.CompareTo(y.LearnedFromPeer.Neighbor)
+            Dim x_neighbor As IPv4Address = If(x.LearnedFromPeer Is Nothing, New IPv4Address("0.0.0.0"), x.LearnedFromPeer.Neighbor)
+            Dim y_neighbor As IPv4Address = If(y.LearnedFromPeer Is Nothing, New IPv4Address("0.0.0.0"), y.LearnedFromPeer.Neighbor)
+            Return x_neighbor.CompareTo(y_neighbor)
         End Function
     End Class
 End Namespace
