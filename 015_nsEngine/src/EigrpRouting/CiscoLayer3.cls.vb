@@ -101,7 +101,7 @@ Partial Friend Module EigrpFunctions
             ' A zero sum would make the K5 division below divide by zero. Reliability is forced to
             ' 255 and k4 to 0, since both assignments belong to the single-line If.
             If reliability + k4 = 0 Then reliability = 255 : k4 = 0
-            Dim reliabilityFactor As Integer
+            Dim reliabilityFactor As Double
             If k5 = 0 Then
                 reliabilityFactor = 1
             Else
@@ -486,7 +486,7 @@ L0:
             End If
 
             Dim routeTotal As Integer
-            If routes Is Nothing Then routeTotal = 1 Else routeTotal = UBound(routes) + 1
+            If routes Is Nothing Then routeTotal = 0 Else routeTotal = UBound(routes) + 1
             Dim aNetwork() As String, sMask(2) As String
             ' sMask is indexed by class (0 = A, 1 = B, 2 = C) and is read only when auto-summary
             ' is on.
