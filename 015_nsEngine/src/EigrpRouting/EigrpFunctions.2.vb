@@ -433,6 +433,9 @@ Partial Module EigrpFunctions
 
                         ' Count is read after NeighborDown has run for each match.
                         If count > 0 Then
+                            ' After one match the last slot holds a copy of an entry already
+                            ' moved down, so dropping it keeps the survivors in their order.
+                            Router.rtr.eigrp_neighbors(EigrpAS).RemoveAt(Router.rtr.eigrp_neighbors(EigrpAS).Count - 1)
                             If Router.rtr.eigrp_neighbors(EigrpAS).Count = 0 Then
                                 RemoveActiveRoutesAS2(Router, EigrpAS)
                             End If
@@ -440,9 +443,6 @@ Partial Module EigrpFunctions
                             If Router.rtr.eigrp_neighbors(EigrpAS).Count = 0 Then
                                 Router.rtr.eigrp_neighbors(EigrpAS).Clear()
                             Else
-                                ' After one match the last slot holds a copy of an entry already
-                                ' moved down, so dropping it keeps the survivors in their order.
-                                Router.rtr.eigrp_neighbors(EigrpAS).RemoveAt(Router.rtr.eigrp_neighbors(EigrpAS).Count - 1)
                                 BroadcastEigrpPacketAS3(Router, EigrpAS, "QUERY", True, "")
                                 BroadcastEigrpPacketAS3(Router, EigrpAS, "UPDATE", True, "")
                             End If
@@ -511,6 +511,7 @@ Partial Module EigrpFunctions
                     Next
 
                     If count > 0 Then
+                        Router.rtr.eigrp_neighbors(EigrpAS).RemoveAt(Router.rtr.eigrp_neighbors(EigrpAS).Count - 1)
                         If Router.rtr.eigrp_neighbors(EigrpAS).Count = 0 Then
                             RemoveActiveRoutesAS2(Router, EigrpAS)
                         End If
@@ -518,7 +519,6 @@ Partial Module EigrpFunctions
                         If Router.rtr.eigrp_neighbors(EigrpAS).Count = 0 Then
                             Router.rtr.eigrp_neighbors(EigrpAS).Clear()
                         Else
-                            Router.rtr.eigrp_neighbors(EigrpAS).RemoveAt(Router.rtr.eigrp_neighbors(EigrpAS).Count - 1)
                             BroadcastEigrpPacketAS3(Router, EigrpAS, "QUERY", True, "")
                             BroadcastEigrpPacketAS3(Router, EigrpAS, "UPDATE", True, "")
                         End If
