@@ -181,6 +181,7 @@ ContinueIpProcess:
                         InverseMask = InvertMask(wildcard)
                     Else
                         Invalid_Input()
+                        Exit Sub
                     End If
                 Else
                     InverseMask = wildcard
@@ -271,6 +272,7 @@ NextStep:
                         wCard = InvertMask(wildcard)
                     Else
                         Invalid_Input()
+                        Exit Sub
                     End If
                 Else
                     wCard = wildcard
@@ -303,6 +305,7 @@ NextStep:
             Exit Sub
 NextStep:
 
+            wCard = router.rtr.eigrp_network_wcards(asIndex, c)
             router.rtr.eigrp_networks(asIndex, c) = ""
             router.rtr.eigrp_network_wcards(asIndex, c) = ""
 
@@ -704,7 +707,9 @@ NextStep:
                     If expiredCount > 0 Then
                         ' The list is trimmed at the tail after compaction, and QUERY and UPDATE
                         ' go out once per AS rather than once per expired neighbor.
-                        router.rtr.eigrp_neighbors(i).RemoveAt(router.rtr.eigrp_neighbors(i).Count - 1)
+                        For e As Integer = 1 To expiredCount
+                            router.rtr.eigrp_neighbors(i).RemoveAt(router.rtr.eigrp_neighbors(i).Count - 1)
+                        Next
                         BroadcastEigrpPacketAS3(router, i, "QUERY", True, "")
                         BroadcastEigrpPacketAS3(router, i, "UPDATE", True, "")
                     End If
