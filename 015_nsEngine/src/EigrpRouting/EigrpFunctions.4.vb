@@ -232,9 +232,9 @@ Partial Module EigrpFunctions
                                         protocol = "D"
                                     End If
 
-                                    ' pid_list was filled in the same order as routes, so entry i
+                                    ' pid_list was filled in the same order as routes, so entry i + 1
                                     ' is the AS index that the route at position i came from.
-                                    adThreshold = CShort(GetAdministrativeDistance(rtr, pid_list.Item(i), routes(i)))
+                                    adThreshold = CShort(GetAdministrativeDistance(rtr, pid_list.Item(i + 1), routes(i)))
 
                                     Dim NextHop As String = curRoute.Successors(j).NextHopAddress
 
@@ -284,12 +284,12 @@ Partial Module EigrpFunctions
 
                             ' A variance of 1 installs only the successors above. Any other value
                             ' also installs feasible successors within the threshold.
-                            If Not rtr.rtr.eigrp_variance(pid_list.Item(i)) = 1 Then
+                            If Not rtr.rtr.eigrp_variance(pid_list.Item(i + 1)) = 1 Then
 
                                 ' Variance scales the best feasible distance into a ceiling for
                                 ' extra paths. For example, variance 2 with an FD of 1000 installs
                                 ' any remaining feasible successor whose FD is 2000 or less.
-                                Dim variancethreshold As Integer = rtr.rtr.eigrp_variance(pid_list.Item(i)) * curRoute.FeasibleDistance
+                                Dim variancethreshold As Integer = rtr.rtr.eigrp_variance(pid_list.Item(i + 1)) * curRoute.FeasibleDistance
 
                                 ' j equals SuccessorsCount once the successor loop ends, so the
                                 ' first SuccessorsCount entries of FeasibleSuccessors are skipped
@@ -419,6 +419,8 @@ Partial Module EigrpFunctions
         For i As Integer = 0 To rtr.rtr.eigrp_AS.Count - 1
 
             Dim found As Boolean = False
+
+            If rtr.rtr.eigrp_Topology(i).mEigrpRoutes Is Nothing Then Continue For
 
             For j As Integer = 0 To rtr.rtr.eigrp_Topology(i).mEigrpRoutes.Count - 1
 
@@ -997,7 +999,7 @@ Partial Module EigrpFunctions
                 ' PHASE 2
                 ' CLEARS ROUTE TABLE.
 
-                rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes.Clear()
+                If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes IsNot Nothing Then rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes.Clear()
 
                 ' PHASE 3
                 ' GET NEW ROUTES IN NEIGHBORS
