@@ -47,6 +47,7 @@ Partial Module EigrpFunctions
                 InterfaceDownAS(router, interfaceIndex, asIndex, True, "summary")
 
                 ' Look for the best route so far
+                network = summary.mNetwork
                 Dim subnetIndex As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, network, subnetMask)
                 ' A topology summary is added only when no entry for this network and mask exists
                 ' yet.
@@ -314,7 +315,7 @@ Partial Module EigrpFunctions
                                     Dim subnetIndex As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, classfulNetwork, masks(index))
                                     ' Skips the case where the lost route is itself the classful
                                     ' summary.
-                                    If subnetIndex <> routeIndex Then
+                                    If subnetIndex <> -1 AndAlso subnetIndex <> routeIndex Then
                                         Dim indexList As String = classfulRoutes.Item(classfulNetwork).ToString
                                         Dim indexes() As String
                                         indexes = Split(indexList, ":")
@@ -414,12 +415,12 @@ Partial Module EigrpFunctions
                     Dim match As Boolean
                     match = routeMap.ApplyToUpdate(currentInfo.Route)
                     If match = True And currentInfo.Redistributed = False Then
-                        AddRouteToEigrpTopologyTable2(router, currentInfo.LegacyRoute.outgoing_interface_number, asIndex, "Redistributed", "External", "0.0.0.0", currentInfo.Route.Delay, currentInfo.Route.Metric, currentInfo.Route.Mtu, 0, currentInfo.Route.Reliability, currentInfo.Route.Load, currentInfo.Route.NetworkAddress.Address.ToString, currentInfo.Route.NetworkAddress.Mask.ToString_Renamed(), nsEngine.Common.ConvertSubnetMaskToWildcardMask(currentInfo.Route.NetworkAddress.Mask.ToString_Renamed()), currentInfo.LegacyRoute.AS_Number, CStr(currentInfo.LegacyRoute.originating_router), currentInfo.LegacyRoute.metric1, currentInfo.LegacyRoute.Protocol, currentInfo.Route.Tag.Value)
+                        AddRouteToEigrpTopologyTable2(router, currentInfo.LegacyRoute.outgoing_interface_number, asIndex, "Redistributed", "External", "0.0.0.0", currentInfo.Route.Delay, currentInfo.Route.Metric, currentInfo.Route.Mtu, 0, currentInfo.Route.Reliability, currentInfo.Route.Load, currentInfo.Route.NetworkAddress.Address.ToString, currentInfo.Route.NetworkAddress.Mask.ToString_Renamed(), nsEngine.Common.ConvertSubnetMaskToWildcardMask(currentInfo.Route.NetworkAddress.Mask.ToString_Renamed()), currentInfo.LegacyRoute.AS_Number, CStr(currentInfo.LegacyRoute.originating_router), currentInfo.LegacyRoute.metric1, currentInfo.LegacyRoute.Protocol, currentInfo.Route.Tag.GetValueOrDefault())
                         currentInfo.Redistributed = True
                         newRoutes = True
                     ElseIf match = False And currentInfo.Redistributed = True Then
                         Dim networkIndex As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, currentInfo.Route.NetworkAddress.Address.ToString, currentInfo.Route.NetworkAddress.Mask.ToString_Renamed())
-                        router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(networkIndex).UpdateLink("0.0.0.0", currentInfo.Route.OutInterfaceName, 0, 2147483468, 0, 2147483468, 0, 2147483468, 2147483468, "Redistributed", currentInfo.Route.Tag.Value)
+                        router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(networkIndex).UpdateLink("0.0.0.0", currentInfo.Route.OutInterfaceName, 0, 2147483468, 0, 2147483468, 0, 2147483468, 2147483468, "Redistributed", currentInfo.Route.Tag.GetValueOrDefault())
                         ' The entry is removed only when no link remains, so paths learned
                         ' elsewhere keep it.
                         If router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(networkIndex).AllLinksCount = 0 Then
@@ -557,17 +558,17 @@ Partial Module EigrpFunctions
                             tmpMetricTag = tmpMetric.Tag.Value
                         End If
                         Dim currentSubnetIndex As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, routeUpdate.route, subnetMask)
-                        If currentSubnetIndex <> -1 Then
-                            ' The tracking entry is dropped only when the route is present in the
-                            ' topology table.
-                            If String.IsNullOrEmpty(rip_command.Route_Map) = False Then
-                                If router.EigrpRouteMapRedistribution.ContainsKey(rip_command.Route_Map) = True Then
-                                    If router.EigrpRouteMapRedistribution.Item(rip_command.Route_Map).Routes.ContainsKey(tmpMetric) = True Then
-                                        ' The element has been previously rejected - remove it from the tracking list
-                                        router.EigrpRouteMapRedistribution.Item(rip_command.Route_Map).Routes.Remove(tmpMetric)
-                                    End If
+                        ' The tracking entry is dropped whether or not the route is present in
+                        ' the topology table.
+                        If String.IsNullOrEmpty(rip_command.Route_Map) = False Then
+                            If router.EigrpRouteMapRedistribution.ContainsKey(rip_command.Route_Map) = True Then
+                                If router.EigrpRouteMapRedistribution.Item(rip_command.Route_Map).Routes.ContainsKey(tmpMetric) = True Then
+                                    ' The element has been previously rejected - remove it from the tracking list
+                                    router.EigrpRouteMapRedistribution.Item(rip_command.Route_Map).Routes.Remove(tmpMetric)
                                 End If
                             End If
+                        End If
+                        If currentSubnetIndex <> -1 Then
                             'Unregistration
                             ' Try to find another path that can reach this destination (instead of just deleting it)
                             router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(currentSubnetIndex).UpdateLink("0.0.0.0", routeUpdate.outgoing_interface, 0, 2147483468, 0, 2147483468, 0, 2147483468, 2147483468, "Redistributed", tmpMetricTag)
