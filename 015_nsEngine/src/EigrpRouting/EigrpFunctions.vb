@@ -129,7 +129,7 @@ Partial Module EigrpFunctions
                         packet.Eigrp.mRoutesCount = UBound(packet.Eigrp.mRoutes)
                     End If
 
-                    If r.rtr.eigrp_AS(AS_index).AddressFamily = ChecksumMode.IPv6 Then   'In IPv6 we need to alter the Next-Hop contained within the routes when sending routing updates.
+                    If r.rtr.eigrp_AS(AS_index).AddressFamily = ChecksumMode.IPv6 AndAlso packet.Eigrp.mRoutes IsNot Nothing Then   'In IPv6 we need to alter the Next-Hop contained within the routes when sending routing updates.
                         ' The next-hop-self flag is read from the interface FindIpv6InterfaceIndex
                         ' returns. The address written is still the sending interface's own
                         ' link-local.
@@ -375,7 +375,7 @@ Partial Module EigrpFunctions
                         Eigrp_Packet.mRoutesCount = UBound(Eigrp_Packet.mRoutes)
                     End If
 
-                    If r.rtr.eigrp_AS(AS_index).AddressFamily = ChecksumMode.IPv6 Then   'In IPv6 we need to alter the Next-Hop contained within the routes when sending routing updates.
+                    If r.rtr.eigrp_AS(AS_index).AddressFamily = ChecksumMode.IPv6 AndAlso Eigrp_Packet.mRoutes IsNot Nothing Then   'In IPv6 we need to alter the Next-Hop contained within the routes when sending routing updates.
                         Dim index = FindIpv6InterfaceIndex(r, interface_index)
                         For i = 0 To Eigrp_Packet.mRoutes.Count - 1
                             If Not (r.interface(index).eigrp_next_hop_self(AS_index) OrElse Eigrp_Packet.mRoutes(i).mNextHop = "0.0.0.0" OrElse LCase(Eigrp_Packet.mRoutes(i).mNextHop) = "connected" OrElse LCase(Eigrp_Packet.mRoutes(i).mNextHop) = "redistributed") Then Continue For
@@ -562,7 +562,7 @@ Partial Module EigrpFunctions
             If as_index >= 0 And as_index < r.rtr.eigrp_AS.Count Then
                 'Default option -> passive interface default overrides the >specified< passive interfaces
                 If r.rtr.eigrp_passive_interface_default(as_index) = PassiveDefault.Disabled Then
-                    If Not (InStr(1, r.rtr.eigrp_Passive_interfaces(as_index), r.interface(interface_index).interface_name_pretty) <> 0) Then
+                    If Not (InStr(1, "," & r.rtr.eigrp_Passive_interfaces(as_index), "," & r.interface(interface_index).interface_name_pretty & ",") <> 0) Then
                         ' Only neighbors on this interface get a goodbye, and they get it before
                         ' the interface is listed as passive.
                         For j = 0 To r.rtr.eigrp_neighbors(as_index).Count - 1
