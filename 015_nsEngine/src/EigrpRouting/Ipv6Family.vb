@@ -50,7 +50,7 @@ Friend Class Ipv6Family
     Public ReadOnly Property MulticastAddress() As String Implements IRouterConfigurator.MulticastAddress, IRouterConfigurator.multicast_address, IRouterConfigurator.DestinationAddress
         Get
             ' The IPv6 link-local multicast group reserved for EIGRP routers.
-            Return "FF02::10"
+            Return "FF02::A"
         End Get
     End Property
 
