@@ -263,7 +263,7 @@ Namespace EigrpRouting
                                     ' is what later lets the A-to-P case below drop the route.
                                     If prevCode = "P" And router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).Code = "A" Then
                                         router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).QueryOriginatedByMe = True
-                                        OnEigrpRouteLost(router, asIndex, routeIndex - 1)
+                                        OnEigrpRouteLost(router, asIndex, routeIndex)
                                     ElseIf prevCode = "A" And router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).Code = "P" And router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).FeasibleDistance = 2147483468 AndAlso router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).QueryOriginatedByMe Then
                                         router.rtr.eigrp_Topology(asIndex).mEigrpRoutes.RemoveAt(routeIndex)
                                     End If
@@ -376,9 +376,9 @@ Namespace EigrpRouting
                                     If LCase(.protocol_state) = "up" Then
                                         ' Every AS without a router ID takes this address, not
                                         ' only asIndex, and only while the interface protocol
-                                        ' state is "up" (case ignored).
+                                        ' state is "up" (case ignored) and the address is IPv4.
                                         For idIndex = 0 To router.rtr.eigrp_AS.Count() - 1
-                                            If router.rtr.eigrp_running_router_id(idIndex) Is Nothing Then
+                                            If router.rtr.eigrp_running_router_id(idIndex) Is Nothing AndAlso Not .ip_Address.Contains(":") Then
                                                 router.rtr.eigrp_running_router_id(idIndex) = New IPv4Address(.ip_Address)
                                             End If
                                         Next
