@@ -268,6 +268,9 @@ Partial Public Class IpsecTunnel
 
     Public Sub ApplyModeEvent(ByVal pOption As TunnelModeOption)
         If pOption.Negated Then
+            If _connectionState = ConnectionState.Multipoint Then
+                _peerSink = New PointToPointTunnelHandler(_encapsulator, Me)
+            End If
             TunnelMode = ConnectionState.PointToPoint
         ElseIf Not String.IsNullOrEmpty(_destination) AndAlso pOption.Mode = ConnectionState.Multipoint Then
             RaiseMessage("The tunnel destination must be unconfigured before setting this mode")
