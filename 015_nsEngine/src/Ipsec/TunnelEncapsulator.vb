@@ -132,6 +132,7 @@ Public Class MulticastTunnelHandler
         Dim encapsulatedPacket As NetworkPacket = Nothing
         Dim tunnelPacket As DataPacket = packet
         Dim deencapsulatedResults As EncapsulationResult = m_Encapsulator.Decapsulate(tunnelPacket.Data, encapsulatedPacket)
+        If Not deencapsulatedResults.Success Then Return
 
         ' An NHRP resolution request drops the sender's peer entry by source address before the
         ' packet reaches the policy.
@@ -211,6 +212,7 @@ Public Class PointToPointTunnelHandler
         ' check if these the right GRE endpoints
         If Not (tunnelPacket.Source.ToString = m_Tunnel.PeerAddress.ToString) Then Return
         Dim deencapsulatedResults As EncapsulationResult = m_Encapsulator.Decapsulate(tunnelPacket.Data, encapsulatedPacket)
+        If Not deencapsulatedResults.Success Then Return
 
 
         m_Tunnel.Policy.__n4e7522aeff82775b2e7dc3b0(encapsulatedPacket)
