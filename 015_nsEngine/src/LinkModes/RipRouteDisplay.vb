@@ -116,8 +116,11 @@ Friend Class RipRouteDisplay : Implements Api.CommandBase
             If x Is y Then
                 Return 0
             End If
-            ' Orders by network address and breaks ties by mask.
+            ' Orders by network address, breaks ties by mask, then puts learned routes first.
             If x.NetworkAddress.Address.CompareTo(y.NetworkAddress.Address) = 0 Then
+                If x.NetworkAddress.Mask.CompareTo(y.NetworkAddress.Mask) = 0 Then
+                    Return (TypeOf y Is LearnedRoute(Of IPv4Subnet)).CompareTo(TypeOf x Is LearnedRoute(Of IPv4Subnet))
+                End If
                 Return x.NetworkAddress.Mask.CompareTo(y.NetworkAddress.Mask)
             Else
                 Return x.NetworkAddress.Address.CompareTo(y.NetworkAddress.Address)
