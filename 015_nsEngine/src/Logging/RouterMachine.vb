@@ -410,10 +410,9 @@ Namespace Logging
 #Region "Interface"
 
         Public Function Format() As String Implements ILogPrefix.Format
-            ' The uptime is the simulation time minus the router's BootTime, in seconds. CShort
-            ' bounds that difference to -32768..32767 seconds, about 9 hours 6 minutes, and a
-            ' larger value raises OverflowException before any prefix is built.
-            Dim uptime As TimeSpan = TimeSpan.FromSeconds(CShort(nsEngine.[global].Krang_Time - m_Device.BootTime))
+            ' The uptime is the simulation time minus the router's BootTime, in seconds. CDbl
+            ' passes that difference to TimeSpan.FromSeconds without narrowing it.
+            Dim uptime As TimeSpan = TimeSpan.FromSeconds(CDbl(nsEngine.[global].Krang_Time - m_Device.BootTime))
             Dim logHeader As String
             ' Under one day the prefix is hours, minutes and seconds with a trailing colon and
             ' space, so 3725 seconds prints "01:02:05: ". From one day up to a week it is days and
