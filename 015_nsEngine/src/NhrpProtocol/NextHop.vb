@@ -53,6 +53,8 @@ Namespace NhrpProtocol
         ''' <remarks></remarks>
         Private _KeepAliveTimer As System.Timers.Timer
 
+        Private ReadOnly _KeepAliveLock As New Object()
+
 #End Region
 
 #Region "Events"
@@ -102,8 +104,10 @@ Namespace NhrpProtocol
         ''' the flag up at its next tick.
         ''' </summary>
         Public Sub StartKeepAlive()
-            _IsKeepAlivePending = True
-            StartKeepAliveTimer()
+            SyncLock _KeepAliveLock
+                _IsKeepAlivePending = True
+                StartKeepAliveTimer()
+            End SyncLock
         End Sub
 
         Public Sub MarkSuppressed()
@@ -195,12 +199,14 @@ Namespace NhrpProtocol
         ''' t=120 and stops at t=240 unless called again.
         ''' </summary>
         Private Sub KeepAliveTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
-            If _IsKeepAlivePending Then
-                _IsKeepAlivePending = False
-                _KeepAliveTimer.Start()
-            Else
-                StopKeepAliveTimer()
-            End If
+            SyncLock _KeepAliveLock
+                If _IsKeepAlivePending Then
+                    _IsKeepAlivePending = False
+                    _KeepAliveTimer.Start()
+                Else
+                    StopKeepAliveTimer()
+                End If
+            End SyncLock
         End Sub
 
         Private Sub StopKeepAliveTimer()
