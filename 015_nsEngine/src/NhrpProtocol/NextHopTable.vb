@@ -36,7 +36,9 @@ Namespace NhrpProtocol
         ''' Expired event twice.
         ''' </summary>
         Public Sub AddNextHop(ByVal hop As NextHop)
-            _NextHops.Add(hop)
+            SyncLock _NextHops
+                _NextHops.Add(hop)
+            End SyncLock
             AddHandler hop.Expired, AddressOf NextHop_Expired
             OnNextHopAdded(New NextHopEventArgs(hop))
         End Sub
@@ -46,8 +48,11 @@ Namespace NhrpProtocol
         ''' no second NextHopRemoved.
         ''' </summary>
         Public Sub RemoveNextHop(ByVal hop As NextHop)
-            If _NextHops.Contains(hop) Then
-                _NextHops.Remove(hop)
+            Dim removed As Boolean
+            SyncLock _NextHops
+                removed = _NextHops.Remove(hop)
+            End SyncLock
+            If removed Then
                 RemoveHandler hop.Expired, AddressOf NextHop_Expired
                 OnNextHopRemoved(New NextHopEventArgs(hop))
             End If
@@ -77,15 +82,19 @@ Namespace NhrpProtocol
 #Region "IEnumerable Implementation"
 
         ''' <summary>
-        ''' Enumerates the live list. Adding or removing during a For Each throws
-        ''' InvalidOperationException.
+        ''' Enumerates a copy of the list taken when the enumeration starts. Hops added or removed
+        ''' during a For Each are not reflected in it.
         ''' </summary>
         Private Function GetEnumerator() As IEnumerator(Of NextHop) Implements IEnumerable(Of NextHop).GetEnumerator
-            Return _NextHops.GetEnumerator()
+            SyncLock _NextHops
+                Return New List(Of NextHop)(_NextHops).GetEnumerator()
+            End SyncLock
         End Function
 
         Private Function GetNonGenericEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _NextHops.GetEnumerator()
+            SyncLock _NextHops
+                Return New List(Of NextHop)(_NextHops).GetEnumerator()
+            End SyncLock
         End Function
 
 #End Region
