@@ -185,6 +185,9 @@ Namespace NhrpProtocol
 
             Dim message As NhsServerMessage
             Dim serverMessage As NhsServerMessage = TryCast(e, NhsServerMessage)
+            If serverMessage Is Nothing Then
+                Return
+            End If
             Dim server As NhsAddressedServer = DirectCast(serverMessage.Server, NhsAddressedServer)
 
             ' A negated message is rebuilt around the instance already held in NextHopServers, so
@@ -347,13 +350,22 @@ Namespace NhrpProtocol
         End Sub
 
         ''' <summary>
-        ''' Gated on IsReady, not CurrentTime. Only the pending list is checked for a duplicate
-        ''' address.
+        ''' Gated on IsReady, not CurrentTime. Both the pending and resolved lists are checked for a
+        ''' duplicate address; a resolved server whose cache entry is gone (expired, or cleared when
+        ''' the interface went down) is dropped and resolved again.
         ''' </summary>
         Private Sub HandleTrafficIndication(ByVal e As ResolutionRequest)
 
             If IsReady Then
                 Dim server As NhsAddressedServer = NhsServerLookup.FindServer(_PendingServers, e.ClientProtocolAddress)
+
+                If server Is Nothing Then
+                    server = NhsServerLookup.FindServer(_ResolvedServers, e.ClientProtocolAddress)
+                    If server IsNot Nothing AndAlso CacheEntryLookup.FindByNextHop(NextHopCache, e.ClientProtocolAddress) Is Nothing Then
+                        _ResolvedServers.Remove(server)
+                        server = Nothing
+                    End If
+                End If
 
                 If server Is Nothing Then
                     AddServer(e.ClientProtocolAddress)
@@ -502,8 +514,8 @@ Namespace NhrpProtocol
         End Property
 
         ''' <summary>
-        ''' Builds the NBMA address from the mapping of the first configured server, so such a
-        ''' server and its mapping must exist before this is called. The entry is marked Complete
+        ''' Builds the NBMA address from the mapping of the first configured server; nothing is
+        ''' added unless such a server and its mapping exist. The entry is marked Complete
         ''' before any reply arrives.
         ''' </summary>
         Public Sub AddServer(ByVal address As IPv4Address) Implements INextHopNotifier.AddServer
@@ -512,9 +524,18 @@ Namespace NhrpProtocol
             Dim entry As CacheEntry
             Dim server As NhsAddressedServer
 
+            Dim firstServerAddress As IPv4Address = GetFirstServerAddress(address)
+            If firstServerAddress Is Nothing Then
+                Return
+            End If
+            Dim mapping As NbmaMapping = NbmaLookup.FindMappingByDestination(_Mappings, firstServerAddress)
+            If mapping Is Nothing Then
+                Return
+            End If
+
             entry = New CacheEntry(interfaceName, _
                New IPv4Subnet(address, New IPv4Mask(32)), address, _
-               NbmaLookup.FindMappingByDestination(_Mappings, GetFirstServerAddress(address)).NbmaAddress)
+               mapping.NbmaAddress)
             entry.SetEntryKind(EntryKind.Complete)
 
             NextHopCache.AddNextHop(entry)
