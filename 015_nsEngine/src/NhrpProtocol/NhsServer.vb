@@ -16,6 +16,8 @@ Namespace NhrpProtocol
 
         Private _RetryTimer As System.Timers.Timer
 
+        Private ReadOnly _SyncRoot As New Object()
+
 #End Region
 
 #Region "Constructors"
@@ -34,10 +36,12 @@ Namespace NhrpProtocol
 #Region "Methods"
 
         Public Sub [Stop]()
-            If _IsActive Then
-                _IsActive = False
-                StopRetryTimer()
-            End If
+            SyncLock _SyncRoot
+                If _IsActive Then
+                    _IsActive = False
+                    StopRetryTimer()
+                End If
+            End SyncLock
         End Sub
 
         ''' <summary>
@@ -45,12 +49,14 @@ Namespace NhrpProtocol
         ''' Start begins again at attempt 1 with a 1 s interval.
         ''' </summary>
         Public Sub Start()
-            If Not _IsActive Then
-                _IsActive = True
-                _AttemptNumber = 1
-                _LastAttempt = DateTime.Now
-                StartRetryTimer()
-            End If
+            SyncLock _SyncRoot
+                If Not _IsActive Then
+                    _IsActive = True
+                    _AttemptNumber = 1
+                    _LastAttempt = DateTime.Now
+                    StartRetryTimer()
+                End If
+            End SyncLock
         End Sub
 
         ''' <summary>
@@ -58,10 +64,12 @@ Namespace NhrpProtocol
         ''' already inactive.
         ''' </summary>
         Public Sub Acknowledge()
-            If _IsActive Then
-                _IsActive = False
-                StopRetryTimer()
-            End If
+            SyncLock _SyncRoot
+                If _IsActive Then
+                    _IsActive = False
+                    StopRetryTimer()
+                End If
+            End SyncLock
         End Sub
 
         Private Sub OnAttemptMade(ByVal e As RetryEventArgs)
@@ -83,20 +91,24 @@ Namespace NhrpProtocol
         ''' thread-pool thread.
         ''' </summary>
         Private Sub RetryTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
-            If _IsActive Then
+            Dim timer As System.Timers.Timer = DirectCast(sender, System.Timers.Timer)
+            If _IsActive AndAlso timer Is _RetryTimer Then
                 Dim args As New RetryEventArgs()
                 args.AttemptNumber = _AttemptNumber
                 args.TimeLapsed = DateTime.Now - _LastAttempt
 
                 OnAttemptMade(args)
 
-                ' Checked arithmetic: going past 65535 throws OverflowException.
-                _AttemptNumber = CUShort(_AttemptNumber + 1)
-                _LastAttempt = DateTime.Now
-                ' After about 31 doublings the interval exceeds Int32.MaxValue milliseconds, which
-                ' the timer rejects.
-                _RetryTimer.Interval = _RetryTimer.Interval * 2.0
-                _RetryTimer.Start()
+                SyncLock _SyncRoot
+                    If Not _IsActive OrElse timer IsNot _RetryTimer Then Return
+                    ' Checked arithmetic: going past 65535 throws OverflowException.
+                    _AttemptNumber = CUShort(_AttemptNumber + 1)
+                    _LastAttempt = DateTime.Now
+                    ' After about 31 doublings the interval is held at Int32.MaxValue milliseconds,
+                    ' the most the timer accepts.
+                    timer.Interval = Math.Min(timer.Interval * 2.0, CDbl(Int32.MaxValue))
+                    timer.Start()
+                End SyncLock
             End If
         End Sub
 
