@@ -115,11 +115,19 @@ Namespace NhrpProtocol
                 Throw New ArgumentException("parameters is not an instance of NextHopServerParameter")
             End If
             If tmpParam.Negated Then
-                Me.m_NextHopServers.Remove(tmpParam.Server)
+                SyncLock Me.m_NextHopServers
+                    Me.m_NextHopServers.Remove(tmpParam.Server)
+                End SyncLock
                 OnNextHopRemoved(New ServerEventArgs(tmpParam.Server))
             Else
-                If Not Me.m_NextHopServers.Contains(tmpParam.Server) Then
-                    Me.m_NextHopServers.Add(tmpParam.Server)
+                Dim tmpAdded As Boolean = False
+                SyncLock Me.m_NextHopServers
+                    If Not Me.m_NextHopServers.Contains(tmpParam.Server) Then
+                        Me.m_NextHopServers.Add(tmpParam.Server)
+                        tmpAdded = True
+                    End If
+                End SyncLock
+                If tmpAdded Then
                     OnNextHopAdded(New ServerEventArgs(tmpParam.Server))
                 End If
             End If
@@ -151,7 +159,11 @@ Namespace NhrpProtocol
                 Return
             End If
 
-            For Each Me_nhs As NhsServer In m_NextHopServers
+            Dim tmpServers As NhsServer()
+            SyncLock m_NextHopServers
+                tmpServers = m_NextHopServers.ToArray()
+            End SyncLock
+            For Each Me_nhs As NhsServer In tmpServers
                 ProcessNextHop(Me_nhs)
             Next
         End Sub
@@ -190,7 +202,11 @@ Namespace NhrpProtocol
         Protected Overridable Sub OnStopped(ByVal e As EventArgs)
             If Me.m_NextHopServers.Count > 0 Then
                 StopRegistrationTimer()
-                For Each tmpNhs As NhsServer In Me.m_NextHopServers
+                Dim tmpServers As NhsServer()
+                SyncLock m_NextHopServers
+                    tmpServers = m_NextHopServers.ToArray()
+                End SyncLock
+                For Each tmpNhs As NhsServer In tmpServers
                     tmpNhs.Stop()
                 Next
                 Me.m_NextHopCache.Clear()
