@@ -47,7 +47,7 @@ Friend Class VirtualTemplate
     End Sub
 
     Public Sub RemoveNames(ByVal Optional profileNames As IEnumerable(Of String) = Nothing)
-
+        If profileNames Is Nothing Then Return
         For Each profileName As String In profileNames
             ' Only one occurrence of each name is removed, and names not present are ignored.
             Me._templateReferences.Remove(profileName)
