@@ -63,6 +63,7 @@ Namespace NtpClient
             IsMaster = Nothing
             Stratum = 16
             ReferenceId = New IPv4Address("127.127.1.1")
+            Uptime = Nothing
         End Sub
         Public Function GetRunningConfig() As String
             Dim strOutputString As New System.Text.StringBuilder
@@ -280,7 +281,7 @@ Namespace NtpClient
                         Return (AclRef.Entries(aclentry).PermitOrDeny = "PERMIT")
                     End If
                 Next
-                Is_Access_Granted = True
+                Is_Access_Granted = False
             Else
                 If (m_AccessGroupServe = Nothing AndAlso m_AccessGroupServeOnly = Nothing AndAlso m_AccessGroupQueryOnly = Nothing) Then
                     Is_Access_Granted = True
@@ -408,14 +409,11 @@ Namespace NtpClient
             Dim tHisServer As PeerAssociation = GetServerByAddress(pSourceAddress)
             If tHisServer Is Nothing Then Return False
             If IsAuthenticationEnabled Then
-                If tHisServer.HasKey AndAlso contains_trusted_key(tHisServer.Key) Then
-                    Dim key As AuthenticationKey = GetAuthenticationenKeyByKey(tHisServer.Key)
-                    If key IsNot Nothing Then
-                        If pNtpReply.ServerAuthentication Is Nothing OrElse key.KeyId <> pNtpReply.ServerAuthentication.KeyId OrElse key.Password <> pNtpReply.ServerAuthentication.Password Then
-                            tHisServer.Stratum = 16
-                            Return False
-                        End If
-                    End If
+                Dim key As AuthenticationKey = Nothing
+                If tHisServer.HasKey AndAlso contains_trusted_key(tHisServer.Key) Then key = GetAuthenticationenKeyByKey(tHisServer.Key)
+                If key Is Nothing OrElse pNtpReply.ServerAuthentication Is Nothing OrElse key.KeyId <> pNtpReply.ServerAuthentication.KeyId OrElse key.Password <> pNtpReply.ServerAuthentication.Password Then
+                    tHisServer.Stratum = 16
+                    Return False
                 End If
             End If
             tHisServer.ReferenceId = pNtpReply.ReferenceId
