@@ -89,7 +89,7 @@ Friend Class RouteMapEntry
         If String.IsNullOrEmpty(name) Then Throw New ArgumentNullException("name")
         ' Accepts sequence numbers from 0 to 65535 inclusive and throws for anything outside that
         ' range.
-        If sequenceNumber < 0 OrElse sequenceNumber > &HFFFF Then Throw New ArgumentNullException("sequenceNumber")
+        If sequenceNumber < 0 OrElse sequenceNumber > &HFFFF Then Throw New ArgumentOutOfRangeException("sequenceNumber")
 
         Me._AclIdentity = name
         Me._SequenceNumber = sequenceNumber
@@ -409,6 +409,9 @@ Friend Class RouteMapEntry
             Me._SetNextHopAddress = value.Address
             Me._VerifyAvailability = value.VerifyAvailability
             Me._TrackSequenceNumber = value.SequenceNumber
+            If Me._Tracker IsNot Nothing Then
+                Me._Tracker.RemoveHostname("ROUTE-MAP 0")
+            End If
             Me._Tracker = value.Tracker
             ' A plain next hop (no verify-availability) comes without a tracker.
             If Me._Tracker IsNot Nothing Then
@@ -656,7 +659,8 @@ Friend Class RouteMapEntry
 
     ''' <summary>
     ''' Route entries are checked on tags, metrics, route types, outgoing interfaces, next-hop ACLs,
-    ''' address ACLs, address prefix lists and source ACLs, in that order. Once one kind fails, the
+    ''' address ACLs, address prefix lists, source ACLs, next-hop prefix lists and source prefix
+    ''' lists, in that order. Once one kind fails, the
     ''' later ones are skipped, so no ACL or prefix-list lookup happens after an earlier miss.
     ''' </summary>
     Public Function Matches(ByVal route As Routing2.RouteEntry) As Boolean Implements Callbacks.IFilter(Of Routing2.RouteEntry).Matches
@@ -749,6 +753,28 @@ Friend Class RouteMapEntry
                 acl = Me._AclQuery.FindAclByIdentity(aclName)
                 ' The source is the address the route was learned from, also tested as a /32.
                 If acl.IsSubnetIncluded(New IPv4Subnet(route.LearnedFromAddress, 32)) Then
+                    result = True
+                    Exit For
+                End If
+            Next
+        End If
+
+        If result AndAlso Me._NextHopPrefixLists.Count > 0 Then
+            result = False
+            For Each prefixListName As String In Me._NextHopPrefixLists
+                Dim prefixList As PrefixFilters.IPv4PrefixList = Me._PrefixListQuery.FindPrefixListByName(prefixListName)
+                If prefixList.IsSubnetIncluded(New IPv4Subnet(route.NextHopAddress, 32)) Then
+                    result = True
+                    Exit For
+                End If
+            Next
+        End If
+
+        If result AndAlso Me._SourcePrefixLists.Count > 0 Then
+            result = False
+            For Each prefixListName As String In Me._SourcePrefixLists
+                Dim prefixList As PrefixFilters.IPv4PrefixList = Me._PrefixListQuery.FindPrefixListByName(prefixListName)
+                If prefixList.IsSubnetIncluded(New IPv4Subnet(route.LearnedFromAddress, 32)) Then
                     result = True
                     Exit For
                 End If
@@ -936,6 +962,28 @@ Friend Class RouteMapEntry
                 ' The source is the neighbor address of the peer the path came from, tested as a
                 ' /32.
                 If acl.IsSubnetIncluded(New IPv4Subnet(path.LearnedFromPeer.Neighbor, 32)) Then
+                    result = True
+                    Exit For
+                End If
+            Next
+        End If
+
+        If result AndAlso Me._NextHopPrefixLists.Count > 0 Then
+            result = False
+            For Each prefixListName As String In Me._NextHopPrefixLists
+                Dim prefixList As PrefixFilters.IPv4PrefixList = Me._PrefixListQuery.FindPrefixListByName(prefixListName)
+                If prefixList.IsSubnetIncluded(New IPv4Subnet(path.NextHop2, 32)) Then
+                    result = True
+                    Exit For
+                End If
+            Next
+        End If
+
+        If result AndAlso Me._SourcePrefixLists.Count > 0 Then
+            result = False
+            For Each prefixListName As String In Me._SourcePrefixLists
+                Dim prefixList As PrefixFilters.IPv4PrefixList = Me._PrefixListQuery.FindPrefixListByName(prefixListName)
+                If prefixList.IsSubnetIncluded(New IPv4Subnet(path.LearnedFromPeer.Neighbor, 32)) Then
                     result = True
                     Exit For
                 End If
