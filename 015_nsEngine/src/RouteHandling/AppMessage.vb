@@ -66,12 +66,12 @@ Namespace RouteHandling
                 sinceLastUpdate = Date.Now() - operation.due
             End If
             Dim sinceLastUpdateString As String
-            ' Only the Minutes and Seconds components are shown, so hours are dropped: 3725
-            ' seconds prints "2 minutes, 5 seconds ago". Exactly 60 seconds still uses the seconds
+            ' Whole minutes and the Seconds component are shown, so hours count as minutes: 3725
+            ' seconds prints "62 minutes, 5 seconds ago". Exactly 60 seconds still uses the seconds
             ' form.
             If sinceLastUpdate.TotalSeconds > 60 Then
                 sinceLastUpdateString = String.Format("{0} minutes, {1} seconds ago",
-                                                      sinceLastUpdate.Minutes,
+                                                      CInt(Math.Floor(sinceLastUpdate.TotalMinutes)),
                                                       sinceLastUpdate.Seconds)
             Else
                 sinceLastUpdateString = String.Format("{0} seconds ago",
@@ -459,9 +459,9 @@ Namespace RouteHandling
             ' Date.TryParse uses the current culture. If the text does not parse, host time is
             ' returned instead of device time.
             If Date.TryParse(dateString, deviceSetupAt) Then
-                ' Adds the simulation seconds elapsed since the clock was set. CShort limits that
-                ' to 32767 seconds, and a larger gap raises OverflowException from here.
-                deviceSetupAt = deviceSetupAt.AddSeconds(CShort(nsEngine.[global].Krang_Time - m_Router.clock.krang_time_at_setting))
+                ' Adds the simulation seconds elapsed since the clock was set, rounded to whole
+                ' seconds.
+                deviceSetupAt = deviceSetupAt.AddSeconds(CInt(nsEngine.[global].Krang_Time - m_Router.clock.krang_time_at_setting))
                 Dim now = Date.Now
                 ' Only the millisecond part of the host clock is added, giving sub-second
                 ' resolution while the seconds come from the device clock.
@@ -479,7 +479,7 @@ Namespace RouteHandling
 
             'Generates the Layer 4 message for the transport layer.
             Dim l4Message As Layer4Operation = New Layer4Operation()
-            Dim connection = Me.m_Locator.[Interface]
+            Dim connection = If(Me.m_Locator Is Nothing, Nothing, Me.m_Locator.[Interface])
             ' Without a resolved interface nothing is sent, no timer starts and LastStarted keeps
             ' its old value.
             If connection IsNot Nothing Then
@@ -537,8 +537,8 @@ Namespace RouteHandling
 
         Private Sub StartTimeoutTimer()
             SyncLock m_SyncRoot
-                ' A timer is created only when none is held, and StopTimeoutTimer is what clears
-                ' the field. Interval is read here, so a timeout changed by SetTimeout applies
+                ' A timer is created only when none is held, and StopTimeoutTimer or OnTimeout
+                ' clears the field. Interval is read here, so a timeout changed by SetTimeout applies
                 ' from the next timer created.
                 If Me.m_TimeoutTimer Is Nothing Then
                     Me.m_TimeoutTimer = New System.Timers.Timer()
@@ -556,6 +556,10 @@ Namespace RouteHandling
                               ByVal e As System.Timers.ElapsedEventArgs)
             SyncLock m_SyncRoot
                 If Me.m_TimerStopped Then Return
+                If Me.m_TimeoutTimer IsNot Nothing Then
+                    RemoveHandler Me.m_TimeoutTimer.Elapsed, AddressOf OnTimeout
+                    Me.m_TimeoutTimer = Nothing
+                End If
                 Dim formerState As RouteOrigin = Me.m_State
 
                 Me.m_TimeoutCount += 1
