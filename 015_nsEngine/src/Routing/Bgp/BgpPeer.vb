@@ -534,10 +534,16 @@ Partial Friend NotInheritable Class BgpPeer
     ''' </summary>
     Protected Overrides Sub SendUpdate()
         If MyBase._state >= PeerState.UDPATING Then
-            ' The pending lists are copied into the message before being cleared, so the message's
-            ' lists stay filled after the Clear calls below.
-            Dim withdrawnRoutes As New List(Of RouteItem)(Me._pendingWithdrawals)
-            Dim addedRoutes As New List(Of RouteItem)(Me._pendingAdditions)
+            ' The pending lists are copied for the message and cleared under the same lock, so the
+            ' message's lists stay filled after the Clear calls.
+            Dim withdrawnRoutes As List(Of RouteItem)
+            Dim addedRoutes As List(Of RouteItem)
+            SyncLock Me._outboundLock
+                withdrawnRoutes = New List(Of RouteItem)(Me._pendingWithdrawals)
+                addedRoutes = New List(Of RouteItem)(Me._pendingAdditions)
+                Me._pendingWithdrawals.Clear()
+                Me._pendingAdditions.Clear()
+            End SyncLock
             Dim updateMessage As New UpdateMessage(addedRoutes, withdrawnRoutes, Me._updateSequence)
             If MyBase._debugFlags.dcw Or MyBase._debugFlags.ddb Then
                 Me._device.Logger.LogDebuggingFormat("BGP: sending update to peer {0} ({1}) #{2}", Me.NeighborID, updateMessage.UpdateId, Me._updateSequence)
@@ -550,8 +556,6 @@ Partial Friend NotInheritable Class BgpPeer
             End If
             Me.SendPacket(updateMessage)
             MyBase.OnUpdateMessageSent(updateMessage)
-            Me._pendingWithdrawals.Clear()
-            Me._pendingAdditions.Clear()
         Else
             If MyBase._debugFlags.dcw Or MyBase._debugFlags.ddb Then Me._device.Logger.LogDebuggingFormat("BGP: aborted sending update b/c peer is less than UPDATING: {0}", Me.NeighborID)
         End If
@@ -570,9 +574,9 @@ Partial Friend NotInheritable Class BgpPeer
 
     Protected Overrides Sub SendPacket(ByVal packet As BgpMessage)
         ' Packets go out only to a peer in the same AS, or when HopCount is above 1, or when
-        ' ConnectedCheck is NEVER and the neighbor is directly connected. Otherwise the message is
+        ' ConnectedCheck is not NEVER or the neighbor is directly connected. Otherwise the message is
         ' silently not sent.
-        If Me._instance.Identifier = Me.RemoteAS OrElse Me.HopCount > 1 OrElse (MyBase.ConnectedCheck = AdminState.NEVER AndAlso Me._device.IsPeerDirectlyConnected(Me._neighborAddress)) Then
+        If Me._instance.Identifier = Me.RemoteAS OrElse Me.HopCount > 1 OrElse (MyBase.ConnectedCheck <> AdminState.NEVER OrElse Me._device.IsPeerDirectlyConnected(Me._neighborAddress)) Then
             Dim dataPacket As New DataPacket
             ' TTL is one more than HopCount. Example: HopCount 1 gives TTL 2.
             dataPacket.TimeToLive = Me.HopCount + 1
