@@ -115,16 +115,18 @@ Namespace Routing2
         End Property
 
         Public Overridable Function Remove(ByVal item As TRoute) As Boolean Implements ICollection(Of TRoute).Remove
-            RemoveRoute(item)
+            Dim removed As Boolean = RemoveRoute(item)
             NotifyRouteChanges()
-            Return False
+            Return removed
         End Function
 
         Public Overridable Function Remove(ByVal items As IEnumerable(Of TRoute)) As Boolean Implements IRouteCollection(Of TAddressFamily, TRoute).Remove
+            Dim removed As Boolean = False
             For Each item In items
-                RemoveRoute(item)
+                If RemoveRoute(item) Then removed = True
             Next
             NotifyRouteChanges()
+            Return removed
         End Function
 
         ''' <summary>
@@ -155,17 +157,18 @@ Namespace Routing2
         End Sub
 
         ''' <summary>
-        ''' Removing a route whose destination is unknown does nothing.
+        ''' Removing a route whose destination is unknown does nothing. Returns whether the route
+        ''' was held, also when it was not one of the committed routes that Count reads.
         ''' </summary>
-        Protected Sub RemoveRoute(ByVal route As TRoute)
+        Protected Function RemoveRoute(ByVal route As TRoute) As Boolean
             ' Case 1: subnet key does not exist.
             If Not _routesByDestination.ContainsKey(route.Destination) Then
-                Return
+                Return False
             End If
 
             ' Case 2: subnet key exists.
             ' Remove the route entry from the collection.
-            _routesByDestination(route.Destination).Remove(route)
+            RemoveRoute = _routesByDestination(route.Destination).Remove(route)
 
             ' Collection empty? If so, remove pre-built subnet key.
             Dim routeCollection As IBatchedCollection(Of TRoute) = _routesByDestination(route.Destination)
@@ -177,7 +180,7 @@ Namespace Routing2
                 RemoveHandler routeCollection.CollectionChanged, AddressOf RouteCollection_CollectionChanged
                 _routesByDestination.Remove(route.Destination)
             End If
-        End Sub
+        End Function
 
         ''' <summary>
         ''' Occurs when routes are added to or withdrawn from the table.
