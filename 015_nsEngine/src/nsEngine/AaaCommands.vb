@@ -9,15 +9,15 @@ Module AaaCommands
         Select Case curr.foundcmds(3)
             Case "ppp"
                 i = 1
-                While temp_router.aaa.authentication(i).auth_mode <> "ppp"
+                While temp_router.aaa.authentication(i).auth_mode <> "ppp" And temp_router.aaa.authentication(i).auth_mode <> ""
                     i += 1
-                    If i > 6 Then GoTo ppp_end
+                    If i > 6 Then Exit Sub
                 End While
                 my_rec = i
-' The search stops after slot 6, and only a slot whose mode is already "ppp" is picked by it.
+' The search stops after slot 6, and the first slot whose mode is "ppp" or empty is picked by it.
 ppp_end:
                 temp_router.aaa.authentication(my_rec).auth_mode = "ppp"
-                temp_router.aaa.authentication(my_rec).auth_list = curr.cmds_with_case(4)
+                temp_router.aaa.authentication(my_rec).auth_list = curr.cmds(4)
                 temp_router.aaa.authentication(my_rec).login_method(1) = curr.foundcmds(5)
                 If curr.foundcmds(6) <> "" Then
                     temp_router.aaa.authentication(my_rec).login_method(2) = curr.foundcmds(6)
@@ -41,8 +41,9 @@ ppp_end:
                     i += 1
                 End While
                 If Not found_rec Then my_rec = empty_record
+                If my_rec = 0 Then Exit Sub
                 temp_router.aaa.authentication(my_rec).auth_mode = "login"
-                temp_router.aaa.authentication(my_rec).auth_list = curr.cmds_with_case(4)
+                temp_router.aaa.authentication(my_rec).auth_list = curr.cmds(4)
                 ' The "group" keyword itself is not stored. With tokens 5 to 7 "group A B", method
                 ' 1 is A and method 2 is B. With "B group A", method 1 is B and method 2 is A.
                 If curr.foundcmds(5) = "group" Then
@@ -79,6 +80,7 @@ ppp_end:
                     i += 1
                 End While
                 If Not found_rec Then my_rec = empty_record
+                If my_rec = 0 Then Exit Sub
                 temp_router.aaa.authentication(my_rec).auth_mode = "enable"
                 temp_router.aaa.authentication(my_rec).auth_list = curr.cmds(4)
                 If curr.foundcmds(5) = "group" Then
@@ -108,12 +110,12 @@ ppp_end:
         rec_to_del = 1
         i = 1
         While i <= 6
-            ' An entry is deleted only when its mode, list name and both methods all equal the
-            ' command's tokens. The first slot that matches is the one taken.
+            ' An entry is deleted only when its mode, list name and both methods all equal those
+            ' given by the command. The first slot that matches is the one taken.
             If temp_router.aaa.authentication(i).auth_mode = curr.foundcmds(3) Then
                 If temp_router.aaa.authentication(i).auth_list = curr.cmds(4) Then
-                    If temp_router.aaa.authentication(i).login_method(1) = curr.cmds(5) Then
-                        If temp_router.aaa.authentication(i).login_method(2) = curr.cmds(6) Then
+                    If temp_router.aaa.authentication(i).login_method(1) = Stored_Method(curr, 1) Then
+                        If temp_router.aaa.authentication(i).login_method(2) = Stored_Method(curr, 2) Then
                             rec_to_del = i
                             found_rec = True
                             Exit While
@@ -133,6 +135,15 @@ ppp_end:
         End If
     End Sub
 
+    Private Function Stored_Method(ByRef curr As curr_type, ByVal n As Integer) As String
+        ' Gives method n as the add commands store it; only ppp keeps the "group" keyword.
+        If curr.foundcmds(3) = "ppp" Then Return curr.foundcmds(4 + n)
+        If curr.foundcmds(5) = "group" Then Return curr.foundcmds(5 + n)
+        If n = 1 Then Return curr.foundcmds(5)
+        If curr.foundcmds(6) = "group" Then Return curr.foundcmds(7)
+        Return curr.foundcmds(6)
+    End Function
+
     Public Sub Add_AAA_Authorization(ByRef curr As curr_type)
         Dim found_rec As Boolean
         Dim my_rec As Short
@@ -144,8 +155,8 @@ ppp_end:
         For i = 1 To temp_router.aaa.authorization_count
             If temp_router.aaa.authorization(i).auth_mode = curr.foundcmds(3) Then
                 If temp_router.aaa.authorization(i).auth_list = curr.cmds(4) Then
-                    If temp_router.aaa.authorization(i).auth_method(1) = curr.cmds(5) Then
-                        If temp_router.aaa.authorization(i).auth_method(2) = curr.cmds(6) Then
+                    If temp_router.aaa.authorization(i).auth_method(1) = Stored_Method(curr, 1) Then
+                        If temp_router.aaa.authorization(i).auth_method(2) = Stored_Method(curr, 2) Then
                             'found a match, do not add any record just update the old one
                             found_rec = True
                             my_rec = i
