@@ -340,7 +340,7 @@ Module Cat_Commands
             Cat_Show_Config = Cat_Show_Config & "set vlan " & temp_router.Switch.vlans(i).vlan_number
             Cat_Show_Config = Cat_Show_Config & " name " & temp_router.Switch.vlans(i).vlan_name
             Cat_Show_Config = Cat_Show_Config & " type ethernet mtu 1500 said 1"
-            Cat_Show_Config = Cat_Show_Config & Left("00000" & temp_router.Switch.vlans(i).vlan_number, 5) & " state active" & vbCrLf
+            Cat_Show_Config = Cat_Show_Config & Right("00000" & temp_router.Switch.vlans(i).vlan_number, 5) & " state active" & vbCrLf
         Next
 
         Cat_Show_Config = Cat_Show_Config & "set vlan 1002 name fddi-default type fddi mtu 1500 said 101002 state active" & vbCrLf
@@ -372,7 +372,7 @@ Module Cat_Commands
         For i = 1 To temp_router.Switch.Vlan_number_of
             j = temp_router.Switch.vlans(i).vlan_number
             Cat_Show_Config = Cat_Show_Config & "#vlan " & j & "" & vbCrLf
-            Cat_Show_Config = Cat_Show_Config & "set spantree enable     " & "" & vbCrLf
+            Cat_Show_Config = Cat_Show_Config & "set spantree enable     " & j & "" & vbCrLf
             Cat_Show_Config = Cat_Show_Config & "set spantree fwddelay 15    " & j & "" & vbCrLf
             Cat_Show_Config = Cat_Show_Config & "set spantree hello    2     " & j & "" & vbCrLf
             Cat_Show_Config = Cat_Show_Config & "set spantree maxage   20    " & j & "" & vbCrLf
@@ -469,7 +469,7 @@ Module Cat_Commands
         Cat_Show_Config = Cat_Show_Config & "set cdp interval 1/1-2 60" & vbCrLf
         Cat_Show_Config = Cat_Show_Config & "clear trunk 1/1  2-1000" & vbCrLf
         Cat_Show_Config = Cat_Show_Config & "set trunk 1/1  " & temp_router.Interface(1).trunk & " isl 1,1001-1005" & vbCrLf
-        Cat_Show_Config = Cat_Show_Config & "set trunk 1/2  " & temp_router.Interface(1).trunk & " isl "
+        Cat_Show_Config = Cat_Show_Config & "set trunk 1/2  " & temp_router.Interface(2).trunk & " isl "
         Cat_Show_Config = Cat_Show_Config & temp_router.Interface(2).Trunked_Vlans & vbCrLf
         Cat_Show_Config = Cat_Show_Config & "set spantree portfast    1/1-2 disable" & vbCrLf
         Cat_Show_Config = Cat_Show_Config & "set spantree portcost    1/1-2  19" & vbCrLf
@@ -884,7 +884,7 @@ bad:
                 ' CInt and CShort throw on text that is not a number. Callers must pass digits.
                 ' Values at or above the limit are ignored without any message.
                 If CInt(number) < 65536 Then
-                    temp_router.Interface(i).STP_Int(0).Best_Learned_Cost = CShort(number)
+                    temp_router.Interface(i).STP_Int(0).Best_Learned_Cost = CInt(number)
                 End If
             Case "portpri"
                 If CShort(number) < 64 Then
@@ -895,7 +895,7 @@ bad:
                 ' the matched port. Cat_Show_Spantree shows it minus one, so 20 stored displays as
                 ' 19.
                 If CInt(number) < 65536 Then
-                    temp_router.stp_designated_root_cost(0) = CShort(number)
+                    temp_router.stp_designated_root_cost(0) = CInt(number)
                 End If
             Case "portvlanpri"
                 ' portvlanpri writes the same bridge-wide field as the "priority" case below, not
@@ -931,7 +931,7 @@ bad:
         Else
             Cat_Save_Config = Cat_Save_Config & "down" & vbCrLf
         End If
-        Cat_Save_Config = Cat_Save_Config & temp_router.Switch.slo_IP_Address & " "
+        Cat_Save_Config = Cat_Save_Config & "set interface sl0 " & temp_router.Switch.slo_IP_Address & " "
         Cat_Save_Config = Cat_Save_Config & temp_router.Switch.SLO_Subnet_Mask & vbCrLf
         Cat_Save_Config = Cat_Save_Config & "set vtp domain " & temp_router.Switch.vtp_name & vbCrLf
         Cat_Save_Config = Cat_Save_Config & "set vtp mode " & temp_router.Switch.vtp_mode & vbCrLf
@@ -951,10 +951,10 @@ bad:
             Cat_Save_Config = Cat_Save_Config & "set vlan " & temp_router.Switch.vlans(i).vlan_number
             Cat_Save_Config = Cat_Save_Config & " name " & temp_router.Switch.vlans(i).vlan_name
             Cat_Save_Config = Cat_Save_Config & " type ethernet mtu 1500 said 1"
-            Cat_Save_Config = Cat_Save_Config & Left("00000" & temp_router.Switch.vlans(i).vlan_number, 5) & " state active" & vbCrLf
+            Cat_Save_Config = Cat_Save_Config & Right("00000" & temp_router.Switch.vlans(i).vlan_number, 5) & " state active" & vbCrLf
         Next
         Cat_Save_Config = Cat_Save_Config & "set trunk 1/1  " & temp_router.Interface(1).trunk & " isl 1,1001-1005" & vbCrLf
-        Cat_Save_Config = Cat_Save_Config & "set trunk 1/2  " & temp_router.Interface(1).trunk & " isl "
+        Cat_Save_Config = Cat_Save_Config & "set trunk 1/2  " & temp_router.Interface(2).trunk & " isl "
         Cat_Save_Config = Cat_Save_Config & temp_router.Interface(2).Trunked_Vlans & vbCrLf
         For i = 3 To temp_router.number_of_interfaces
             ' This follows the same trunk rule as Cat_Show_Config. Change both together so the

@@ -2399,7 +2399,7 @@ Module [global]
         Dim stp_Priority() As String
         Dim stp_designated_root_add() As String
         Dim stp_designated_root_priority() As Integer
-        Dim stp_designated_root_cost() As Short
+        Dim stp_designated_root_cost() As Integer
         Dim stp_designated_root_port() As String
         Dim stp_is_root_bridge() As Boolean
         Dim Switch As Switch_Type
@@ -2934,7 +2934,7 @@ Module [global]
         Dim Is_Root_Port As Boolean
         Dim is_Designated_port As Boolean  'is this the designated port on the network segment.
         Dim STP_Shutdown As Boolean
-        Dim Best_Learned_Cost As Short ' the best cost learned from the best or designated port of a neighbor
+        Dim Best_Learned_Cost As Integer ' the best cost learned from the best or designated port of a neighbor
         Dim Best_Learned_Priority As Integer  ' the best priority learned from the best or designated port of a neighbor
         Dim Best_Learned_mac As String ' the best mac learned from the best or designated port of a neighbor
         Dim cost As Short
