@@ -42,8 +42,8 @@ Module CommonString
     Public Function FormatTime(pSeconds As Integer) As String
         'The real reason for the Function is to create a method that will
         'calculate and automatically convert seconds to minutes.
-        Dim vSeconds As Int16 = CShort(pSeconds)
-        Dim vHours, vMinutes As Int16
+        Dim vSeconds As Integer = pSeconds
+        Dim vHours, vMinutes As Integer
 
         If vSeconds > 59 Then
             vMinutes = Fix(vSeconds / 60)
@@ -66,7 +66,7 @@ Module CommonString
         pInterfaceName = Replace(pInterfaceName, "Tunnel", "Tu")
         pInterfaceName = Replace(pInterfaceName, "Multilink", "Mu")
         pInterfaceName = Replace(pInterfaceName, "Dialer", "Di")
-        pInterfaceName = Replace(pInterfaceName, "Virtual-Template", "Vi")
+        pInterfaceName = Replace(pInterfaceName, "Virtual-Template", "Vt")
         pInterfaceName = Replace(pInterfaceName, "Virtual-Access", "Vi")
         Return pInterfaceName
     End Function
