@@ -64,7 +64,7 @@ Module DhcpCommands
 
         ElseIf UCase(Left(pRouter.Device_Type, 6)) = "SWITCH" Then
             newswitch.Setup_Switch_IP_Address(pRouter, int_num, False, temp_ip_address, temp_subnet_mask)
-            temp_router.Switch.default_gateway = dhcp_gateway(0)
+            pRouter.Switch.default_gateway = dhcp_gateway(0)
         End If
 
         With frmrouter(pRouter.my_router_number)
@@ -177,6 +177,8 @@ Module DhcpCommands
                 Invalid_Input()
             End If
         End If
+
+        If String.IsNullOrEmpty(startip) OrElse String.IsNullOrEmpty(mask) Then Exit Sub
 
         ' "no network" clears only on an exact string match of both address and mask, so the mask
         ' must be written the same way it was stored.
@@ -723,7 +725,7 @@ Module DhcpCommands
                 t = Split(temp_router.interface(i).dhcp_info, ":")
                 ' An empty name server field prints as 0.0.0.0.
                 If t(3) = "" Then t(3) = "0.0.0.0"
-                BuildString = vbNewLine
+                BuildString = BuildString & vbNewLine
                 BuildString = BuildString & ("DHCP server: ANY (255.255.255.255)") & vbNewLine
                 BuildString = BuildString & (" Leases:   1") & vbNewLine
                 BuildString = BuildString & (" Offers:   1      Requests: 2     Acks : 1     Naks: 0") & vbNewLine
