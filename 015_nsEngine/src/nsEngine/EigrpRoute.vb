@@ -1173,13 +1173,22 @@ Friend Class EigrpRoute
 
                                 End With
 
-                                ' DUAL is not rerun here, so the remaining successors and the
-                                ' feasible distance stay as they were.
+                                ' The link leaves both lists before DUAL is rerun below.
                                 mSuccessorsIndexes.Remove(lLinkIndex)
 
                                 mFeasibleSuccessorsIndexes.Remove(lLinkIndex)
 
                             End If 't4
+
+                            lCurrentFeasibleDistance = mFeasibleDistance
+
+                            PerformDual()
+
+                            If lCurrentFeasibleDistance <> mFeasibleDistance Then
+
+                                mIsNew = True
+
+                            End If
 
                         Else
 
@@ -1865,11 +1874,12 @@ MyFooter:
                     If mSuccessorsIndexes Is Nothing Then mSuccessorsIndexes = New LongCollection
 
                     ' When the table is empty, the link becomes the single successor, and an
-                    ' active route goes back to passive. NextHop is not written on this path.
+                    ' active route goes back to passive.
                     If mFeasibleSuccessorsIndexes.Count = 0 Then
 
                         mFeasibleSuccessorsIndexes.Add(lIndex)
                         mSuccessorsIndexes.Add(lIndex)
+                        NextHop = pLinkToCheck.NextHopAddress
                         mFeasibleDistance = pLinkToCheck.FeasibleDistance
                         mFeasibleReportedDistance = pLinkToCheck.AdvertisedDistance
                         mIsNew = True
@@ -1967,6 +1977,8 @@ MyFooter:
                                         If lNextHopIndex = 1 Then
 
                                             mFeasibleReportedDistance = pLinkToCheck.AdvertisedDistance
+                                            NextHop = pLinkToCheck.NextHopAddress
+                                            mIsNew = True
 
                                         End If
 
