@@ -306,9 +306,9 @@ Module Etherchannel
 
                         ' A member is eligible when its protocol_state is up, it is negotiated
                         ' (mode "on" ports are marked negotiated by
-                        ' PortChannelRefreshInterfaceStates), and it is not an LACP hot-standby
-                        ' port. port_state itself is not checked here.
-                        If pRouter.interface(bundledIPorts(i)).protocol_state = "up" Then
+                        ' PortChannelRefreshInterfaceStates), it is not suspended, and it is not
+                        ' an LACP hot-standby port.
+                        If pRouter.interface(bundledIPorts(i)).protocol_state = "up" AndAlso pRouter.interface(bundledIPorts(i)).Etherchannel.port_state <> "suspended" Then
 
                             If pRouter.interface(bundledIPorts(i)).Etherchannel.successful_negotiation Then
 
@@ -415,11 +415,26 @@ Module Etherchannel
             ' assigns returnVal and Nothing is returned.
             returnVal = addressBasis1
         ElseIf (IsNumeric(addressBasis1) AndAlso IsNumeric(addressBasis2)) Then
-            returnVal = CStr(CLng(addressBasis1) Xor CLng(addressBasis2))
+            returnVal = XorBinaryStrings(addressBasis1, addressBasis2)
         End If
 
         Return returnVal
 
+    End Function
+
+    Private Function XorBinaryStrings(ByVal first As String, ByVal second As String) As String
+        Dim length As Integer = Math.Max(first.Length, second.Length)
+        first = first.PadLeft(length, "0"c)
+        second = second.PadLeft(length, "0"c)
+        Dim result As New System.Text.StringBuilder(length)
+        For k As Integer = 0 To length - 1
+            If first(k) = second(k) Then
+                result.Append("0"c)
+            Else
+                result.Append("1"c)
+            End If
+        Next
+        Return result.ToString()
     End Function
 
     ''' <summary>
@@ -1138,8 +1153,10 @@ L0:
 
             Case Else
                 ' not_configured, which ReturnLoadBalanceEnumFromString returns for unknown
-                ' strings, reaches this branch and throws.
-                Throw New System.NotImplementedException("Invalid load balance enum")
+                ' strings, reaches this branch; hashing uses the source MAC in that case.
+                nonIpAddressUsed = "Source MAC address"
+                ipv4AddressUsed = "Source MAC address"
+                ipv6AddressUsed = "Source MAC address"
 
 
         End Select
