@@ -197,10 +197,16 @@ Namespace nsEngine
                         Else
                             result = String.Format("% A decimal number between {0} and 255.", mMinimumTtl)
                         End If
+                    ElseIf mMaximumTtl < mMinimumTtl Then
+                        result = String.Format("% A decimal number between {0} and 255.", mMinimumTtl)
                     End If
                 Case 8
                     If Not String.IsNullOrEmpty(pInput) Then
-                        mPortNumber = CInt(pInput)
+                        If Common.IsNumericRange(pInput, 1, 65535) Then
+                            mPortNumber = CInt(pInput)
+                        Else
+                            result = "% A decimal number between 1 and 65535."
+                        End If
                     End If
                 Case 9
                     ' The answer is not inspected, and the field is always set to Verbose.
