@@ -316,15 +316,15 @@ Partial Module IP_Functions
                         LogData.RouteMap = curr.cmds_with_case(ii + 1)
 
                     Case "distribute-list"
-                        If curr.a_NO_command <> True Then
 
                             found = False
                             Dim distributinterface As Int16 = newswitch.Return_Interface_number(curr.cmds(ii + 2), curr.cmds(ii + 3))
                             kk = 1
-                            Do Until .distribute_lists(kk).distribute_list_interface = distributinterface And .distribute_lists(kk).distribute_list_direction = curr.cmds(ii + 1)
+                            Do Until .distribute_lists(kk).distribute_list_interface = distributinterface And .distribute_lists(kk).distribute_list_direction = curr.cmds(ii + 2)
                                 kk = kk + 1
                                 If kk > 5 Then Exit Do
                             Loop
+                            If kk <= 5 Then found = True
                             If found = False Then
 
                                 found = False
@@ -347,7 +347,6 @@ Partial Module IP_Functions
                                 .distribute_lists(kk).distribute_list_interface = distributinterface
 
                             End If
-                        End If
 
                     Case "default-metric"
 
@@ -466,10 +465,10 @@ Partial Module IP_Functions
                                 If protocol = "D" Then
                                     Dim found2 As Boolean = False
                                     For jjj As Integer = 1 To temp_router.ip_routes_number_of
-                                        If Return_Protocol_Letter(temp_router.ip_routes(jjj).Protocol) = am Then
+                                        If Return_Protocol_Letter((temp_router.ip_routes(jjj).Protocol)) = am Then
                                             found2 = True
                                             EigrpFunctions.OnExternalRouteLost(temp_router, 0, temp_router.ip_routes(jjj), False)
-                                        ElseIf Return_Protocol_Letter(temp_router.ip_routes(jjj).Protocol) = "C" Then
+                                        ElseIf Return_Protocol_Letter((temp_router.ip_routes(jjj).Protocol)) = "C" Then
                                             If am = "O" Then
                                                 If temp_router.[Interface](temp_router.ip_routes(jjj).outgoing_interface_number).OspfInterface IsNot Nothing Then
                                                     If temp_router.[Interface](temp_router.ip_routes(jjj).outgoing_interface_number).OspfInterface.ProcessID = temp_as_num Then
@@ -561,11 +560,11 @@ Partial Module IP_Functions
                     ' source that set change. Its routes are injected as EIGRP externals. For an
                     ' OSPF source, connected routes on interfaces in that OSPF process are
                     ' injected too.
-                    If Return_Protocol_Letter(temp_router.ip_routes(jjj).Protocol) = .ForWhatProtocol(jj) Then
+                    If Return_Protocol_Letter((temp_router.ip_routes(jjj).Protocol)) = .ForWhatProtocol(jj) Then
                         found2 = True
                         EigrpFunctions.OnExternalRouteAdded(temp_router, 0, temp_router.ip_routes(jjj), False)
 
-                    ElseIf Return_Protocol_Letter(temp_router.ip_routes(jjj).Protocol) = "C" Then
+                    ElseIf Return_Protocol_Letter((temp_router.ip_routes(jjj).Protocol)) = "C" Then
                         If .ForWhatProtocol(jj) = "O" Then
                             If temp_router.[Interface](temp_router.ip_routes(jjj).outgoing_interface_number).OspfInterface IsNot Nothing Then
                                 If temp_router.[Interface](temp_router.ip_routes(jjj).outgoing_interface_number).OspfInterface.ProcessID = .ForWhatProtocolAsNum(jj) Then
@@ -598,7 +597,7 @@ Partial Module IP_Functions
 
     Public Function Return_Protocol_Letter(ByRef Protocol As String) As String
         ' The argument is ByRef, so a multi-letter name passed in, such as an element of
-        ' curr.foundcmds or a route's Protocol field, comes back uppercased. Single letters are
+        ' curr.foundcmds, comes back uppercased. Single letters are
         ' left alone so that "i" for IS-IS is not turned into "I" for IGRP.
         If Len(Protocol) > 1 Then Protocol = UCase(Protocol)
         Dim temp As String = Protocol
