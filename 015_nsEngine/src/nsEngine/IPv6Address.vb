@@ -29,7 +29,7 @@ Public Class IPv6Address
         If IPv6Address.IsValidAddress(pAddress) Then
             ' The full form must be set first, because Create_Short_IPv6_Address reads
             ' mFullAddress rather than its argument.
-            Me.mFullAddress = Me.Return_Full_ipv6_Address(pAddress)
+            Me.mFullAddress = Me.Return_Full_ipv6_Address(Split(pAddress, "/")(0))
             Me.mAddress = Me.Create_Short_IPv6_Address(pAddress)
         Else
             Err.Raise(5, "IPv6Address::Initialize()", "Given value was not a valid IPv6 address.")
@@ -223,7 +223,11 @@ Public Class IPv6Address
             Is_Valid_IPV6_Address = False
             Exit Function
         Else
-            ' With "::", the groups on each side are checked only for hex characters.
+            ' With "::", the groups on each side are counted and checked for hex characters.
+            If UBound(Split(ip_array(0), ":")) + UBound(Split(ip_array(1), ":")) > 6 Then
+                Is_Valid_IPV6_Address = False
+                Exit Function
+            End If
             temp_array = Split(ip_array(0), ":")
             For num_train = 0 To UBound(temp_array)
                 If validate_IPv6_Section(temp_array(num_train)) = False Then
@@ -243,11 +247,13 @@ Public Class IPv6Address
     End Function
 
     ''' <summary>
-    ''' Returns True when every character is a hex digit. An empty section also returns True because
-    ''' the loop never runs, so the empty sides around "::" pass.
+    ''' Returns True when the section has at most four characters and every character is a hex
+    ''' digit. An empty section also returns True because the loop never runs, so the empty sides
+    ''' around "::" pass.
     ''' </summary>
     Private Shared Function validate_IPv6_Section(ByRef section As String) As Boolean
         Static n_Char As Short
+        If Len(section) > 4 Then Return False
         For n_Char = 1 To Len(section)
             Select Case Asc(Mid(section, n_Char, 1))
                 ' ASCII 48-57 is 0-9, 65-70 is A-F, and 97-102 is a-f.
@@ -367,17 +373,17 @@ Public Class IPv6Address
             If current_start = 0 Then
                 return_string = return_string
             Else
-                return_string = Left(return_string, (current_start - 2)) & "::" & Right(return_string, Len(return_string) - (current_start + current_best))
+                return_string = Left(return_string, Math.Max(0, current_start - 2)) & "::" & Right(return_string, Len(return_string) - (current_start + current_best))
             End If
         Else
-            return_string = Left(return_string, (current_start - 2)) & "::"
+            return_string = Left(return_string, Math.Max(0, current_start - 2)) & "::"
         End If
 
         ' The longer pattern is replaced first, so ":000A" becomes ":A" rather than ":0A".
         return_string = Replace(return_string, ":000", ":")
         return_string = Replace(return_string, ":00", ":")
         If InStr(1, return_string, "::") = 0 Then
-            return_string = Replace(return_string, ":0", ":")
+            return_string = System.Text.RegularExpressions.Regex.Replace(return_string, ":0(?=[0-9A-Fa-f])", ":")
         Else
             T_Array = Split(return_string, ":")
             For n_array = 0 To UBound(T_Array)
