@@ -49,8 +49,8 @@ Namespace nsEngine
     ''' <returns></returns>
     Public Shared Function IsValidMask(ByVal pMaskSlash As Integer) As Boolean
 
-        ' Accepts 0 through 64 inclusive. Any other value makes the constructor raise error 5.
-        If pMaskSlash < 0 Or pMaskSlash > 64 Then
+        ' Accepts 0 through 128 inclusive. Any other value makes the constructor raise error 5.
+        If pMaskSlash < 0 Or pMaskSlash > 128 Then
             Return False
         End If
 
@@ -170,6 +170,9 @@ Namespace nsEngine
             n_octets = n_octets + 1
             n_subnet_also_hex = Math.Pow(2, (8 - n_subnet_bit))
         End If
+        If n_octets = 0 Then
+            Return Add_Colons_to_IPV6(New String("0"c, 32))
+        End If
         ' The full form without colons is 32 hex digits at two per byte, so byte k begins at
         ' character 2k - 1.
         hex_subnet = Replace(pAddress.ToString_Renamed(True), ":", "")
@@ -190,7 +193,7 @@ Namespace nsEngine
         End If
         ' Keeps the digits before the boundary byte, inserts the masked byte, and fills the rest
         ' with "0".
-        hex_subnet = Left(hex_subnet, (n_octets * 2) - 2) & ip_hex & Right("00000000000000000000000000000", Len(hex_subnet) - n_octets * 2)
+        hex_subnet = Left(hex_subnet, (n_octets * 2) - 2) & ip_hex & Right("00000000000000000000000000000000", Len(hex_subnet) - n_octets * 2)
         return_string = Add_Colons_to_IPV6(hex_subnet)
         Return return_string
     End Function
