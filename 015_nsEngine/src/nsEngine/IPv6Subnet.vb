@@ -76,8 +76,8 @@ Namespace nsEngine
 
 
     Private Function IIPSubnetCoversAddress(ByRef pAddress As IIPAddress) As Boolean Implements IIPSubnet.CoversAddress
-        Dim baseAddress As Double = Me.mAddress.ToDecimal
-        Dim comparerAddress As Double = Me.mMask.GetMaskedAddress(pAddress).ToDecimal
+        Dim baseAddress As String = Me.mAddress.GetBinary()
+        Dim comparerAddress As String = Me.mMask.GetMaskedAddress(pAddress).GetBinary()
 
         If baseAddress = comparerAddress Then
             Return True
