@@ -166,7 +166,7 @@ Namespace nsEngine
         Public Shared Function GetActiveInterfaceMembers(ByRef router As router_type, ByVal multilink As MultilinkInterface) As IEnumerable(Of int_type)
             Dim tmpList As New List(Of int_type)()
             For x As Integer = 1 To multilink._InterfaceMemberIDs.Count
-                If multilink._InterfaceMembersEnabledTimes.Item(multilink._InterfaceMemberIDs.IndexOf(x)) <> 0 Then
+                If multilink._InterfaceMembersEnabledTimes.Item(x) <> 0 Then
                     tmpList.Add(router.interface(multilink._InterfaceMemberIDs.Item(x)))
                 End If
             Next
@@ -176,7 +176,7 @@ Namespace nsEngine
         Public Shared Function GetInactiveInterfaceMembers(ByRef router As router_type, ByVal multilink As MultilinkInterface) As IEnumerable(Of int_type)
             Dim tmpList As New List(Of int_type)()
             For x As Integer = 1 To multilink._InterfaceMemberIDs.Count
-                If multilink._InterfaceMembersEnabledTimes.Item(multilink._InterfaceMemberIDs.IndexOf(x)) = 0 Then
+                If multilink._InterfaceMembersEnabledTimes.Item(x) = 0 Then
                     tmpList.Add(router.interface(multilink._InterfaceMemberIDs.Item(x)))
                 End If
             Next
