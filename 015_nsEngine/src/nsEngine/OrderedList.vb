@@ -69,7 +69,7 @@ Namespace nsEngine
         Dim lItem As IComparable
 
         ' An item is inserted before the first existing item whose CompareTo against it returns
-        ' exactly 1. Items that compare equal keep their insertion order, with the new one placed
+        ' a positive value. Items that compare equal keep their insertion order, with the new one placed
         ' after them.
         If mIsInitialized Then
             'Catch errors
@@ -78,7 +78,7 @@ Namespace nsEngine
             'Go through list to find an object that is greater than the object to be inserted. "Greater" has to be implemented by pItem.CompareTo()
             For i = 0 To mCollection.Count - 1
                 lItem = CType(mCollection.Item(i + 1), IComparable)
-                If lItem.CompareTo(pItem) = 1 Then Exit For
+                If lItem.CompareTo(pItem) > 0 Then Exit For
             Next i
 
             ' The loop runs to the end when no such item exists, leaving i equal to Count, and the
@@ -99,7 +99,7 @@ Namespace nsEngine
         Dim i As Integer
         If mIsInitialized Then
             For i = 0 To pList.Count - 1
-                mCollection.Add(pList.Item(i))
+                Add(CType(pList.Item(i), IComparable))
             Next i
         Else
             Err.Raise(5, "OrderedList.AddList()", "OrderedList must be initialized before using.")
