@@ -171,9 +171,9 @@ Namespace nsEngine
 
         End Sub
 
-        Public ReadOnly Property AreaID() As Integer
+        Public ReadOnly Property AreaID() As Double
             Get
-                AreaID = CInt(mAreaID)
+                AreaID = mAreaID
             End Get
         End Property
 
@@ -622,9 +622,9 @@ Namespace nsEngine
 
         Public Function CompareTo(ByVal pObject As OspfArea) As Integer
 
-            If AreaID < pObject.AreaID Then
+            If mAreaID < pObject.mAreaID Then
                 CompareTo = -1
-            ElseIf AreaID > pObject.AreaID Then
+            ElseIf mAreaID > pObject.mAreaID Then
                 CompareTo = 1
             Else
                 CompareTo = 0
@@ -1541,10 +1541,11 @@ Namespace nsEngine
                         llValue = pDistances(pCurrentIndex)
                     End If
                     ' An edge is used only when the matrix has an entry in both directions, so a
-                    ' link reported by one side alone is ignored. A strictly shorter path records
-                    ' one more parent and queues the vertex again.
+                    ' link reported by one side alone is ignored. A strictly shorter path replaces
+                    ' the recorded parents and queues the vertex again.
                     If Not pSettled(liNeighbor) And pDistances(liNeighbor) > llValue And Not pEdges(pCurrentIndex, liNeighbor) = -1 And Not pEdges(liNeighbor, pCurrentIndex) = -1 Then
                         pDistances(liNeighbor) = llValue
+                        pParent(liNeighbor).Clear()
                         pParent(liNeighbor).Add(pCurrentIndex)
                         pUnsettled.Add(liNeighbor)
                     ElseIf pDistances(liNeighbor) = llValue And Not pEdges(pCurrentIndex, liNeighbor) = -1 And Not pEdges(liNeighbor, pCurrentIndex) = -1 Then
@@ -1646,19 +1647,19 @@ Namespace nsEngine
             lNewNextHops = New List(Of IIPAddress)
 
             For Each liNewNode In pParents(pPreNode)
+                Dim lHop As IIPAddress = pCurrentNextHop
                 If Not liNewNode = mRootNode Then
                     ' The hop is replaced only when stepping off a router vertex. Network vertices
                     ' pass the address chosen below them through unchanged.
                     If pNodes(pPreNode).mIsRouter Then
-                        pCurrentNextHop = GetAddressForEdge(pNodes(liNewNode), pNodes(pPreNode).mID_Renamed)
+                        lHop = GetAddressForEdge(pNodes(liNewNode), pNodes(pPreNode).mID_Renamed)
                     End If
-                    pPreNode = liNewNode
-                    lNewNextHops.AddRange(ReturnNextHopsForParent(pParents, pNodes, pPreNode, pCurrentNextHop))
+                    lNewNextHops.AddRange(ReturnNextHopsForParent(pParents, pNodes, liNewNode, lHop))
                 Else
                     If pNodes(pPreNode).mIsRouter Then
-                        pCurrentNextHop = GetAddressForEdge(pNodes(mRootNode), pNodes(pPreNode).mID_Renamed)
+                        lHop = GetAddressForEdge(pNodes(mRootNode), pNodes(pPreNode).mID_Renamed)
                     End If
-                    lNewNextHops.Add(pCurrentNextHop)
+                    lNewNextHops.Add(lHop)
                 End If
             Next
 
