@@ -120,6 +120,10 @@ Namespace nsEngine
             mState = eOspfInterfaceState.emDown
             mLinkLocal = ""
             mRouterID = Nothing
+            If Not mHelloTimer Is Nothing Then
+                mHelloTimer.Stop()
+                mHelloTimer.Dispose()
+            End If
             mHelloTimer = Nothing
             mAddress = Nothing
             mMask = Nothing
