@@ -53,6 +53,7 @@ Partial Friend Class OspfBroadcastInterface
     ''' References are released before the base Terminate runs.
     ''' </summary>
     Private Sub IOspfInterface_Terminate() Implements IOspfInterface.Terminate
+        If (mWaitTimer Is Nothing = False) Then mWaitTimer.Dispose()
         mWaitTimer = Nothing
         mDesignatedRouter = Nothing
         mBackupDesignatedRouter = Nothing
@@ -338,6 +339,8 @@ Partial Friend Class OspfBroadcastInterface
                 ProcessID = pProcessID
 
                 State = eOspfInterfaceState.emWaiting
+                mWaitTimer.Stop()
+                mWaitTimer.Interval = RouterDeadInterval * 1000
                 mWaitTimer.Enabled = True
                 StartHelloTimer()
                 SendHello()
@@ -525,7 +528,7 @@ Partial Friend Class OspfBroadcastInterface
     End Sub
 
     ''' <summary>
-    ''' The wait timer keeps firing every 40000 ms, because AutoReset defaults to True. The State
+    ''' The wait timer keeps firing every dead interval, because AutoReset defaults to True. The State
     ''' check limits the election to the first tick after InterfaceUp. The lock is Shared, so this
     ''' election is serialized across every broadcast interface instance.
     ''' </summary>
