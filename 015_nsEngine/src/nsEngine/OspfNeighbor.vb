@@ -128,6 +128,14 @@ Namespace nsEngine
         ''' the timers and lists cleared here.
         ''' </summary>
         Public Sub Terminate()
+            If mInactivityTimer IsNot Nothing Then
+                mInactivityTimer.Enabled = False
+                mInactivityTimer.Dispose()
+            End If
+            If mReXmitTimer IsNot Nothing Then
+                mReXmitTimer.Enabled = False
+                mReXmitTimer.Dispose()
+            End If
             mInactivityTimer = Nothing
 
             mLastDBDescriptorReceived = Nothing
@@ -383,6 +391,7 @@ Namespace nsEngine
         Private Sub ForceDownState()
             Me.mState = eOspfNeighborState.emDown
             Me.mInactivityTimer.Enabled = False
+            Me.mReXmitTimer.Enabled = False
             ' Pending LSA requests are discarded so a later adjacency starts from an empty list.
             mRequestingLSAs.Clear()
 
@@ -417,6 +426,7 @@ Namespace nsEngine
                 ' neighbour back to 2Way and discards pending requests.
                 If Me.mIsAdjacent = False Then
                     mState = eOspfNeighborState.em2Way
+                    mReXmitTimer.Enabled = False
                     mRequestingLSAs.Clear()
                     StateChanged()
                 End If
@@ -501,8 +511,10 @@ Namespace nsEngine
             ' unchanged.
             If mState = eOspfNeighborState.em2Way Or mState = eOspfNeighborState.emExchange Or mState = eOspfNeighborState.emExstart Or mState = eOspfNeighborState.emFull Or mState = eOspfNeighborState.emLoading Then
                 Me.mState = eOspfNeighborState.emInit
+                Me.mReXmitTimer.Enabled = False
 
                 mRequestingLSAs.Clear()
+                StateChanged()
             End If
         End Sub
 
