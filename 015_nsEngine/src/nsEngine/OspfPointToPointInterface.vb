@@ -447,16 +447,19 @@ Namespace nsEngine
             lRouterLink = New OspfRouterLsaLink
             lRouterLink.Initialize(lMaskedAddress, lSlash, OspfRouterLsa.eOspfRouterLsaType.emStubNetwork, lCost)
             lLinkList.Add(lRouterLink)
-            If lSlash.Contains(":") Then 'IPv6 interface
+            If Address.ToString().Contains(":") Then 'IPv6 interface
                 lRouterLink.InterfaceID = InterfaceID
             End If
 
             'Also need to add a PointToPoint link to the neighbor.
             '
             If FullNeighborsExist() Then
-                ' Only the first entry of Neighbors is used. Its router ID becomes the link ID and
+                ' Only the first full neighbor is used. Its router ID becomes the link ID and
                 ' its interface address becomes the link data.
-                lNeighbor = CType(Neighbors.Item(0), OspfNeighbor)
+                For lIndex As Integer = 0 To Neighbors.Count - 1
+                    lNeighbor = CType(Neighbors.Item(lIndex), OspfNeighbor)
+                    If lNeighbor.State = OspfNeighbor.eOspfNeighborState.emFull Then Exit For
+                Next
                 lSlash = lNeighbor.NeighborIPAddress.ToString_Renamed
                 lMaskedAddress = lNeighbor.NeighborID
 
