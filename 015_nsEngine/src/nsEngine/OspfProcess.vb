@@ -323,8 +323,8 @@ Namespace nsEngine
 
         Friend ReadOnly Property NormalAreaCount As Integer
             Get
-                ' The normal count equals the total, so stub and NSSA areas are included in it.
-                NormalAreaCount = AreaCount
+                ' The normal count is the total less the stub and NSSA areas.
+                NormalAreaCount = AreaCount - StubAreaCount - NssaAreaCount
             End Get
         End Property
 
@@ -1716,11 +1716,13 @@ Namespace nsEngine
                     ' poisoned LSA is queued for flooding and then dropped from both the database
                     ' and our own list.
                     lLsa = GetLsaFromLSID(pRoute.NetworkAddress.Address, mRouterID, pRoute.NetworkAddress.Mask.Slash)
-                    lLsa.LsaHeader.PoisonLsa()
-                    mExternalLSAsToFlood.Add(lLsa)
-                    'put the LSA in the database
-                    mExternalLSAs.Remove(lLsa, True)
-                    mMyExternalLSAs.Remove(lLsa, True)
+                    If lLsa IsNot Nothing Then
+                        lLsa.LsaHeader.PoisonLsa()
+                        mExternalLSAsToFlood.Add(lLsa)
+                        'put the LSA in the database
+                        mExternalLSAs.Remove(lLsa, True)
+                        mMyExternalLSAs.Remove(lLsa, True)
+                    End If
                 End If
                 'in all NSSA areas original a number 7 LSA with an empty route
                 lLsa = Nothing
@@ -1734,10 +1736,12 @@ Namespace nsEngine
                             ' The type-7 lookup searches our NSSA list rather than the type-5
                             ' database.
                             lLsa = GetLsaFromLSID(pRoute.NetworkAddress.Address, mRouterID, pRoute.NetworkAddress.Mask.Slash, mMyNssaExternalLSAs)
-                            lLsa.LsaHeader.PoisonLsa()
-                            'put the LSA in the datatbase
-                            mMyNssaExternalLSAs.Remove(lLsa, True)
-                            lNssaList.Add(lLsa)
+                            If lLsa IsNot Nothing Then
+                                lLsa.LsaHeader.PoisonLsa()
+                                'put the LSA in the datatbase
+                                mMyNssaExternalLSAs.Remove(lLsa, True)
+                                lNssaList.Add(lLsa)
+                            End If
                         End If
 
                         lArea.ProcessInterAreaAndExternalLsas(lNssaList)
@@ -2493,7 +2497,7 @@ Namespace nsEngine
                 ' with no entry has nothing to remove and is dropped.
                 If lExistingLsa Is Nothing Then
                     If Not lNewLsa.LsaHeader.IsPoisoned Then
-                        If lNewLsa.LsaHeader.AdvertisingRouter.CompareTo(mRouterID) = 0 Then Exit Sub
+                        If lNewLsa.LsaHeader.AdvertisingRouter.CompareTo(mRouterID) = 0 Then Continue For
 
                         mExternalLSAs.Add(lNewLsa)
 
@@ -2656,6 +2660,9 @@ Namespace nsEngine
             mExternalLSAsToFlood.Add(lLsa)
 
             'put the LSA in the database
+            If mExternalLSAs.Contains(lLsa, True) Then
+                mExternalLSAs.Remove(lLsa, True)
+            End If
             mExternalLSAs.Add(lLsa)
 
             FloodExternalLsas()
