@@ -280,7 +280,7 @@ Friend Class OspfProtocol
             End If
 
             ' Configure summary.
-            oArea.ConfigureSummary(pSummary, pValue)
+            If Not oArea Is Nothing Then oArea.ConfigureSummary(pSummary, pValue)
         End If
     End Sub
 
@@ -958,11 +958,11 @@ Friend Class OspfProtocol
         Next i
 
         If oProcess.DefaultMetric <> 0 Then
-            oString = oString & " default-metric " & oProcess.DefaultMetric & vbCrLf
+            oString = oString & pIndention & " default-metric " & oProcess.DefaultMetric & vbCrLf
         End If
 
         ' Write out distance.
-        oString = oString & oProcess.ShowAdministrativeDistance(" ")
+        oString = oString & oProcess.ShowAdministrativeDistance(pIndention & " ")
 
         GetRunningConfigForProcess = oString
     End Function
