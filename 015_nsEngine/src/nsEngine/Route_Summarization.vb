@@ -40,6 +40,7 @@ Partial Module Route_Summarization
             End If
 
             For y = 1 To End_Of_Summary_Array
+                If y > End_Of_Summary_Array - Num_Of_Summaries_Removed Then Exit For
 
                 If router.interface(x).Summaries(y).autoSummary = True Then
                     If router.interface(x).Summaries(y).Protocol = Protocol Then
@@ -49,6 +50,7 @@ Partial Module Route_Summarization
                             router.interface(x).Summaries(z) = router.interface(x).Summaries(z + 1)
                         Next z
                         Num_Of_Summaries_Removed = Num_Of_Summaries_Removed + 1
+                        y = y - 1
                     End If
                 End If
 
@@ -488,11 +490,11 @@ SkipToNextSummary:
                             Is_Route_An_Active_Summary = True
                             Exit Function
                         Else
-                            Exit Function
+                            Continue For
                         End If
                     End If
                 Else
-                    Exit Function
+                    Continue For
                 End If
             Next y
 
