@@ -283,7 +283,7 @@ Public Class SetupWizard
                   (String.Format("    Class {0} network is {1}, {2} subnet bits; mask is /{3}", _
                   ip_routines.Return_Class(.IP.ToString_Renamed), _
                   ip_routines.get_classful_network(.IP.ToString_Renamed), _
-                  .Mask.Slash.ToString, .Mask.Slash.ToString)))
+                  (CInt(.Mask.Slash) - CInt(ip_routines.Return_Subnet_Slash(ip_routines.get_classful_mask(.IP.ToString_Renamed)))).ToString, .Mask.Slash.ToString)))
         End With
     End Sub
 
@@ -296,7 +296,7 @@ Public Class SetupWizard
                 If mInterfaceSubStep = 0 Then
                     Return String.Format(mInterfaceSubPrompts(mInterfaceSubStep), mInterfaces.Item(mCurrentInterfaceIndex).Name)
                 ElseIf mInterfaceSubStep = 3 Then
-                    Return String.Format(mInterfaceSubPrompts(mInterfaceSubStep), mInterfaces.Item(mCurrentInterfaceIndex).Mask.ToString_Renamed)
+                    Return String.Format(mInterfaceSubPrompts(mInterfaceSubStep), If(mInterfaces.Item(mCurrentInterfaceIndex).Mask Is Nothing, String.Empty, mInterfaces.Item(mCurrentInterfaceIndex).Mask.ToString_Renamed))
                 Else
                     Return mInterfaceSubPrompts(mInterfaceSubStep)
                 End If
@@ -473,7 +473,7 @@ Public Class SetupWizard
                         ' Empty input keeps the class mask assigned with the address.
                         If Not String.IsNullOrEmpty(pInput) Then
                             ' Set our subnet mask
-                            If pInput.Contains(":") AndAlso IPv6Mask.IsValidMask(CInt(pInput)) Then
+                            If TypeOf mInterfaces.Item(mCurrentInterfaceIndex).IP Is IPv6Address AndAlso IsNumeric(pInput) AndAlso IPv6Mask.IsValidMask(CInt(pInput)) Then
                                 mInterfaces.Item(mCurrentInterfaceIndex).Mask = New IPv6Mask(CInt(pInput))
                                 OutputInterfaceIPInfo(mInterfaces.Item(mCurrentInterfaceIndex))
                             ElseIf IPv4Mask.IsValidMask(CInt(ip_routines.Return_Subnet_Slash(pInput))) Then
@@ -482,6 +482,9 @@ Public Class SetupWizard
                             Else
                                 message = "% Bad subnet mask"
                             End If
+                        ElseIf mInterfaces.Item(mCurrentInterfaceIndex).Mask Is Nothing Then
+                            ' An IPv6 address has no class mask to default to.
+                            message = "% Bad subnet mask"
                         Else
                             ' Default to class mask.
                             OutputInterfaceIPInfo(mInterfaces.Item(mCurrentInterfaceIndex))
@@ -533,6 +536,7 @@ Public Class SetupWizard
                     If pInput <> "confirm" Then
                         mFinishSelection = SetupWizardFinishEnum.ExitWithoutSave
                         ExitSetupWizard()
+                        Exit Sub
                     End If
                 End If
         End Select
