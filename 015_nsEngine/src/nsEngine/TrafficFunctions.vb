@@ -328,8 +328,8 @@ Module TrafficFunctions
     ''' <returns>DSCP value (string)</returns>
     ''' <remarks></remarks>
     Public Function GetDscpFromBaseline(ByVal pBaselineClassName) As String
-        ' The comparison is exact and case-sensitive. There is no "Best Effort" case, so that name
-        ' and unknown names log an error and return Nothing.
+        ' The comparison is exact and case-sensitive. Unknown names log an error and return
+        ' Nothing.
         Select Case pBaselineClassName
             Case "Voice"
                 Return "ef"
@@ -351,6 +351,8 @@ Module TrafficFunctions
                 Return "af41"
             Case "Mission Critical"
                 Return "af31"
+            Case "Best Effort"
+                Return "default"
             Case Else
                 Common.NetSimLogError("GetDscpFromBaseline(...)", "Invalid Baseline class name.")
         End Select
