@@ -86,7 +86,7 @@ Namespace nsEngine
                 ' any any" becomes "permit ip any any".
                 For i = 1 To 12
                     curr.cmds(i) = curr.cmds(i + 1)
-                    curr.foundcmds(i) = curr.cmds(i + 1)
+                    curr.foundcmds(i) = curr.foundcmds(i + 1)
                 Next i
             Else
                 ' With no explicit number, the entry goes 10 past the highest existing one, e.g.
@@ -259,7 +259,7 @@ Namespace nsEngine
                                 End If
                         End Select
                     Case Else
-                        If (CShort(curr.cmds(source_offset + 1)) > 0 And CShort(curr.cmds(source_offset + 1))) = 0 Then
+                        If Not IsNumeric(curr.cmds(source_offset + 1)) OrElse (CShort(curr.cmds(source_offset + 1)) > 0 And CShort(curr.cmds(source_offset + 1))) = 0 Then
                             Add_Source_Wildcard = True
                         End If
                 End Select
