@@ -29,6 +29,7 @@ Partial Module Various_Functions
                 If allcommands(parsing_cmd + 1) = "" Or allcommands(parsing_cmd + 1) = "log" Then
                     ip_Renamed = allcommands(parsing_cmd)
                     wcard = "0.0.0.0"
+                    parsing_cmd = parsing_cmd + 1S
                 Else
                     error_returned = True
                 End If
@@ -39,11 +40,11 @@ Partial Module Various_Functions
             End If
 
         ElseIf allcommands(parsing_cmd).Contains(":") AndAlso temp_router.mode = 72 Then
-            ' splittedAddress(1) is read without a check, so the token must contain a "/".
+            ' A token without a "/" is rejected before splittedAddress(1) is read.
             Dim splittedAddress() As String = allcommands(parsing_cmd).Split("/")
 
             'Get Address and set wildcard
-            If IPv6Address.IsValidAddress(splittedAddress(0)) = False Then
+            If splittedAddress.Length < 2 OrElse IPv6Address.IsValidAddress(splittedAddress(0)) = False Then
                 error_returned = True
             ElseIf Common.IsNumericRange(splittedAddress(1), 0, 128) = False Then
                 error_returned = True
