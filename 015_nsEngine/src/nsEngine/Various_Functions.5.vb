@@ -400,6 +400,7 @@ Partial Module Various_Functions
     'Will be made to return the tab opperant to put on an interface command
     Public Function Return_Special_Tab(ByRef line_cmd As String) As String
         Dim int_type As String
+        Return_Special_Tab = ""
         If curr.foundcmds(1) = "interface" Then
             int_type = LCase(Left(curr.cmds(2), 1))
             If int_type = "e" Then
@@ -414,7 +415,6 @@ Partial Module Various_Functions
                 Return_Special_Tab = "Loopback "
             End If
         End If
-        Return_Special_Tab = ""
     End Function
 
 
@@ -434,7 +434,7 @@ Partial Module Various_Functions
 
         'This section gets the days, hours and minutes in seconds.
 
-        If time > 86400 Then
+        If time >= 86400 Then
             'gets the number of days
             If time < 90000 Then
                 day = 1
