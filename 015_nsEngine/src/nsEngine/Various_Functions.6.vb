@@ -43,9 +43,9 @@ Partial Module Various_Functions
             End If
             ' The hit counter grows whether or not logging is on for the entry.
             If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2 = "ICMP" Then
-              router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 1
-            Else
               router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 5
+            Else
+              router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 1
             End If
 
             found = True
@@ -56,9 +56,9 @@ Partial Module Various_Functions
               frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} denied {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).AclName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2, packet.ip_source_address, packet.ip_dest_address)
             End If
             If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2 = "ICMP" Then
-              router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 1
-            Else
               router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 5
+            Else
+              router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 1
             End If
 
             ' Callers read this module-level flag to learn that an access list dropped the packet,
@@ -180,8 +180,8 @@ Partial Module Various_Functions
 
       For i = 0 To router.Switch.mac_access_lists(access_num).Entries.Count - 1
 
-        If Is_MAC_Covered_In_Access_List(packet.layer2_dest_mac, router.Switch.mac_access_lists(access_num).Entries.ElementAtOrDefault(i).SourceIp, router.Switch.mac_access_lists(access_num).Entries.ElementAtOrDefault(i).SourceWildcard) Then
-          If Is_MAC_Covered_In_Access_List(packet.layer2_address, router.Switch.mac_access_lists(access_num).Entries.ElementAtOrDefault(i).DestIp, router.Switch.mac_access_lists(access_num).Entries.ElementAtOrDefault(i).DestWildcard) Then
+        If Is_MAC_Covered_In_Access_List(packet.layer2_address, router.Switch.mac_access_lists(access_num).Entries.ElementAtOrDefault(i).SourceIp, router.Switch.mac_access_lists(access_num).Entries.ElementAtOrDefault(i).SourceWildcard) Then
+          If Is_MAC_Covered_In_Access_List(packet.layer2_dest_mac, router.Switch.mac_access_lists(access_num).Entries.ElementAtOrDefault(i).DestIp, router.Switch.mac_access_lists(access_num).Entries.ElementAtOrDefault(i).DestWildcard) Then
 
             If router.Switch.mac_access_lists(access_num).Entries.ElementAtOrDefault(i).PermitOrDeny = "PERMIT" Then
               found = True
@@ -399,9 +399,9 @@ Partial Module Various_Functions
     tempMonth(3) = "mar"
     tempMonth(4) = "apr"
     tempMonth(5) = "may"
-    ' The short form accepts "june" and "july", not "jun" or "jul".
-    tempMonth(6) = "june"
-    tempMonth(7) = "july"
+    ' The short form accepts "jun" and "jul", not "june" or "july".
+    tempMonth(6) = "jun"
+    tempMonth(7) = "jul"
     tempMonth(8) = "aug"
     tempMonth(9) = "sep"
     tempMonth(10) = "oct"
