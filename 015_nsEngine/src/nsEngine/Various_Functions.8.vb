@@ -64,7 +64,7 @@ Not_established:
 			' A "no" form with nothing after the group number removes the whole group. Later
 			' entries shift down one slot, and the array shrinks to the new count. Index 0 is
 			' never used.
-			If curr.cmds(3) = "" Then
+			If curr.cmds(3 - InputGroupNumberIndex) = "" Then
 				With temp_router.interface(temp_router.current_interface_number)
 					If group_num_exists < .hsrp_vrrp_groups_joined_num Then
 						For i = group_num_exists To .hsrp_vrrp_groups_joined_num - 1
@@ -270,12 +270,13 @@ Not_established:
 				temp_router.Function = "HSRPVRRPMASTER1"
 			End If
 		ElseIf curr.foundcmds(3 - InputGroupNumberIndex) = "track" Then
-			' For VRRP the track search is skipped, so Exists keeps the value from the group
-			' lookup above.
-			If curr.foundcmds(1) = "vrrp" Then
-
-			Else
+			' An entry for the same tracked interface is updated, for VRRP as for HSRP.
 				Exists = False
+				If IsNumeric(Microsoft.VisualBasic.Right(curr.cmds(4 - InputGroupNumberIndex), 1)) = True Then
+					Track_NumberEX = newswitch.Return_Interface_number(curr.cmds(4 - InputGroupNumberIndex), "")
+				Else
+					Track_NumberEX = newswitch.Return_Interface_number((curr.cmds(4 - InputGroupNumberIndex)), curr.cmds(5 - InputGroupNumberIndex))
+				End If
 				For i = 1 To temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_int_num_of
 					If temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_interface(i) = Track_NumberEX Then
 						GoTo found_track
@@ -285,7 +286,6 @@ Not_established:
 found_track:
 				Exists = True
 				j = i
-			End If
 Not_found_track:
 
 			' With no matching entry, a new slot is appended to both parallel arrays so
