@@ -194,6 +194,7 @@ Partial Module Various_Functions
             For x = 1 To router.number_of_interfaces + router.number_of_Created_Interfaces
                 If router.interface(x).interface_type <> "VLAN" Then ints.Add(x)
             Next
+            Return ints
 
         Else
             For x = 1 To router.number_of_interfaces
@@ -209,7 +210,7 @@ Partial Module Various_Functions
 
         End If
 
-        ' Logical interfaces are then appended by name prefix in a fixed order: Dialer, Mu, Lo,
+        ' On routers, logical interfaces are then appended by name prefix in a fixed order: Dialer, Mu, Lo,
         ' Tu, Virtual-A, Virtual-T.
         For x = router.number_of_interfaces To router.number_of_interfaces + router.number_of_Created_Interfaces
             If Left(router.interface(x).interface_name_pretty, 6) = "Dialer" Then ints.Add(x)
@@ -292,7 +293,7 @@ Partial Module Various_Functions
             'Remaining Cleanup
             For counter = 1 To 12
                 curr.cmds(counter) = curr.cmds(counter + 1)
-                curr.foundcmds(counter) = curr.cmds(counter + 1)
+                curr.foundcmds(counter) = curr.foundcmds(counter + 1)
             Next
         Else
             sequenceNumber = GetHighestAclSequence(pAcl) + 10
@@ -380,9 +381,9 @@ found_entry:    Remove = True
 
         pAcl = temp_router.CurrentAcl
 
-        ' The new entry always gets the current last sequence plus 10, e.g. last entry 30 gives
+        ' Without a supplied sequence number, the new entry gets the current last sequence plus 10, e.g. last entry 30 gives
         ' 40; an empty list starts at 10.
-        sequenceNumber = GetHighestAclSequence(pAcl) + 10
+        If sequenceNumber = 0 Then sequenceNumber = GetHighestAclSequence(pAcl) + 10
         Dim newEntry As AccessListEntry = New AccessListEntry
 
         If LCase(Left(curr.cmds(pCmdOffset), 1)) = "p" Then
