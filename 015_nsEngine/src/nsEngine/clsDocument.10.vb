@@ -296,9 +296,15 @@ Partial Public Class clsDocument
                     End If
                 Next
 
+                If packet.layer4_protocol <> "PIM-JOIN" AndAlso packet.pim_UpdateID <> Guid.Empty AndAlso mSentPimUpdates.Contains(packet.pim_UpdateID) Then
+                    'Already sent this update
+                    Exit Sub
+                End If
+
                 For multicast_outgoing_interface_count As Integer = 1 To r.ip_multicast_routes(loopcount).outgoing_interface_count
-                    ' The update ID is passed on, so the check in Send_Multicast_Packet applies to
-                    ' every outgoing call made here.
+                    ' The update ID is checked once above. It is cleared before each call so that
+                    ' every outgoing interface gets the packet, and it stays recorded afterwards.
+                    mSentPimUpdates.Remove(packet.pim_UpdateID)
                     Send_Multicast_Packet(packet.ip_dest_address, r.ip_multicast_routes(loopcount).outgoing_interfaces(multicast_outgoing_interface_count).interface, packet.ip_multicast_source_address, packet.ttl, packet.layer4_protocol, "", packet.pim_UpdateID)
                 Next
 
