@@ -133,7 +133,7 @@ Partial Public Class clsDocument
 
     Public Sub UpdateOutText(ByVal outText As String)
         txtout.Text = outText
-        txtin.ScrollToEnd()
+        txtout.ScrollToEnd()
     End Sub
 
     ''' <summary>
