@@ -12,8 +12,8 @@ Partial Public Class clsDocument
     ''' </summary>
     Friend Sub calculate_vrrp_hsrp_master(ByRef pRouter As router_type, ByVal preempt As Boolean)
         Dim arp_reply_packet As packet_type
-        ' Slots 1 to 10 are used and slot 0 never is, so at most ten distinct pairs of group and
-        ' virtual address can be recorded per call.
+        ' Slot 0 is never used. The arrays grow when more than ten distinct pairs of group and
+        ' virtual address are recorded in one call.
         Dim masters(10) As String
         Dim masters_ips(10) As String
         Dim last_state_before_init As StateKind = StateKind.None
@@ -45,6 +45,10 @@ Partial Public Class clsDocument
                     Next
                     If valid_entry = False Then
                         count_of_masters_backups = count_of_masters_backups + 1
+                        If count_of_masters_backups > UBound(masters) Then
+                            ReDim Preserve masters(count_of_masters_backups)
+                            ReDim Preserve masters_ips(count_of_masters_backups)
+                        End If
                         masters(count_of_masters_backups) = pRouter.interface(i).hsrp_vrrp_group(g).groupnum
                         masters_ips(count_of_masters_backups) = pRouter.interface(i).hsrp_vrrp_group(g).ip
                     End If
