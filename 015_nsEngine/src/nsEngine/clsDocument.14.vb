@@ -37,6 +37,7 @@ Namespace nsEngine
             Dim local_packet As packet_type
 
             local_packet = pPacket
+            Dim recv_int_num As Short = int_num
 
             found_hsrp_vrrp_neighbor = False
             state = ""
@@ -44,6 +45,7 @@ Namespace nsEngine
             For k = 1 To local_packet.hsrp_vrrp_groups_joined_num
                 found_hsrp_vrrp_neighbor = False
                 found_match = False
+                int_num = recv_int_num
 
                 ' GLBP groups with no virtual IP in the packet are ignored.
                 If String.IsNullOrEmpty(local_packet.hsrp_vrrp_group(k).ip) AndAlso local_packet.hsrp_vrrp_group(k).Protocol = "GLBP" Then Continue For
@@ -329,7 +331,7 @@ Namespace nsEngine
 
                 ' Removal is tracked by forwarder number, so every entry sharing that number is
                 ' reassigned below.
-                If (Not valid) OrElse glbpgrAVF.forwarderState.isListening Then
+                If ((Not valid) OrElse glbpgrAVF.forwarderState.isListening) AndAlso Not removedList.Contains(glbpgrAVF.fwd) Then
                     removedList.Add(glbpgrAVF.fwd)
                 End If
             Next
@@ -405,7 +407,7 @@ Namespace nsEngine
                 If (Not found) Then
                     For fwd As Int32 = removedForwarder + 1 To higestForwarder
 
-                        If (removedList.Contains(fwd)) Then
+                        If (removedList.Contains(fwd)) OrElse Not Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries.Exists(Function(x) x.fwd = fwd) Then
                             Continue For
                         End If
 
@@ -428,6 +430,7 @@ Namespace nsEngine
                                 End If
                             Next
                         Next
+                        Exit For
                     Next
                 End If
 
