@@ -193,7 +193,7 @@ Namespace nsEngine
                 ' Subinterfaces log nothing and neither do PCs. Tunnels log only the line protocol
                 ' message.
                 If Not Router.interface(i).is_a_Child Then
-                    If Router.Device_Type <> "pc" AndAlso Router.interface(i).interface_type <> "TUNNEL" Then
+                    If UCase(Router.Device_Type) <> "PC" AndAlso Router.interface(i).interface_type <> "TUNNEL" Then
                         Logger.LogErrorFormat("%LINK-3-UPDOWN: Interface {0}, changed state to down", New Object() {Router.interface(i).interface_name_pretty})
                         Logger.LogNoticeFormat("%LINEPROTO-5-UPDOWN: Line protocol on Interface {0}, changed state to down", New Object() {Router.interface(i).interface_name_pretty})
                     Else
