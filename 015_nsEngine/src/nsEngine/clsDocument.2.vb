@@ -77,8 +77,8 @@ Partial Public Class clsDocument
 
             packet.source_interface = Router.interface(Router.interface(pInterfaceIndex).Parent_int_number).interface_name_pretty
 
+            ip_route_packet(packet)
         End If
-        ip_route_packet(packet)
 
     End Sub
 
@@ -355,7 +355,7 @@ SkipInterface:
                 Exit Function
             End If
 
-            If InStr(1, Router.interface(int_num).Trunked_Vlans, current_vlan) Then
+            If InStr(1, "," & Router.interface(int_num).Trunked_Vlans & ",", "," & current_vlan & ",") Then
                 Vlan_Is_Supported = True
                 Exit Function
             End If
@@ -613,7 +613,7 @@ finish_bpdu:
                 If IsDeviceSwitchingOnInterface(Router, z) = True Then
                     If Router.interface(z).Is_Connected = True And (Router.interface(z).shutdown_state = False Or Router.interface(z).STP_Int(Var_Int).STP_Shutdown = True) Then
 
-                        If Int_In_STP_Instance(Router, Var_Int, z) = True Then HasActiveLayer = True
+                        HasActiveLayer = Int_In_STP_Instance(Router, Var_Int, z)
 
                         If HasActiveLayer = True Then
                             packet.layer2_protocol = Router.interface(z).layer2_protocol
