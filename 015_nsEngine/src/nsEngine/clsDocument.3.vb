@@ -259,9 +259,9 @@ Partial Public Class clsDocument
 
     Sub Return_To_Telnet_Session(ByRef number As String)
         Dim j As Short
-        ' Or evaluates both sides. Only a one-character number no larger than the session count
+        ' Only a one-character number from 1 up to the session count
         ' passes, e.g. "2" with three sessions.
-        If CShort(number) > Router.Telnet_Sessions_Num_Of Or Len(number) > 1 Then
+        If Not IsNumeric(number) OrElse Len(number) > 1 OrElse CShort(number) < 1 OrElse CShort(number) > Router.Telnet_Sessions_Num_Of Then
             temp_router.show_output = "sorry there is not a telnet session " & number
             temp_router.show_output_exist = True
             Exit Sub
@@ -269,7 +269,7 @@ Partial Public Class clsDocument
             output_text(vbCrLf + "Resuming connection " + number + " to " + Router.telnet_sessions_active(number).ip + vbCrLf)
 
             j = number
-            UpdateInText(Router.telnet.hostname & "#", False)
+            UpdateInText(Router.telnet_sessions_active(j).hostname & "#", False)
             ' The local hostname is saved before the prompt switches to the remote one, on both
             ' Router and temp_router so they stay in step.
             Router.hostname_good = Router.hostname
