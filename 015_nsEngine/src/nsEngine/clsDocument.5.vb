@@ -238,10 +238,11 @@ Partial Public Class clsDocument
 
                 ' Ctrl-A moves the cursor to the start by counting every character as lying right
                 ' of it.
+                i = curr_backup
                 curr_backup = Len(Text1)
 
                 If Telnet_Session > 0 Then
-                    i = Len(Text1) - curr_backup
+                    i = Len(Text1) - i
                     ' ESC [ n D moves a terminal cursor left n columns.
                     Update_Funky_Telnet(Chr(27) & "[" & i & "D", "LINE", -1)
 
