@@ -63,6 +63,7 @@ Partial Public Class clsDocument
         Dim acl As Integer
         Dim port_text As String
         Dim inside_local_text As String
+        Dim dyn_shown As Boolean
 
         On Error Resume Next
 
@@ -107,7 +108,8 @@ Partial Public Class clsDocument
                 temp_string = temp_string + "Pro  Inside global     Inside local      Outside local      Outside global" + vbCrLf
                 If Router.nat(Int_num).Source = "STATIC" Then
                     temp_string = temp_string + "---  " + String.Format("{0,-17} ", Router.nat(Int_num).static_nat_ip) + String.Format("{0,-17} ", Router.nat(Int_num).static_ip) + "---                ---" + vbCrLf
-                ElseIf Router.nat(Int_num).Source <> "" Then
+                ElseIf Router.nat(Int_num).Source <> "" And Not dyn_shown Then
+                    dyn_shown = True
                     For Int_num2 = 1 To rlocal.NAT_Table_num_of
                         ' ICMP entries, or entries with no type, get five rows with ports :9392 to
                         ' :9396. TCP entries get one row with port :9392 on the inside and :23 on
@@ -416,7 +418,7 @@ Partial Public Class clsDocument
                 Case 2
                     ' An empty answer takes the default of 512 bits.
                     If _inputBuffer = "" Then _inputBuffer = "512"
-                    If IsNumeric(Trim(_inputBuffer)) Then
+                    If IsNumeric(Trim(_inputBuffer)) AndAlso Math.Abs(CDbl(Trim(_inputBuffer))) < Short.MaxValue Then
                         _modulusBits = CShort(Trim(_inputBuffer))
                         ' Only 360 to 2048 inclusive is accepted.
                         If _modulusBits >= 360 And _modulusBits <= 2048 Then
