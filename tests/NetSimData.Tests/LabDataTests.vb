@@ -157,4 +157,49 @@ Public Class LabDataTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DeletedLab_AfterMoves_LeavesItsSectionInOrder()
+        Using db As New LabDatabase
+            db.AddProduct(CCNA, Lab("First", "", False), Lab("Second", "", False), Lab("Third", "", False), Lab("Fourth", "", False))
+            Dim dm As New DataManagement(db.ConnectionString)
+            Dim labs As OrderableRepository(Of NetSim.Data.Lab) = dm.GetSectionByID(dm.GetProductBySku(CCNA).LabPacks(0).Sections(0).ID).Labs
+            labs.MoveItemDown(labs(0))
+            labs.MoveItemDown(labs(0))
+            labs.Remove(labs(2))
+            Assert.Equal({"First@1", "Second@0", "Fourth@2"}, labs.Select(Function(l) l.Name & "@" & CType(l, IOrderable).Ordinal))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LazilyLoadedLab_NewFilesReplaceTheStoredOnes()
+        Using db As New LabDatabase
+            Dim ids = db.AddProduct(CCNA, Lab("Ccna lab 1", "Static routes", False))
+            For Each type As FileType In {FileType.Topology, FileType.LoadingNWC, FileType.LoadingRTR}
+                db.Execute("INSERT INTO Files VALUES (@p0, @p1, 'old', 3, @p2, @p3, 0, 1)", Guid.NewGuid, ids(0), Text.Encoding.ASCII.GetBytes("old"), CInt(type))
+            Next
+            Dim ef As New Model.EntityFrameworkManager(db.ConnectionString)
+            Dim lazy As NetSim.Data.Lab = ef.GetLabManager().Labs().Single()
+            Assert.Empty(lazy.CompletedRtrs)
+            Dim newFile = Function(pType As FileType) As LabFile
+                              Dim f As LabFile = CType(ef.GetFileManager().NewFile(lazy.ID), LabFile)
+                              f.Type = pType
+                              Return f
+                          End Function
+            lazy.Topology = newFile(FileType.Topology)
+            lazy.SetLoadingNetworkConfigurations(newFile(FileType.LoadingNWC), New List(Of LabFile) From {newFile(FileType.LoadingRTR)})
+
+            Assert.Equal({"Topology=File", "LoadingNWC=File", "LoadingRTR=File"}, lazy.LabFiles.OrderBy(Function(f) f.Type).Select(Function(f) f.Type.ToString & "=" & f.Name))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewProduct_WithAnUnusedSku_IsCreated()
+        Using db As New LabDatabase
+            Dim ef As New Model.EntityFrameworkManager(db.ConnectionString)
+            Assert.NotNull(ef.GetProductManager().NewProduct("CIS-NS-NEW"))
+            ef.Save()
+            Assert.Equal("CIS-NS-NEW", db.Execute("SELECT Sku FROM Products"))
+        End Using
+    End Sub
+
 End Class

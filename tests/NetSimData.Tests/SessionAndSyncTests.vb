@@ -117,6 +117,31 @@ Public Class SessionAndSyncTests
     End Sub
 
     <Fact>
+    Public Sub ClientSync_AFailedInsert_KeepsTheOldRecord()
+        Using db As New LabDatabase
+            Dim changed As Guid = Guid.NewGuid
+            db.Execute("INSERT INTO Products VALUES (@p0, 'OLD', 1)", changed)
+            Dim description As New List(Of List(Of nsDBDescriptor))
+            Dim records As New List(Of List(Of Object))
+            For Each table As String In Tables
+                description.Add(New List(Of nsDBDescriptor))
+                records.Add(New List(Of Object))
+            Next
+            description(7).Add(New nsDBDescriptor(changed, 2))
+            Dim sync As New nsDBClientSync(db.ConnectionString)
+            Dim errors As New List(Of String)
+            AddHandler sync.ClientSyncError, Sub(m) errors.Add(m)
+
+            sync.ProcessDBDescription(description)
+            records(7).Add(New Object() {changed, DBNull.Value, 2})
+            sync.UpdateDatabase(records)
+
+            Assert.Equal("OLD", db.Execute("SELECT Sku FROM Products WHERE ID = @p0", changed))
+            Assert.NotEmpty(errors)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ClientSync_WithoutItsDatabase_ReportsTheError()
         Using db As New LabDatabase
             Dim sync As New nsDBClientSync("Data Source=" & Path.Combine(db.Folder, "missing.sdf"), {"Products"})
