@@ -155,9 +155,8 @@ Partial Public Class MainWindow
             Dim archiveDialog As New System.Windows.Forms.SaveFileDialog
             archiveDialog.Title = "Save Log Files"
             archiveDialog.Filter = "All Files (*.*)|*.*"
-            ' The default name ends in "_zip" as part of the name, not as an extension, and
-            ' carries a timestamp to the minute.
-            archiveDialog.FileName = String.Format("NetSimLogs_{0}_zip", DateTime.Now.ToString("yyyyMMddHHmm"))
+            ' The default name ends in ".zip" and carries a timestamp to the minute.
+            archiveDialog.FileName = String.Format("NetSimLogs_{0}.zip", DateTime.Now.ToString("yyyyMMddHHmm"))
             archiveDialog.InitialDirectory = Common.MyUserNetSimDocumentsDirectory
             If archiveDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 Common.GetArchiver().CreateFromDirectory(Common.MyLogsDirectory, archiveDialog.FileName)
