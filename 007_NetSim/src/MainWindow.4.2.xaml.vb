@@ -41,7 +41,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub MoveOneDeviceCommand_Executed(sender As Object, e As ExecutedRoutedEventArgs)
-        ' Any exception here is swallowed, and the current selection stays as it was.
+        ' Any exception here is logged, and the current selection stays as it was.
         Try
             Dim direction As String
             direction = CStr(e.Parameter)
@@ -87,7 +87,8 @@ Partial Public Class MainWindow
 
                 End If
             End If
-        Catch
+        Catch ex As Exception
+            Application.Logger.Error("Unable to move to the adjacent device.", ex)
         End Try
     End Sub
 
