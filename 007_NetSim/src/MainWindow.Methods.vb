@@ -676,14 +676,12 @@ Partial Public Class MainWindow
     Private Function SaveTopologyToFile(ByRef pTopology As Topology, ByVal pFilePath As String) As Boolean
         Dim newSim As Sim = GetSimFromTopology(pTopology, pFilePath)
 
-        ' Saving a running topology clears the lab's unsaved flag before the write, whether or not
-        ' the write succeeds.
-        If mTopologyIsRunning And pTopology.IsReadOnly Then
-            mIsUnsavedChanges = False
-
-        End If
-
+        ' Saving a running topology clears the lab's unsaved flag once the write succeeds.
         If Sim.ToFile(newSim, pFilePath) Then
+            If mTopologyIsRunning And pTopology.IsReadOnly Then
+                mIsUnsavedChanges = False
+
+            End If
             pTopology.ClearHasChangesFlag()
             ' The new Sim becomes the source of configurations for later saves that are not taken
             ' from the engine.
