@@ -402,7 +402,8 @@ Partial Public Class MainWindow
 
                     Else
                         Application.Logger.ErrorFormat("Could not find lab in standard or custom database with GUID '{0}'.", lab_obj.DBLabID.ToString())
-
+                        mCurrentLabGuide = Nothing
+                        Return False
                     End If
                 Catch ex As Exception
                     Application.Logger.Error("There was an error fetching the lab document from the database.", ex)
