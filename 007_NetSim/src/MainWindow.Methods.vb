@@ -370,11 +370,11 @@ Partial Public Class MainWindow
             mCurrentLabFilePath = pFilePath
             If lab_obj.IsDBLab = True AndAlso lab_obj.DBLabID <> Guid.Empty Then
                 mCurrentLabID = lab_obj.DBLabID
-
+                Dim labName As String = mCurrentLabName
                 Try
 
                     ' Attempt to get the lab name from an active database
-                    Dim labName As String = mStandardDM.GetLabNameByID(lab_obj.DBLabID)
+                    labName = mStandardDM.GetLabNameByID(lab_obj.DBLabID)
                     If String.IsNullOrEmpty(labName) Then
                         labName = mCustomDM.GetLabNameByID(lab_obj.DBLabID)
                     End If
@@ -416,7 +416,7 @@ Partial Public Class MainWindow
                 DocumentViewer1.GoToPage(lab_obj.LabPage)
 
                 If mXpsViewer IsNot Nothing Then
-                    mXpsViewer.Show(mCurrentLabName, mCurrentLabGuide.Data, 0)
+                    mXpsViewer.Show(labName, mCurrentLabGuide.Data, 0)
                 Else
                     If Common.MyUserSettings().AutoLoadExternalViewer Then
                         LaunchExternalViewerCommand.Execute(Nothing, Nothing)
