@@ -39,6 +39,7 @@ Public Class UpdateCheckWorker
 
     Public Sub Start() Implements IThreadedOperation.Start
         mWorker = New BackgroundWorker()
+        mWorker.WorkerSupportsCancellation = True
         mWorker.RunWorkerAsync()
     End Sub
 
