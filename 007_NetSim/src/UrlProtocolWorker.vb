@@ -19,6 +19,7 @@ Public Class UrlProtocolWorker
 
     Public Sub Start() Implements IThreadedOperation.Start
         mWorker = New BackgroundWorker()
+        mWorker.WorkerSupportsCancellation = True
         mWorker.RunWorkerAsync()
     End Sub
 
