@@ -58,6 +58,7 @@ Public Class ConfigLoader
 
     Public Sub Start() Implements IThreadedOperation.Start
         mWorker = New BackgroundWorker()
+        mWorker.WorkerSupportsCancellation = True
         mWorker.RunWorkerAsync()
     End Sub
 
