@@ -88,6 +88,7 @@ Public Class SampleCopier
 
     Public Sub Start() Implements IThreadedOperation.Start
         mWorker = New BackgroundWorker()
+        mWorker.WorkerSupportsCancellation = True
         mWorker.RunWorkerAsync()
     End Sub
 #End Region
