@@ -124,7 +124,7 @@ Namespace Caching
             Try
                 If IO.File.Exists(path) Then
                     Dim fi = New IO.FileInfo(path)
-                    newPath = IO.Path.Combine(fi.Directory.FullName, fi.Name & "_" & DateTime.Now.ToString("yyyy-MM-dd-hhmmss"), fi.Extension)
+                    newPath = IO.Path.Combine(fi.Directory.FullName, fi.Name & "_" & DateTime.Now.ToString("yyyy-MM-dd-HHmmss"), fi.Extension)
 
                     ' An existing copy with the same name is never overwritten.
                     If Not IO.File.Exists(newPath) Then
