@@ -35,9 +35,9 @@ Namespace Caching
             Dim extensions = New Newtonsoft.Json.Linq.JObject
             AddActivityExtensions(extensions)
 
-            ' The search term becomes part of the activity id. Example: "static route" gives
-            ' ".../search/static_route/". A Nothing term throws here.
-            Dim target As Activity = New Activity With {.id = New Uri(String.Format("http://selnero.com/search/{0}/", Term.Replace(" ", "_")))
+            ' The search term, percent-escaped, becomes part of the activity id. Example: "static
+            ' route" gives ".../search/static_route/". A Nothing term throws here.
+            Dim target As Activity = New Activity With {.id = New Uri(String.Format("http://selnero.com/search/{0}/", Uri.EscapeDataString(Term.Replace(" ", "_"))))
             }
             target.definition = New ActivityDefinition With {
                 .type = New Uri("http://selnero.com/search")
