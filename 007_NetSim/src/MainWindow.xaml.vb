@@ -146,11 +146,11 @@ Partial Public Class MainWindow2
 
         ' Only .bsn topologies and .lab labs are opened. A .top file passes with no action and no
         ' log entry, and any other extension is only logged as a warning.
-        If Path.GetExtension(pFilePath) = ".bsn" Then
+        If String.Equals(Path.GetExtension(pFilePath), ".bsn", StringComparison.OrdinalIgnoreCase) Then
             LoadTopologyFromFile(pFilePath)
-        ElseIf Path.GetExtension(pFilePath) = ".lab" Then
+        ElseIf String.Equals(Path.GetExtension(pFilePath), ".lab", StringComparison.OrdinalIgnoreCase) Then
             LoadLabFromFile(pFilePath)
-        ElseIf Not (Path.GetExtension(pFilePath) = ".top") Then
+        ElseIf Not (String.Equals(Path.GetExtension(pFilePath), ".top", StringComparison.OrdinalIgnoreCase)) Then
             Application.Logger.Warn(String.Format("Launched with unknown file type; '{0}'", Path.GetFileName(pFilePath)))
         End If
     End Sub
