@@ -47,4 +47,20 @@ Public Class TopologyFileTests
         Assert.Equal("-1", mgr.GetAValueFromTheTopology("Router1", "Hostname"))
     End Sub
 
+    <Fact>
+    Public Sub ReadTopology_ValueWithClosingBracketStaysInItsSection()
+        Dim mgr As New TopologyFileMgr
+        mgr.ReadTopologyFromList(New List(Of String) From {"[Router1]", "Devicename=Core]1", "xpos=120"})
+        Assert.Equal("Core]1", mgr.GetAValueFromTheTopology("Router1", "Devicename"))
+        Assert.Equal("120", mgr.GetAValueFromTheTopology("Router1", "xpos"))
+    End Sub
+
+    <Fact>
+    Public Sub ReadTopologyFromByte_ReadsUtf8Text()
+        Dim caption As String = "Z" & ChrW(&HFC) & "rich"
+        Dim mgr As New TopologyFileMgr
+        mgr.ReadTopologyFromByte(Encoding.UTF8.GetBytes("[Router1]" & vbCrLf & "Devicename=" & caption))
+        Assert.Equal(caption, mgr.GetAValueFromTheTopology("Router1", "Devicename"))
+    End Sub
+
 End Class
