@@ -41,6 +41,15 @@ Public Class UsageStatementsTests
     End Sub
 
     ''' <summary>
+    ''' A search statement names the whole term, whatever characters it holds.
+    ''' </summary>
+    <Fact>
+    Public Sub SearchStatementNamesTheWholeTerm()
+        Dim searched = New Searched With {.Email = "a@b.c", .Term = "what is ospf?"}.ToTinCanStatement()
+        Assert.Equal("http://selnero.example/search/what_is_ospf%3F/", searched.target.id.AbsoluteUri)
+    End Sub
+
+    ''' <summary>
     ''' The cached statements reach the statement store named HT2LabsLRS in the configuration;
     ''' a refusal counts as nothing uploaded.
     ''' </summary>
