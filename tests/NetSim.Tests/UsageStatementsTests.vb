@@ -49,6 +49,37 @@ Public Class UsageStatementsTests
         Assert.Equal("http://selnero.example/search/what_is_ospf%3F/", searched.target.id.AbsoluteUri)
     End Sub
 
+    Private Class NoLabs
+        Implements ILabTreeDataProvider
+        Public Function GetDataSet(Optional searhText As String = "") As System.Data.DataSet Implements ILabTreeDataProvider.GetDataSet
+            Return New System.Data.DataSet()
+        End Function
+        Public Sub SetActivatedSkus(activatedProducts As List(Of String)) Implements ILabTreeDataProvider.SetActivatedSkus
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' A search the user resets before its delay ends is neither run nor logged.
+    ''' </summary>
+    <Fact>
+    Public Sub SearchResetWithinTheDelayIsNotLogged()
+        Dim tree As New ViewModel.SearchableLabTreeViewModel("Standard", New NoLabs())
+        Dim searches As Integer = 0
+        AddHandler tree.SearchExecuted, Sub(s, e) searches += 1
+        tree.SearchText = "ospf"
+        tree.ResetSearch()
+
+        Dim frame As New Windows.Threading.DispatcherFrame()
+        Dim wait As New Windows.Threading.DispatcherTimer With {.Interval = TimeSpan.FromMilliseconds(800)}
+        AddHandler wait.Tick, Sub(s, e)
+                                  wait.Stop()
+                                  frame.Continue = False
+                              End Sub
+        wait.Start()
+        Windows.Threading.Dispatcher.PushFrame(frame)
+        Assert.Equal(0, searches)
+    End Sub
+
     ''' <summary>
     ''' The cached statements reach the statement store named HT2LabsLRS in the configuration;
     ''' a refusal counts as nothing uploaded.
