@@ -118,6 +118,7 @@ Namespace NetSim.AutomatedRegressionTester
          ' The delegate is matched by method and instance, which removes the handler attached in
          ' the constructor.
          RemoveHandler Me._Engine.OutputMessage, New nsEngine.clsMain.OutputMessageEventHandler(AddressOf Engine_MessageReceived)
+         If Me._ThreadingTimer IsNot Nothing Then Me._ThreadingTimer.Dispose()
          RaiseEvent CommandCompleted(Me, New CommandCompletedEventArgs With {
              .Command = Me._Command,
              .Result = result,
@@ -212,9 +213,10 @@ Namespace NetSim.AutomatedRegressionTester
       ''' <param name="callback">The callback method to execute</param>
       Private Sub ExecuteAfterWait(ByVal milliSeconds As Integer, ByVal callback As TimerCallback)
 
-         ' The timer fires once. The field keeps it reachable until then, and each call replaces
-         ' the previous timer.
-         Me._ThreadingTimer = New Threading.Timer(callback, New AutoResetEvent(False), milliSeconds, Threading.Timeout.Infinite)
+         ' The timer fires once. The field keeps it reachable until then, and each call disposes
+         ' and replaces the previous timer.
+         If Me._ThreadingTimer IsNot Nothing Then Me._ThreadingTimer.Dispose()
+         Me._ThreadingTimer = New Threading.Timer(callback, Nothing, milliSeconds, Threading.Timeout.Infinite)
 
       End Sub
 
