@@ -94,6 +94,7 @@ Public Class IPConfigCommandExecuter
     Protected Overridable Sub OnCommandCompleted(result As Boolean)
         ' Unsubscribing stops later replies from being echoed or appended.
         RemoveHandler _Engine.OutputMessage, AddressOf Engine_MessageReceived
+        If _ThreadingTimer IsNot Nothing Then _ThreadingTimer.Dispose()
         RaiseEvent CommandCompleted(Me, New CommandCompletedEventArgs() With {.Command = _Command, .Result = result, .Output = _Output})
     End Sub
 
@@ -120,7 +121,8 @@ Public Class IPConfigCommandExecuter
     End Sub
 
     Private Sub ExecuteAfterWait(milliSeconds As Integer, callback As Threading.TimerCallback)
-        _ThreadingTimer = New Threading.Timer(callback, New Threading.AutoResetEvent(False), milliSeconds, Threading.Timeout.Infinite)
+        If _ThreadingTimer IsNot Nothing Then _ThreadingTimer.Dispose()
+        _ThreadingTimer = New Threading.Timer(callback, Nothing, milliSeconds, Threading.Timeout.Infinite)
     End Sub
 End Class
 End Namespace
