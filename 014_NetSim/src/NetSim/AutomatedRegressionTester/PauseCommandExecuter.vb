@@ -32,6 +32,7 @@ Public Class PauseCommandExecuter
     End Sub
 
     Protected Overridable Sub OnCommandCompleted(result As Boolean)
+        If _ThreadingTimer IsNot Nothing Then _ThreadingTimer.Dispose()
         RaiseEvent CommandCompleted(Me, New CommandCompletedEventArgs() With {.Command = _Command, .Result = result})
     End Sub
 
@@ -40,7 +41,7 @@ Public Class PauseCommandExecuter
     End Sub
 
     Private Sub ExecuteAfterWait(milliSeconds As Integer, callback As Threading.TimerCallback)
-        _ThreadingTimer = New Threading.Timer(callback, New Threading.AutoResetEvent(False), milliSeconds, Threading.Timeout.Infinite)
+        _ThreadingTimer = New Threading.Timer(callback, Nothing, milliSeconds, Threading.Timeout.Infinite)
     End Sub
 End Class
 End Namespace
