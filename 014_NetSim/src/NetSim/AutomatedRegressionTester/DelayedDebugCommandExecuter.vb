@@ -66,6 +66,7 @@ Public Class DelayedDebugCommandExecuter
         ' Unsubscribed before raising, so output that arrives after completion is neither echoed
         ' nor appended.
         RemoveHandler _Engine.OutputMessage, AddressOf Engine_MessageReceived
+        If _ThreadingTimer IsNot Nothing Then _ThreadingTimer.Dispose()
         RaiseEvent CommandCompleted(Me, New CommandCompletedEventArgs() With {.Command = _Command, .Result = result, .Output = _Output})
     End Sub
 
@@ -93,7 +94,7 @@ Public Class DelayedDebugCommandExecuter
     End Sub
 
     Private Sub ExecuteAfterWait(milliSeconds As Integer, callback As Threading.TimerCallback)
-        _ThreadingTimer = New Threading.Timer(callback, New Threading.AutoResetEvent(False), milliSeconds, Threading.Timeout.Infinite)
+        _ThreadingTimer = New Threading.Timer(callback, Nothing, milliSeconds, Threading.Timeout.Infinite)
     End Sub
 End Class
 End Namespace
