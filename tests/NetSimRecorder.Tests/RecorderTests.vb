@@ -27,6 +27,23 @@ Public Class RecorderTests
         Assert.Equal(command.DeviceID, record.DeviceID)
     End Sub
 
+    <Fact>
+    Public Sub PingRecorderKeepsARecordedExpectedResultAndStartsANewPingAtSuccess()
+        Dim recorded As New PingCommand(1, "10.0.0.2") With {.ExpectedResult = PingCommand.PingResultType.Unreachable}
+        Dim record = DirectCast(CommandRecorderFactory.GetCommandRecorder(recorded).GetCommandRecord(), PingCommand)
+
+        Assert.Equal(PingCommand.PingResultType.Unreachable, record.ExpectedResult)
+        Assert.Equal("Success", DirectCast(CommandRecorderFactory.GetCommandRecorder(New PingCommand(1)), ViewModel.RecordPingViewModel).ExpectedResult)
+    End Sub
+
+    <Fact>
+    Public Sub TimeLimitTooLongForAnIntegerIsInvalid()
+        Dim recorder = DirectCast(CommandRecorderFactory.GetCommandRecorder(New PingCommand(1, "10.0.0.2")), ViewModel.RecordPingViewModel)
+        recorder.SecondsToConverge = "99999999999"
+
+        Assert.False(recorder.IsValidCommand())
+    End Sub
+
     <Theory>
     <InlineData("2/$/KEY/$/C    10.0.0.0/8 is directly connected", 2)>
     <InlineData("-1/$/KEY/$/WIWMODEENABLED", -1)>

@@ -56,4 +56,22 @@ Public Class ScriptTests
         Assert.Null(labs.GetTopologyText(Guid.NewGuid()))
     End Sub
 
+    <Fact>
+    Public Sub ScriptListedByTwoSourcesStillGivesATestEnvironment()
+        Dim root = NewFolder()
+        Directory.CreateDirectory(Path.Combine(root, "lab1"))
+        File.WriteAllText(Path.Combine(root, "lab1.top"), "[General]")
+        Dim script As New TestScript With {.ID = Guid.NewGuid(), .ProductID = "CCNA"}
+        Assert.True(New SimpleSerializer(Of TestScript)().WriteFile(Path.Combine(root, "lab1", "test.artf"), script))
+        Dim mappings = Path.Combine(root, "mappings.xml")
+        Assert.True(New SimpleSerializer(Of List(Of LabMapping))().WriteFile(mappings, New List(Of LabMapping) From {New LabMapping With {.ID = script.ID, .Path = "lab1", .TopologyPath = "lab1.top"}}))
+        Dim nsx = Path.Combine(root, "nsx.xml")
+        Assert.True(New SimpleSerializer(Of List(Of Exam.NetSimXVO))().WriteFile(nsx, New List(Of Exam.NetSimXVO)))
+
+        Dim factory As New AggregatedEnvironmentFactory(mappings, nsx, root, mappings)
+
+        Assert.Equal(2, factory.GetTestScriptManager().GetTestScripts().Count)
+        Assert.Equal("[General]", factory.GetLabManager().GetTopologyText(script.ID))
+    End Sub
+
 End Class

@@ -43,6 +43,17 @@ Public Class LabUpdateTests
     End Sub
 
     <Fact>
+    Public Sub LabDownload_ThatCannotReachTheServerEndsInAnErrorStatus()
+        Dim labs As New nsLabUpdater("Data Source=" & Path.GetTempFileName())
+        Dim progress As New List(Of Integer)
+        AddHandler labs.LabUpdateStatusChanged, Sub(percent, status) progress.Add(percent)
+
+        labs.DownloadUpdates(New List(Of List(Of String)))
+
+        Assert.Equal(0, progress.Last())
+    End Sub
+
+    <Fact>
     Public Sub DownloadPanel_ReportsTheLabResult()
         Dim panel As New UpdaterUI.DownloadUpdates(New nsApplicationUpdater, New nsLabUpdater, Nothing)
         Dim done As Boolean
