@@ -30,6 +30,14 @@ Public Class ProcessorTests
     End Sub
 
     <Fact>
+    Public Sub ARepeatedLineLeftOutIsMissing()
+        Dim results = New Processor().Grade(New List(Of String()) From {New String() {"interface Serial0/0", " no shutdown", "interface Serial0/1", " no shutdown"}},
+                                            New List(Of String()) From {New String() {"interface Serial0/0", " no shutdown"}})
+
+        Assert.Equal({"Same interface Serial0/0", "Same  no shutdown", "Missing interface Serial0/1", "Missing  no shutdown"}, Lines(results(0)))
+    End Sub
+
+    <Fact>
     Public Sub LabWithoutSolutionsForEveryDeviceIsRefused()
         Assert.Throws(Of ArgumentException)(Function() New Processor().Grade(New List(Of String()), New List(Of String()) From {New String() {"hostname R1"}}))
     End Sub

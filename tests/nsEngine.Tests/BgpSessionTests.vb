@@ -119,4 +119,38 @@ Public Class BgpSessionTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub RouterIdChange_ResetsTheSession_AndLeavesARemovedPeerAlone()
+        Dim device As New Router
+        Dim instance As New Routing.Bgp.BgpInstance("100", device)
+        Dim peer As New Routing.Bgp.BgpPeer(New IPv4Address("10.0.0.2"), instance)
+        peer.SetLocalAs(200)
+        instance.AddPeer(peer)
+        Try
+            Dim deadline As DateTime = DateTime.Now.AddSeconds(10)
+            Do While peer.State <> PeerState.Active AndAlso DateTime.Now < deadline
+                Threading.Thread.Sleep(100)
+            Loop
+            Dim open As New OpenMessage("200", 180, New IPv4Address("2.2.2.2"), 7)
+            open.ProcessMessage(peer)
+            Dim keepalive As New KeepaliveMessage(1)
+            keepalive.ProcessMessage(peer)
+            Assert.Equal(PeerState.Established, peer.State)
+
+            ' "bgp router-id" closes the session and starts it again from Idle.
+            instance.SetRouterId(New IPv4Address("3.3.3.3"))
+            Assert.Equal(PeerState.Idle, peer.State)
+            Assert.Equal(1, device.SentCount(Of CloseMessage)())
+
+            ' A neighbor removed with "no neighbor" sends nothing on a later change.
+            instance.RemovePeer(peer)
+            peer.Terminate()
+            Dim sent As Integer = device.SentCount(Of BgpMessage)()
+            instance.SetRouterId(New IPv4Address("4.4.4.4"))
+            Assert.Equal(sent, device.SentCount(Of BgpMessage)())
+        Finally
+            instance.Terminate()
+        End Try
+    End Sub
+
 End Class

@@ -47,6 +47,8 @@ Public Class BgpTests
         ' A locally originated path (next hop 0.0.0.0) beats a learned one.
         Dim local As BgpPath = PathTo("10.1.0.0", "0.0.0.0")
         Assert.True(comparer.Compare(shortPath, local) > 0)
+        ' Two locally originated paths (no peer) tie through every step.
+        Assert.Equal(0, comparer.Compare(local, PathTo("10.1.0.0", "0.0.0.0")))
 
         ' Then the shorter AS path, then IGP origin over incomplete, then the lower MED.
         Assert.True(comparer.Compare(shortPath, PathTo("10.1.0.0", "192.168.0.2", 200, 300)) < 0)

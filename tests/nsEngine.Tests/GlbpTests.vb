@@ -61,6 +61,10 @@ Public Class GlbpTests
         r.interface(1).protocol_state = "down"
         Api.GlbpReport.Calculate_Hsrp_VRRP_Master_State(r, 1, 1)
         Assert.True(r.interface(1).hsrp_vrrp_group(1).GLBP.AVG = [global].TrackStatus.Down)
+
+        ' Without a virtual address as well, the group is disabled.
+        r.interface(1).hsrp_vrrp_group(1).ip = ""
+        Assert.Equal("Disabled", Api.GlbpReport.GetGlbpGroupState(r, 1, 1))
     End Sub
 
     <Fact>
