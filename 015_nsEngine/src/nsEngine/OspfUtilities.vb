@@ -116,9 +116,8 @@ Addtochanges:
                             lChangedRoutesList.Add(lNewRoute)
                             'All of the currents virtues are transferred to the new route
                             pCurrentRoutes.RemoveAt(i)
-                            ' Replacements wait in lTemp and are appended after the additions, so
-                            ' the current list ends with unchanged routes, then new routes, then
-                            ' replaced ones.
+                            ' Replacements wait in lTemp and are added after the additions, each
+                            ' in its sorted place.
                             lTemp.Add(lNewRoute)
                         End If
 
