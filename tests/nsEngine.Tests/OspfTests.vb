@@ -159,6 +159,109 @@ Public Class OspfTests
         Assert.Contains(events.Routes, Function(r) r.NetworkAddress.Address.ToString_Renamed() = "192.168.2.0" AndAlso r.IsMarkedForRemoval)
     End Sub
 
+    ''' <summary>
+    ''' A router LSA of pRouter with one transit link per "DR,own address,cost" and one stub link
+    ''' per "network/prefix,cost".
+    ''' </summary>
+    Private Shared Function RouterLsa(ByVal pRouter As String, ByVal pTransit() As String, ByVal pStubs() As String) As OspfRouterLsa
+        Dim lsa As New OspfRouterLsa
+        lsa.Initialize()
+        lsa.LsaHeader = Header(pRouter, pRouter, OspfLsaHeader.eOspfLsaType.emRouter)
+        For Each t As String In pTransit
+            Dim f() As String = t.Split(","c)
+            lsa.Links.Add(RouterLink(f(0), f(1), OspfRouterLsa.eOspfRouterLsaType.emTransitNetwork, CInt(f(2))))
+        Next
+        For Each t As String In pStubs
+            Dim f() As String = t.Split("/"c, ","c)
+            lsa.Links.Add(RouterLink(f(0), f(1), OspfRouterLsa.eOspfRouterLsaType.emStubNetwork, CInt(f(2))))
+        Next
+        Return lsa
+    End Function
+
+    ''' <summary>
+    ''' A /24 segment whose DR is pDesignated (advertised by pRouter), with one "router,address" per
+    ''' attached router.
+    ''' </summary>
+    Private Shared Function Segment(ByVal pDesignated As String, ByVal pRouter As String, ParamArray pAttached() As String) As OspfNetworkLsa
+        Dim lsa As New OspfNetworkLsa
+        lsa.LsaHeader = Header(pDesignated, pRouter, OspfLsaHeader.eOspfLsaType.emNetwork)
+        lsa.Mask = New IPv4Mask(24)
+        For Each a As String In pAttached
+            lsa.Links.Add(NetworkLink(a.Split(","c)(0), a.Split(","c)(1)))
+        Next
+        Return lsa
+    End Function
+
+    ''' <summary>
+    ''' The area of 1.1.1.1 with FastEthernet0/0 (10.0.0.1) and FastEthernet0/1 (10.0.1.1) up, its
+    ''' own router LSA holding the given transit links, and the other LSAs added; SPF has run.
+    ''' </summary>
+    Private Shared Function TwoPortArea(ByVal pOwnTransit() As String, ByVal pLsas() As Object) As OspfArea
+        Dim output As New ConsoleLines
+        Dim area As OspfArea = NewArea(output)
+        area.InterfaceProtocolUp(NewEthernet("FastEthernet0/0", "10.0.0.1", output), 1, New IPv4Address("1.1.1.1"))
+        area.InterfaceProtocolUp(NewEthernet("FastEthernet0/1", "10.0.1.1", output), 1, New IPv4Address("1.1.1.1"))
+        Dim own As OspfRouterLsa = CType(area.RouterLSAs.Item(0), OspfRouterLsa)
+        own.Links.Clear()
+        For Each t As String In pOwnTransit
+            Dim f() As String = t.Split(","c)
+            own.Links.Add(RouterLink(f(0), f(1), OspfRouterLsa.eOspfRouterLsaType.emTransitNetwork, CInt(f(2))))
+        Next
+        For Each lsa As Object In pLsas
+            If TypeOf lsa Is OspfNetworkLsa Then area.NetworkLSAs.Add(CType(lsa, OspfNetworkLsa)) Else area.RouterLSAs.Add(CType(lsa, OspfRouterLsa))
+        Next
+        area.ForceRecalculation()
+        Return area
+    End Function
+
+    ''' <summary>"next hop interface metric" of each intra-area route to network, sorted.</summary>
+    Private Shared Function PathsTo(ByVal area As OspfArea, ByVal network As String) As String()
+        Dim paths As New List(Of String)
+        For i As Integer = 0 To area.IntraAreaRoutes.Count - 1
+            Dim route As OspfRoute = CType(area.IntraAreaRoutes.Item(i), OspfRoute)
+            If route.NetworkAddress.Address.ToString_Renamed() = network Then paths.Add(route.NextHopAddress.ToString_Renamed() & " " & route.OutInterfaceName & " " & route.Metric)
+        Next
+        paths.Sort()
+        Return paths.ToArray()
+    End Function
+
+    <Fact>
+    Public Sub Spf_ANeighborOnTwoSegments_IsReachedThroughBoth()
+        ' 2.2.2.2 is DR on both segments of 1.1.1.1 and has 192.168.2.0/24: two equal paths.
+        Dim area As OspfArea = TwoPortArea(New String() {"10.0.0.2,10.0.0.1,10", "10.0.1.2,10.0.1.1,10"}, New Object() {
+            RouterLsa("2.2.2.2", New String() {"10.0.0.2,10.0.0.2,10", "10.0.1.2,10.0.1.2,10"}, New String() {"192.168.2.0/24,1"}),
+            Segment("10.0.0.2", "2.2.2.2", "1.1.1.1,10.0.0.1", "2.2.2.2,10.0.0.2"),
+            Segment("10.0.1.2", "2.2.2.2", "1.1.1.1,10.0.1.1", "2.2.2.2,10.0.1.2")})
+        Assert.Equal(New String() {"10.0.0.2 FastEthernet0/0 11", "10.0.1.2 FastEthernet0/1 11"}, PathsTo(area, "192.168.2.0"))
+    End Sub
+
+    <Fact>
+    Public Sub Spf_AShorterPathFoundLater_ReplacesTheLongerOne()
+        ' 10.0.9.0/24 is reached first from 2.2.2.2 (cost 1 + 100), then from 3.3.3.3 (cost 2 + 1);
+        ' 4.4.4.4 on it, with 192.168.4.0/24, is reached only through 3.3.3.3.
+        Dim area As OspfArea = TwoPortArea(New String() {"10.0.0.2,10.0.0.1,1", "10.0.1.3,10.0.1.1,2"}, New Object() {
+            RouterLsa("2.2.2.2", New String() {"10.0.0.2,10.0.0.2,1", "10.0.9.4,10.0.9.2,100"}, New String() {}),
+            RouterLsa("3.3.3.3", New String() {"10.0.1.3,10.0.1.3,1", "10.0.9.4,10.0.9.3,1"}, New String() {}),
+            RouterLsa("4.4.4.4", New String() {"10.0.9.4,10.0.9.4,1"}, New String() {"192.168.4.0/24,1"}),
+            Segment("10.0.0.2", "2.2.2.2", "1.1.1.1,10.0.0.1", "2.2.2.2,10.0.0.2"),
+            Segment("10.0.1.3", "3.3.3.3", "1.1.1.1,10.0.1.1", "3.3.3.3,10.0.1.3"),
+            Segment("10.0.9.4", "4.4.4.4", "2.2.2.2,10.0.9.2", "3.3.3.3,10.0.9.3", "4.4.4.4,10.0.9.4")})
+        Assert.Equal(New String() {"10.0.1.3 FastEthernet0/1 4"}, PathsTo(area, "192.168.4.0"))
+    End Sub
+
+    <Fact>
+    Public Sub OrderedList_AddList_KeepsTheListSorted()
+        Dim list As New OrderedList
+        list.Add(New IPv4Address("10.0.0.5"))
+        list.Add(New IPv4Address("10.0.0.9"))
+        Dim more As New OrderedList
+        more.Add(New IPv4Address("10.0.0.1"))
+        more.Add(New IPv4Address("10.0.0.7"))
+        list.AddList(more)
+        Assert.Equal(New String() {"10.0.0.1", "10.0.0.5", "10.0.0.7", "10.0.0.9"},
+                     Enumerable.Range(0, list.Count).Select(Function(i) CType(list.Item(i), IPv4Address).ToString_Renamed()).ToArray())
+    End Sub
+
     <Fact>
     Public Sub Flooding_SkipsTheArrivalInterfaceUnlessThisRouterIsDR()
         Dim output As New ConsoleLines
