@@ -121,6 +121,51 @@ Public Class ConsoleTests
         Assert.Contains(vbCrLf & " clock rate 64000" & vbCrLf, cmds_show.Build_Running_Config())
     End Sub
 
+    ''' <summary>The device side of the setup dialogue: two FastEthernet ports; keeps what is shown.</summary>
+    Private Class SetupDevice
+        Implements ISetupWizardEventHandler
+        Public ReadOnly Shown As New System.Text.StringBuilder
+        Public Sub OutputReceived(ByVal sender As Object, ByVal e As OutputReceivedEventArgs) Implements ISetupWizardEventHandler.OutputReceived
+            Shown.AppendLine(e.Output)
+        End Sub
+        Public Function IsFirstRun() As Boolean Implements ISetupWizardEventHandler.IsFirstRun
+            Return True
+        End Function
+        Public ReadOnly Property Hostname As String Implements ISetupWizardEventHandler.Hostname
+            Get
+                Return "Router"
+            End Get
+        End Property
+        Public Function GetInterfaceNameList() As List(Of String) Implements ISetupWizardEventHandler.GetInterfaceNameList
+            Return New List(Of String) From {"FastEthernet0/0", "FastEthernet0/1"}
+        End Function
+        Public Function GetInterfaceSummary() As String Implements ISetupWizardEventHandler.GetInterfaceSummary
+            Return ""
+        End Function
+        Public Function IsInterfaceNameValid(ByVal pName As String) As Boolean Implements ISetupWizardEventHandler.IsInterfaceNameValid
+            Return True
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub SetupDialogue_ShowsTheSubnetBits_AndTakesAnIPv6InterfaceAddress()
+        Dim device As New SetupDevice
+        Dim wizard As New SetupWizard(SetupWizard.SetupWizardDeviceTypeEnum.Router, device)
+        ' Extended setup up to the interfaces: the first gets 10.1.1.1/24, the second 2001:DB8::1/64
+        ' (an IPv6 address has no class mask to take by default).
+        For Each answer As String In New String() {"yes", "no", "no", "", "secret1", "pass1", "vty1", "", "", "", "",
+                                                   "yes", "yes", "10.1.1.1", "255.255.255.0", "",
+                                                   "yes", "yes", "2001:DB8::1", "", "64", ""}
+            wizard.ExecuteInput(answer)
+        Next
+        Dim shown As String = device.Shown.ToString()
+        Assert.Contains("Class A network is 10.0.0.0, 16 subnet bits; mask is /24", shown)
+        Assert.Contains("Subnet mask for this interface []: " & Environment.NewLine & "% Bad subnet mask", shown)
+        Assert.Contains("Subnet mask for this interface []: 64", shown)
+        Assert.Contains("mask is /64", shown)
+        Assert.Equal("Enter your selection [2]: ", wizard.CurrentPrompt)
+    End Sub
+
     <Fact>
     Public Sub PcConsole_PingTracertAndTheDhcpClient()
         Assert.True(Runs("pc usermode ping 10.0.0.1"))
