@@ -5,7 +5,7 @@ Namespace NhrpProtocol
         ''' Removes every entry, each with its NextHopRemoved event.
         ''' </summary>
         Public Sub Clear()
-            For Each hop As NextHop In New List(Of NextHop)(_NextHops)
+            For Each hop As NextHop In Me
                 RemoveNextHop(hop)
             Next
         End Sub
