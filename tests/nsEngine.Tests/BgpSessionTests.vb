@@ -13,6 +13,7 @@ Public Class BgpSessionTests
 
         Public ReadOnly Sent As New List(Of BgpMessage)
         Public ReadOnly Log As New List(Of String)
+        Public Connected As Boolean = True
         Private ReadOnly mLogger As Logging.ILogger
 
         Public Sub New()
@@ -37,7 +38,7 @@ Public Class BgpSessionTests
             Return New IPv4Address("10.0.0.1")
         End Function
         Public Function IsPeerDirectlyConnected(ByVal peer As IPv4Address) As Boolean Implements DeviceBase.IsPeerDirectlyConnected
-            Return True
+            Return Connected
         End Function
         Public Sub SendPacket(ByVal packet As Forwarding.DataPacket) Implements DeviceBase.SendPacket
             SyncLock Sent
@@ -148,6 +149,25 @@ Public Class BgpSessionTests
             Dim sent As Integer = device.SentCount(Of BgpMessage)()
             instance.SetRouterId(New IPv4Address("4.4.4.4"))
             Assert.Equal(sent, device.SentCount(Of BgpMessage)())
+        Finally
+            instance.Terminate()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExternalPeer_WithDisableConnectedCheck_SendsItsOpenToANeighborNotDirectlyConnected()
+        Dim device As New Router With {.Connected = False}
+        Dim instance As New Routing.Bgp.BgpInstance("100", device)
+        Dim peer As New Routing.Bgp.BgpPeer(New IPv4Address("10.0.0.2"), instance)
+        peer.SetLocalAs(200)
+        peer.SetConnectedCheck(AdminState.Disabled)
+        instance.AddPeer(peer)
+        Try
+            Dim deadline As DateTime = DateTime.Now.AddSeconds(10)
+            Do While device.SentCount(Of OpenMessage)() = 0 AndAlso DateTime.Now < deadline
+                Threading.Thread.Sleep(100)
+            Loop
+            Assert.True(device.SentCount(Of OpenMessage)() >= 1)
         Finally
             instance.Terminate()
         End Try

@@ -57,4 +57,11 @@ Public Class NhrpTunnelTests
         Assert.Null(unwrapped)
     End Sub
 
+    <Fact>
+    Public Sub Tunnel_WithAStaticMappingAndNoServer_ResolvesAnUnknownAddressToNoPeer()
+        Dim tunnel As New Ipsec.IpsecTunnel("Tunnel0")
+        tunnel.SessionContext.ProcessConfigChange(New CacheEntryMessage With {.Mapping = New NbmaMapping(New IPv4Address("10.0.0.1"), New IPv4Address("192.0.2.1"))})
+        Assert.Empty(tunnel.TunnelEntries.ResolveRoutes(New IPv4Address("10.0.0.3")))
+    End Sub
+
 End Class

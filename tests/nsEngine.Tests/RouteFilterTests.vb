@@ -102,4 +102,42 @@ Public Class RouteFilterTests
                      RouteMapFormatter.ToConfigText(permit))
     End Sub
 
+    ''' <summary>
+    ''' The device the entry asks for its prefix lists by name.
+    ''' </summary>
+    Private Class PrefixListDevice
+        Implements Api.IInterfaceEvents2
+        Public ReadOnly Lists As New Dictionary(Of String, IPv4PrefixList)
+        Public Function FindPrefixListByName(ByVal name As String) As IPv4PrefixList Implements Api.IInterfaceEvents2.FindPrefixListByName
+            Return Lists(name)
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub RouteMap_NextHopAndRouteSourcePrefixListsMustBothHit()
+        Dim lan As New IPv4PrefixList("LAN")
+        Assert.True(lan.ConfigurePrefixToForward(Prefix("192.168.1.0", 24, le:=32)))
+        Dim device As New PrefixListDevice()
+        device.Lists.Add("LAN", lan)
+        Dim map As New RouteMap("MAP")
+        Dim permit = Entry(map, RouteAction.Permit, 10)
+        Assert.True(permit.ConfigureNextHopPrefixLists(New PrefixListPolicy With {.PrefixListNames = New List(Of String) From {"LAN"}, .PrefixListQuery = device}))
+        Assert.True(permit.ConfigureSourcePrefixLists(New PrefixListPolicy With {.PrefixListNames = New List(Of String) From {"LAN"}, .PrefixListQuery = device}))
+
+        Dim fromLan = Route("10.0.0.0", 8, 1)
+        fromLan.NextHopAddress = New IPv4Address("192.168.1.2")
+        fromLan.LearnedFromAddress = New IPv4Address("192.168.1.2")
+        Assert.True(map.ApplyToUpdate(fromLan))
+
+        ' A next hop outside the list fails the entry, and so does a source outside it.
+        Dim viaOther = Route("10.0.0.0", 8, 1)
+        viaOther.NextHopAddress = New IPv4Address("172.16.0.2")
+        viaOther.LearnedFromAddress = New IPv4Address("192.168.1.2")
+        Assert.False(map.ApplyToUpdate(viaOther))
+        Dim fromOther = Route("10.0.0.0", 8, 1)
+        fromOther.NextHopAddress = New IPv4Address("192.168.1.2")
+        fromOther.LearnedFromAddress = New IPv4Address("172.16.0.2")
+        Assert.False(map.ApplyToUpdate(fromOther))
+    End Sub
+
 End Class
