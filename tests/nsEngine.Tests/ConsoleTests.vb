@@ -182,4 +182,19 @@ Public Class ConsoleTests
         Assert.Equal("DHCPV6_REQUEST", pc.Function)
     End Sub
 
+    <Fact>
+    Public Sub ExtendedTraceroute_AsksAgainForAMaximumBelowTheMinimumOrABadPort()
+        Dim wizard As New ExtendedTraceroute()
+        For Each answer In {"", "10.0.0.1", "", "", "", "", "40", ""}
+            wizard.ExecuteInput(answer)
+        Next
+        Assert.Equal("Maximum Time to Live [30]: ", wizard.CurrentPrompt)
+        wizard.ExecuteInput("50")
+        wizard.ExecuteInput("abc")
+        Assert.Equal("Port Number [33434]: ", wizard.CurrentPrompt)
+        wizard.ExecuteInput("33435")
+        Assert.Equal(50, wizard.MaximumTtl)
+        Assert.Equal(33435, wizard.PortNumber)
+    End Sub
+
 End Class

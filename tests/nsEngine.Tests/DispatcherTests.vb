@@ -266,4 +266,30 @@ Public Class DispatcherTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AaaAuthentication_PppListKeepsTheLoginList_AndAListWithGroupIsDeleted()
+        Dim r = NewRouter(GlobMode)
+        Run(r, "aaa authentication login default local")
+        Run(r, "aaa authentication ppp default local")
+        Assert.Equal("login", r.aaa.authentication(1).auth_mode)
+        Assert.Equal("ppp", r.aaa.authentication(2).auth_mode)
+
+        Run(r, "aaa authentication login Admins group tacacs+ local")
+        Assert.Equal("admins", r.aaa.authentication(3).auth_list)
+        Run(r, "aaa authentication login Admins group tacacs+ local", True)
+        Assert.Equal("", r.aaa.authentication(3).auth_mode & "")
+    End Sub
+
+    <Fact>
+    Public Sub DhcpPoolNetwork_WithABadAddress_KeepsThePoolsNetwork()
+        Dim r = NewRouter(DHCPmode)
+        r.dhcp_number_of = 1
+        r.dhcp_current_num = 1
+        Run(r, "network 10.0.0.0 255.255.255.0")
+        Run(r, "network 10.0.0.300 255.255.255.0")
+        Assert.Contains("% Invalid input detected at '^' marker.", r.show_output)
+        Assert.Equal("10.0.0.0", r.Dhcp_Pool(1).network_start_add)
+        Assert.Equal("255.255.255.0", r.Dhcp_Pool(1).network_submask)
+    End Sub
+
 End Class

@@ -53,4 +53,18 @@ Public Class EigrpTests
         Assert.True(r.interface(1).eigrp_running(0))
     End Sub
 
+    <Fact>
+    Public Sub TopologyRoute_NextHopFollowsTheFirstSuccessor()
+        Dim route As New EigrpRoute With {.Code = "P"}
+        route.AddLink("10.1.1.2", "Serial0/0", 1, 2000, 6476, 1000, 3000, 6476, 1000, "10.1.1.2")
+        Assert.Equal("10.1.1.2", route.NextHop)
+        ' An equal-cost path whose neighbour is nearer becomes the first successor.
+        route.AddLink("10.1.2.2", "Serial0/1", 1, 2000, 6476, 500, 3000, 6476, 500, "10.1.2.2")
+        Assert.Equal("10.1.2.2", route.NextHop)
+        ' Its neighbour then reports the network unreachable: the other successor carries it.
+        route.UpdateLink("10.1.2.2", "Serial0/1", 0, 2147483468, 0, 2147483468, 0, 2147483468, 2147483468, "10.1.2.2")
+        Assert.Equal("10.1.1.2", route.NextHop)
+        Assert.Equal("P", route.Code)
+    End Sub
+
 End Class

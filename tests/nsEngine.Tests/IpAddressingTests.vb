@@ -71,4 +71,23 @@ Public Class IpAddressingTests
         Assert.Equal("254.128.0.0.0.0.0.0.0.0.0.0.0.0.0.1", ip_routines.Create_ipv4_addtype_from_ipV6_add("FE80::1"))
     End Sub
 
+    <Fact>
+    Public Sub Ipv6Address_ShortFormsAndValidation()
+        Assert.Equal("::1", New IPv6Address("0:0:0:0:0:0:0:1").ToString_Renamed())
+        Assert.Equal("2001:db8:1:2:3:4:5:0", New IPv6Address("2001:db8:1:2:3:4:5:0").ToString_Renamed())
+        Assert.Equal("2001:0db8:0000:0000:0000:0000:0000:0010", New IPv6Address("2001:db8::10/64").ToString_Renamed(True))
+        Assert.False(IPv6Address.IsValidAddress("12345::1"))
+        Assert.False(IPv6Address.IsValidAddress("1:2:3:4:5:6:7::8:9"))
+    End Sub
+
+    <Fact>
+    Public Sub Ipv6Subnet_MasksAnyPrefixLength_AndCoversOnlyItsOwnAddresses()
+        Dim host As New IPv6Address("2001:db8:0:1::99")
+        Assert.Equal("0000:0000:0000:0000:0000:0000:0000:0000", New IPv6Mask(0).GetMaskedAddress(host).ToString_Renamed(True))
+        Assert.Equal("2001:0db8:0000:0001:0000:0000:0000:0099", New IPv6Mask(128).GetMaskedAddress(host).ToString_Renamed(True))
+        Dim subnet As IIPSubnet = New IPv6Subnet(New IPv6Address("2001:db8::"), New IPv6Mask(64))
+        Assert.True(subnet.CoversAddress(New IPv6Address("2001:db8::1")))
+        Assert.False(subnet.CoversAddress(host))
+    End Sub
+
 End Class

@@ -354,4 +354,9 @@ Public Class OspfTests
         Assert.Equal(OspfBaseInterface.eOspfInterfaceState.emWaiting, ospfInterface.State)
     End Sub
 
+    <Fact>
+    Public Sub NeighborTimes_OfMoreThanNineHours_AreShown()
+        Assert.Equal("11:06:40", CommonString.FormatTime(40000))
+    End Sub
+
 End Class

@@ -92,4 +92,25 @@ Public Class SwitchingTests
         Assert.Equal("00D0.0003.0001", s.interface(2).mac_address)
     End Sub
 
+    <Fact>
+    Public Sub CatalystPortcost_AboveTheShortRange_IsStored()
+        Dim s As [global].router_type = main_bas.init_router()
+        s.Device_Type = "Switch5000"
+        s.mode = SwitchMode
+        s.number_of_interfaces = 1
+        ReDim s.interface(1)
+        s.interface(1).Initialize()
+        s.interface(1).interface_name_pretty = "1/1"
+        ReDim s.interface(1).STP_Int(0)
+        DispatcherTests.Run(s, "set spantree portcost 1/1 40000")
+        Assert.Equal(40000, s.interface(1).STP_Int(0).Best_Learned_Cost)
+    End Sub
+
+    <Fact>
+    Public Sub PortChannelHash_SourceXorDestinationIp_PicksTheMember()
+        Dim packet As New [global].packet_type With {.ip_source_address = "10.0.0.1", .ip_dest_address = "10.0.0.2"}
+        Dim hash As String = Etherchannel.EtherchannelComputeLoadBalanceHash(packet, [global].port_channel_load_balance_enum.src_dst_ip)
+        Assert.Equal("11", Etherchannel.GetBinarySignificantDigits(hash, 4))
+    End Sub
+
 End Class
