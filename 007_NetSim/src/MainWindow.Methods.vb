@@ -370,11 +370,11 @@ Partial Public Class MainWindow
             mCurrentLabFilePath = pFilePath
             If lab_obj.IsDBLab = True AndAlso lab_obj.DBLabID <> Guid.Empty Then
                 mCurrentLabID = lab_obj.DBLabID
-
+                Dim labName As String = mCurrentLabName
                 Try
 
                     ' Attempt to get the lab name from an active database
-                    Dim labName As String = mStandardDM.GetLabNameByID(lab_obj.DBLabID)
+                    labName = mStandardDM.GetLabNameByID(lab_obj.DBLabID)
                     If String.IsNullOrEmpty(labName) Then
                         labName = mCustomDM.GetLabNameByID(lab_obj.DBLabID)
                     End If
@@ -402,7 +402,8 @@ Partial Public Class MainWindow
 
                     Else
                         Application.Logger.ErrorFormat("Could not find lab in standard or custom database with GUID '{0}'.", lab_obj.DBLabID.ToString())
-
+                        mCurrentLabGuide = Nothing
+                        Return False
                     End If
                 Catch ex As Exception
                     Application.Logger.Error("There was an error fetching the lab document from the database.", ex)
@@ -415,7 +416,7 @@ Partial Public Class MainWindow
                 DocumentViewer1.GoToPage(lab_obj.LabPage)
 
                 If mXpsViewer IsNot Nothing Then
-                    mXpsViewer.Show(mCurrentLabName, mCurrentLabGuide.Data, 0)
+                    mXpsViewer.Show(labName, mCurrentLabGuide.Data, 0)
                 Else
                     If Common.MyUserSettings().AutoLoadExternalViewer Then
                         LaunchExternalViewerCommand.Execute(Nothing, Nothing)
@@ -676,14 +677,12 @@ Partial Public Class MainWindow
     Private Function SaveTopologyToFile(ByRef pTopology As Topology, ByVal pFilePath As String) As Boolean
         Dim newSim As Sim = GetSimFromTopology(pTopology, pFilePath)
 
-        ' Saving a running topology clears the lab's unsaved flag before the write, whether or not
-        ' the write succeeds.
-        If mTopologyIsRunning And pTopology.IsReadOnly Then
-            mIsUnsavedChanges = False
-
-        End If
-
+        ' Saving a running topology clears the lab's unsaved flag once the write succeeds.
         If Sim.ToFile(newSim, pFilePath) Then
+            If mTopologyIsRunning And pTopology.IsReadOnly Then
+                mIsUnsavedChanges = False
+
+            End If
             pTopology.ClearHasChangesFlag()
             ' The new Sim becomes the source of configurations for later saves that are not taken
             ' from the engine.
