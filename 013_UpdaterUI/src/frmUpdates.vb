@@ -398,7 +398,8 @@ Public Class frmUpdates
     End Sub
 
     Private Sub SetProxyForUpdaters()
-        Dim proxyServer As String = "http://" & ctrlProxy.TextBox1.Text.Trim
+        Dim proxyServer As String = ctrlProxy.TextBox1.Text.Trim
+        If Not proxyServer.StartsWith("http://") Then proxyServer = "http://" & proxyServer
         Dim proxyUsername As String = ctrlProxy.TextBox2.Text.Trim
         Dim proxyPassword As String = ctrlProxy.TextBox3.Text.Trim.ToString
         Dim proxyDomain As String = ctrlProxy.TextBox4.Text
