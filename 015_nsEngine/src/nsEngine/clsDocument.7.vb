@@ -207,9 +207,9 @@ existing_entry:
 
                 'this is some long way to say the address doesn't need to change but a renewal date
 
-                If a(8) <> "" Then 'if replying to a req with no router config then there is no lease time so again no need to update
+                If leasetime <> "" Then 'if replying to a req with no router config then there is no lease time so again no need to update
 
-                    Router.dhcp_table(i).expiration = Krang_Time + CDbl(leasetime)
+                    Router.dhcpv6_table(i).expiration = Krang_Time + CDbl(leasetime)
                 End If
 
                 'use the single entry in dhcp table but change to be server address
@@ -223,7 +223,7 @@ none_existing_entry:
                 Else
                     If Not Stateless Then
                         ' A new row is added only for an unknown client with a valid built
-                        ' address. Otherwise the sub exits without any reply.
+                        ' address. A known client is answered again; otherwise the sub exits without any reply.
                         If existing_ent = False AndAlso Not ipv6_addy Is Nothing AndAlso is_valid_ipv6_address(ipv6_addy) Then
                             Router.dhcpv6_num_of_entries += 1
                             Dim ii As Integer = Router.dhcpv6_num_of_entries
@@ -237,7 +237,7 @@ none_existing_entry:
                             ' seconds) ahead.
                             If Router.dhcpv6_table(ii).expiration = Krang_Time Then Router.dhcpv6_table(ii).expiration = CStr(Krang_Time) + 86400 'only for infinite lease
                             Router.dhcpv6_table(ii).sourcedevnum = pPacket_temp.source_device_num
-                        Else
+                        ElseIf Not existing_ent Then
                             Exit Sub
                         End If
                     End If
@@ -336,7 +336,7 @@ none_existing_entry:
                 'first need to check any static mappings match the mac address (but can't rely on maps as a client might not have a fixed mac)
                 For i = 1 To Router.dhcp_number_of
 
-                    If Not (String.IsNullOrEmpty(Router.Dhcp_Pool(i).client_identifier)) AndAlso Router.Dhcp_Pool(i).client_identifier.ToLower = pPacket_temp.DHCP_Client_ID.ToLower AndAlso Not (String.IsNullOrEmpty(pPacket_temp.DHCP_Client_ID)) _
+                    If Not (String.IsNullOrEmpty(Router.Dhcp_Pool(i).client_identifier)) AndAlso Not (String.IsNullOrEmpty(pPacket_temp.DHCP_Client_ID)) AndAlso Router.Dhcp_Pool(i).client_identifier.ToLower = pPacket_temp.DHCP_Client_ID.ToLower _
                             AndAlso Not (String.IsNullOrEmpty(Router.Dhcp_Pool(i).host_add)) Then
                         existing_entry_num = i
                         static_binding = True
@@ -391,7 +391,7 @@ none_existing_entry:
                 For i = 1 To 8
 
                     If Me.Router.Dhcp_Pool(existing_entry_num).default_routers(i) <> "" Then
-                        temp_router_config = Me.Router.Dhcp_Pool(existing_entry_num).default_routers(i)
+                        temp_router_config = temp_router_config & Me.Router.Dhcp_Pool(existing_entry_num).default_routers(i)
                         If i < 8 Then
                             temp_router_config = temp_router_config & "," 'check
                         End If
@@ -443,7 +443,7 @@ none_existing_entry:
                         ' reply is skipped. Otherwise the row is taken over by the new device.
                         If static_binding Then
                             For i = 1 To Router.dhcp_num_of_entries
-                                If Router.dhcp_table(i).client_id.ToLower = pPacket_temp.DHCP_Client_ID.ToLower AndAlso Not (String.IsNullOrEmpty(Router.dhcp_table(i).ip_add)) Then
+                                If Not (String.IsNullOrEmpty(Router.dhcp_table(i).client_id)) AndAlso Router.dhcp_table(i).client_id.ToLower = pPacket_temp.DHCP_Client_ID.ToLower AndAlso Not (String.IsNullOrEmpty(Router.dhcp_table(i).ip_add)) Then
                                     j = i
                                     existing_entry = True
                                     If Router.dhcp_table(i).sourcedevnum = pPacket_temp.source_device_num Then
