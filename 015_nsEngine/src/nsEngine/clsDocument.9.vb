@@ -281,8 +281,8 @@ Partial Public Class clsDocument
             add_isis_neighbors(packet)
         ElseIf packet.layer4_protocol = "ISIS" Then
             Dim int_level As Integer
-            If Router.interface(i).Isis_level <> 0 Then
-                int_level = Router.interface(i).Isis_level
+            If Router.interface(current_active_interface).Isis_level <> 0 Then
+                int_level = Router.interface(current_active_interface).Isis_level
             Else
                 int_level = Router.rtr.Isis_level
             End If
@@ -575,11 +575,11 @@ Partial Public Class clsDocument
         pPacket = New packet_type
         pPacket.Initialize()
         pPacket.ip_dest_address = "224.0.1.40"
-        ' The TTL comes from the discovery scope, while the source address and outgoing interface
-        ' come from the announce settings.
+        ' The TTL, the source address and the outgoing interface come from the discovery
+        ' settings.
         pPacket.ttl = Router.rtr.pim_Send_RP_Discovery.scope
-        pPacket.ip_multicast_source_address = Router.interface(Router.rtr.pim_Send_RP_Announce.interface).ip_Address
-        IP_Route_Multicast(pPacket, Router.rtr.pim_Send_RP_Announce.interface)
+        pPacket.ip_multicast_source_address = Router.interface(Router.rtr.pim_Send_RP_Discovery.interface).ip_Address
+        IP_Route_Multicast(pPacket, Router.rtr.pim_Send_RP_Discovery.interface)
     End Sub
 End Class
 End Namespace
