@@ -258,11 +258,13 @@ Namespace nsEngine
                         UpdateInText("", False)
                     Else
                         Router.hostname = old_text
-                        old_text = ""
                         UpdateInText(old_text, False)
+                        old_text = ""
                     End If
+                Else
+                    Exit Sub
                 End If
-                ' Every answer clears the pending state, so the next call prints the warning
+                ' A Y or N answer clears the pending state, so the next call prints the warning
                 ' again.
                 old_text = ""
             End If
