@@ -235,6 +235,7 @@ Partial Public Class clsMain
                     doc = Nothing
                 End If
             Next
+            Array.Clear(frmrouter, 0, frmrouter.Length)
         End If
 
         For i = 1 To UBound(mTelnetSessions)
@@ -377,6 +378,7 @@ Partial Public Class clsMain
         Telnet_Sessions(index).winsock_index = 0
         Telnet_Sessions(index).picket_Student = False
         Telnet_Sessions(index).Student_Number = 0
+        mDeviceNumberInput(index) = ""
         Winsock1(index).Close()
         Dim x As String = GetSetting("bosontest", "NetSim", "portnum")
         If x <> "" Then
@@ -403,7 +405,7 @@ Partial Public Class clsMain
                 Exit For
             End If
         Next X
-        If Num_Of_Telnet_Sessions = 200 Then Exit Sub
+        If Num_Of_Telnet_Sessions = 200 And Socket_To_Use = 0 Then Exit Sub
         If Socket_To_Use = 0 Then
             Num_Of_Telnet_Sessions += 1
             Telnet_Session = Num_Of_Telnet_Sessions
@@ -481,25 +483,28 @@ Partial Public Class clsMain
             Case Chr(127)
                 frmrouter(Telnet_Sessions(index).router_num).Handle_Delete_Char()
             Case Else
-                frmrouter(Telnet_Sessions(index).router_num).Parse_KeyStroke(Asc(str1))
+                ' A telnet client ends a line with CR LF or CR NUL: either pair is one Enter.
+                For Each ch As Char In Replace(Replace(str1, vbCrLf, vbCr), vbCr & vbNullChar, vbCr)
+                    frmrouter(Telnet_Sessions(index).router_num).Parse_KeyStroke(Asc(ch))
+                Next
         End Select
     End Sub
 
-    Private mDeviceNumberInput As String
+    Private mDeviceNumberInput(200) As String
 
     Public Sub Get_Student_Connected(ByRef str1 As String, ByRef index As Short)
 
         If Asc(str1) <> 13 Then
-            mDeviceNumberInput = mDeviceNumberInput & str1
+            mDeviceNumberInput(index) = mDeviceNumberInput(index) & str1
             If Telnet_Sessions(index).picket_Student = False Then
                 Winsock1(Telnet_Session).SendData(Chr(27) & "[2K")
                 Winsock1(Telnet_Session).SendData(Chr(27) & "[1A")
-                Winsock1(index).SendData(vbNewLine & "Device Number?" & mDeviceNumberInput)
+                Winsock1(index).SendData(vbNewLine & "Device Number?" & mDeviceNumberInput(index))
                 Exit Sub
             End If
         Else
-            str1 = mDeviceNumberInput
-            mDeviceNumberInput = ""
+            str1 = mDeviceNumberInput(index)
+            mDeviceNumberInput(index) = ""
             Winsock1(Telnet_Session).SendData(Chr(27) & "[2K")
             Winsock1(Telnet_Session).SendData(Chr(27) & "[1A")
             Winsock1(index).SendData(vbNewLine & "Device Number?")
@@ -576,7 +581,7 @@ Partial Public Class clsMain
 
         ' Save each Router, Switch, and PC as individual files
         I = Len(filePath)
-        Do While I >= 0
+        Do While I > 0
             If Mid(filePath, I, 1) = "\" Then
                 Exit Do
             End If
@@ -587,15 +592,15 @@ Partial Public Class clsMain
         configFileName = Right(filePath, Len(filePath) - I)
         configFileName = Left(configFileName, Len(configFileName) - 4)
 
-        If configFileName = "r" Then
-            configFileName = gblUserPath & "autosave\" & Month(Now) & "-" & Day(Now) & "\" & "r"
-        End If
-
         configDir = IO.Path.GetDirectoryName(filePath)
+
+        If configFileName = "r" Then
+            configDir = gblUserPath & "autosave\" & Month(Now) & "-" & Day(Now)
+        End If
 
         Dim configs As List(Of String) = GetRunningConfigs()
         For I = 1 To Number_Of_Routers + Number_Of_Switches + Number_OF_PCS
-            star = configDir & IO.Path.DirectorySeparatorChar & configFileName & I & ".rtr"
+            star = IO.Path.Combine(configDir, configFileName & I & ".rtr")
             If NewDir(star, FileAttribute.Normal) <> "" Then
                 Kill(star)
             End If
@@ -949,7 +954,7 @@ Partial Public Class clsMain
             mIpcListener.portNumber = SocketIPCPortNumbers.NETSIM_ENGINE
             mIpcListener.StartServer()
         End If
-        SDM.LaunchSDM(CShort(pDeviceIndex), pIPAddress, "")
+        SDM.LaunchSDM(CShort(pDeviceIndex), pIPAddress, pConfigPath)
     End Sub
 
     Private Sub IpcMessageReceived(ByVal Message As String)
