@@ -170,7 +170,7 @@ Namespace nsEngine
                 For index = 1 To 8
                     ' A DLCI is forwarded only if it appears in the sender's own row. The
                     ' comparison is between strings.
-                    If Frame_Switch(frame_Switch_num).DLCIs(line_num, index) = packet.Destination_DLCI Then
+                    If packet.Destination_DLCI <> "" And packet.Destination_DLCI <> "0" And Frame_Switch(frame_Switch_num).DLCIs(line_num, index) = packet.Destination_DLCI Then
                         found = True
                         packet.DLCI = packet.Destination_DLCI
                         Exit For
