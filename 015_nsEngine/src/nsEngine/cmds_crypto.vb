@@ -94,7 +94,7 @@ Partial Module cmds_crypto
             ' AH output comes before ESP. Each present protocol adds its own "will negotiate"
             ' line.
             If temp_router.crypto.ipsec.transform_sets(i).ah <> "" Then
-                If temp_router.crypto.ipsec.transform_sets(i).ah = "sha-hmac" Then
+                If temp_router.crypto.ipsec.transform_sets(i).ah.EndsWith("-hmac") Then
                     str = str & "{ ah-" & temp_router.crypto.ipsec.transform_sets(i).ah & " }"
                 Else
                     str = str & "{ ah-" & temp_router.crypto.ipsec.transform_sets(i).ah & "-hmac }"
@@ -336,7 +336,7 @@ Partial Module cmds_crypto
             For i = 1 To temp_router.number_of_interfaces
                 For j = 1 To temp_router.interface(i).num_of_crypto_maps
                     For k2 = 1 To temp_router.crypto.num_of_maps
-                        If temp_router.crypto.maps(k2).Tag = temp_router.interface(i).crypto_map(j) Then
+                        If k2 = k AndAlso temp_router.crypto.maps(k2).Tag = temp_router.interface(i).crypto_map(j) Then
                             outstr = outstr & "       "
                             outstr = outstr & "    " & temp_router.interface(i).interface_name_pretty & vbCrLf
                         End If
@@ -867,7 +867,7 @@ found_vpn_interface:
             key_sections = Split(temp_router.crypto.Key.rsa_keys(i).key_data, " ")
             output = output & "  "
             num_of_lines = 1
-            For j = 1 To UBound(key_sections)
+            For j = 0 To UBound(key_sections)
                 ' This wraps after every eight sections. num_of_lines counts 1 to 8 and resets
                 ' when it passes 8.
                 If num_of_lines > 8 Then
