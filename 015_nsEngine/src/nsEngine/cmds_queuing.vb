@@ -45,10 +45,12 @@ Module cmds_queuing
                         Edit_Class_Map("all", classMapName, temp_router)
                     End If
                     'change prompt to include class map.
-                    temp_router.mode = 20
-                    ' Match lines typed in mode 20 go to the map whose index Edit_Class_Map left
-                    ' in curr_cmap_index.
-                    temp_router.curr_prompt = prompts(20)
+                    If classMapName <> "class-default" Then
+                        temp_router.mode = 20
+                        ' Match lines typed in mode 20 go to the map whose index Edit_Class_Map left
+                        ' in curr_cmap_index.
+                        temp_router.curr_prompt = prompts(20)
+                    End If
                 End If
 
             Case 20 'class-map config
@@ -111,6 +113,9 @@ Module cmds_queuing
             theRouter.Queuing.class_maps(x).map_name = ""
             theRouter.Queuing.class_maps(x).match_any_all = ""
             theRouter.Queuing.class_maps(x).num_of_matches = 0
+            ' The copy above leaves this slot sharing its Match array with the map below it, so
+            ' the slot gets an array of its own before it is cleared.
+            ReDim theRouter.Queuing.class_maps(x).Match(64)
             ' This loop relies on Match having indexes 0 to 64.
             For matchIndex = 0 To 64
                 theRouter.Queuing.class_maps(x).Match(matchIndex).match_what = ""
@@ -239,6 +244,10 @@ Module cmds_queuing
             Else
                 totalPercentBandwidth = CalculateCurrentRemainingBandwidth(temp_router.Queuing.policy_maps(pmap_index))
             End If
+            ' The class's own current value is replaced by the new one, so it is not counted.
+            If temp_router.Queuing.policy_maps(pmap_index).class_maps(cmap_index).Bandwidth.kbps_or_percent = curr.foundcmds(2) Then
+                totalPercentBandwidth = totalPercentBandwidth - temp_router.Queuing.policy_maps(pmap_index).class_maps(cmap_index).Bandwidth.Percent
+            End If
 
             ' Example: with 40 and 30 already set as percent, "bandwidth percent 40" makes 110 and
             ' is refused, while a total of exactly 100 is accepted. Priority percent classes are
@@ -339,7 +348,7 @@ Module cmds_queuing
                 Exit Sub
             End If
             'if CWBFQ has been defined, then reject this request.
-            If (Not .Bandwidth.llq) And ((.Bandwidth.Kbps <> 0) Or (.Bandwidth.Percent <> 0)) Then
+            If (Not .Bandwidth.llq) And (.Bandwidth.kbps_or_percent <> "") And ((.Bandwidth.Kbps <> 0) Or (.Bandwidth.Percent <> 0)) Then
                 ip_str = ip_str & vbCrLf & _
                 "Must deconfigure bandwidth before issuing this command in this class" & vbCrLf
                 temp_router.show_output = ip_str
@@ -360,9 +369,9 @@ Module cmds_queuing
 
                 'match to a percent limit.
             ElseIf curr.foundcmds(2) = "percent" Then
-                ' The burst is read from cmds(4) only when cmds(5) is also present. Otherwise it
+                ' The burst is read from cmds(4) when it is present. Otherwise it
                 ' is 0, which Print_Pmap_Config treats as no burst.
-                If curr.cmds(5) = "" Then
+                If curr.cmds(4) = "" Then
                     Set_Class_Map_Bandwidth_2(temp_router, pmap_index, cmap_index, "percent", CInt(curr.cmds(3)), True, 0)
                 Else
                     Set_Class_Map_Bandwidth_2(temp_router, pmap_index, cmap_index, "percent", CInt(curr.cmds(3)), True, CInt(curr.cmds(4)))
@@ -433,8 +442,10 @@ did_not_find_One:
         classMapName = curr.cmds_with_case(2) ' find names
         Config_Pmap_Class_Action_2(theRouter, pmapIndex, classMapName)
 
-        theRouter.mode = 44 ' change the mode
-        theRouter.curr_prompt = prompts(44)
+        If GetClassMapIndex(classMapName, theRouter.Queuing.class_maps, theRouter.Queuing.num_of_cmaps) > 0 Then
+            theRouter.mode = 44 ' change the mode
+            theRouter.curr_prompt = prompts(44)
+        End If
     End Sub
 
     ''' <summary>
@@ -646,8 +657,8 @@ set_input_interface:
                     If IsArrayEmpty(ret_val) Then NetSimLogError("Add_Cmap_Match_2(...)", "Split array in case ip returned no content.")
                     ' the command contains two parts, ip precedence value-value value-value value-value
                     ' or                              ip rtp lower_bound range
-                    ' ret_val(0) is the same all of the time.
-                    Select Case ret_val(1)
+                    ' ret_val(0) holds the type word.
+                    Select Case ret_val(0)
 
                         Case "precedence"
                             'ip precednece was the command.
@@ -657,7 +668,7 @@ set_input_interface:
                             .Match(.num_of_matches).match_what = "ip precedence"
 
                             Dim y As Int16 'service complicated worker variable.
-                            For x = 2 To UBound(ret_val)
+                            For x = 1 To UBound(ret_val)
                                 'second part to compare.
                                 'THESE MUST BE STORED in numerical order ? (.
                                 .Match(.num_of_matches).ip.Precedence(x) = CShort(ret_val(x))
@@ -696,8 +707,8 @@ ipprecid4_is_unique:
                             'compare ("match ip precedence").'
                             .num_of_matches += 1
                             .Match(.num_of_matches).match_what = "ip rtp"
-                            .Match(.num_of_matches).ip.rtp_udp_lower_bound = CInt(ret_val(2))
-                            .Match(.num_of_matches).ip.rtp_udp_range = CInt(ret_val(3))
+                            .Match(.num_of_matches).ip.rtp_udp_lower_bound = CInt(ret_val(1))
+                            .Match(.num_of_matches).ip.rtp_udp_range = CInt(ret_val(2))
 
 
                     End Select
@@ -715,10 +726,10 @@ ipprecid4_is_unique:
                     .num_of_matches += 1
                     .Match(.num_of_matches).match_what = "mpls"
 
-                    For date_cheese_whiz = 2 To UBound(ret_val)
+                    For date_cheese_whiz = 0 To UBound(ret_val)
                         'second part to compare.
                         'THESE MUST BE STORED in numerical order ? (.
-                        .Match(.num_of_matches).mpls_bits(date_cheese_whiz) = CShort(ret_val(x))
+                        .Match(.num_of_matches).mpls_bits(date_cheese_whiz + 1) = CShort(ret_val(date_cheese_whiz))
 
                         y += 1
                     Next
@@ -1134,7 +1145,7 @@ foundPolicy:
 
         'now check class maps
         Dim c As Int16
-        For c = 1 To router.Queuing.num_of_cmaps
+        For c = 1 To router.Queuing.policy_maps(polIndex).num_of_class_maps
             If router.Queuing.policy_maps(polIndex).class_maps(c).class_map_name = ClassMapName Then GoTo foundClass
         Next
         'if thers no policy map, exit.
@@ -1335,7 +1346,7 @@ PolicyNotFound:
                                     If .match_any_all = "any" Then
                                         ' Per-match counters are printed only for match-any maps.
                                         ' A match-all class shows only the class totals.
-                                        classMapText2 = classMapText2 & "        " & temp_router.interface(interfaceIndex).TrafficStats.GetTrafficPacketsByNames(GetClassMapMatchTextShortList(.Match(intLoop))) & " packets, " & temp_router.interface(interfaceIndex).TrafficStats.GetTrafficBytesByName(GetClassMapMatchTextShort(.Match(intLoop))) & " bytes" & vbCrLf
+                                        classMapText2 = classMapText2 & "        " & temp_router.interface(interfaceIndex).TrafficStats.GetTrafficPacketsByNames(GetClassMapMatchTextShortList(.Match(intLoop))) & " packets, " & temp_router.interface(interfaceIndex).TrafficStats.GetTrafficBytesByNames(GetClassMapMatchTextShortList(.Match(intLoop))) & " bytes" & vbCrLf
                                         classMapText2 = classMapText2 & "        5 minute offered rate " & averageLoad & " bps" & vbCrLf
                                     End If
 
@@ -1828,8 +1839,8 @@ not_found_one:
                         End If
                     End If
                 Else
-                    If curr.foundcmds(7) = "list" Then
-                        If curr.cmds(8) = queue_list.Protocol(x).acl Then
+                    If curr.foundcmds(6) = "list" Then
+                        If curr.cmds(7) = queue_list.Protocol(x).acl Then
                             GoTo found_one
                         End If
                     End If
@@ -1958,8 +1969,8 @@ not_found_one:
         For x = 1 To queue_list.num_of_queues
             'HEY< YOU NEED TO CHECK BOTH BYTE AND LIMIT IN THE LIST TO DECIDE!!!!!!!!
             If queue_list.queue(x).queue_number = queue_id Then
-                If (queue_list.queue(x).byte_count = CDbl(curr.cmds(6)) And queue_list.queue(x).limit = CDbl(curr.cmds(8))) _
-                    Or (queue_list.queue(x).limit = CDbl(curr.cmds(6)) And queue_list.queue(x).byte_count = CDbl(curr.cmds(8))) Then
+                If (queue_list.queue(x).byte_count = CDbl(curr.cmds(6)) And queue_list.queue(x).limit = Val(curr.cmds(8))) _
+                    Or (queue_list.queue(x).limit = CDbl(curr.cmds(6)) And queue_list.queue(x).byte_count = Val(curr.cmds(8))) Then
                     GoTo found
                 End If
             End If
@@ -2794,7 +2805,8 @@ not_found:
                             Dim intLoop As Integer
                             For intLoop = 0 To theRouter.access_lists(ipACL).cwp.Count - 1
 
-                                If InStr(theRouter.access_lists(ipACL).cwp(intLoop).FullList, "permit icmp any any echo") > 0 Then
+                                If InStr(theRouter.access_lists(ipACL).cwp(intLoop).FullList, "permit icmp any any echo") > 0 _
+                                    And InStr(theRouter.access_lists(ipACL).cwp(intLoop).FullList, "permit icmp any any echo-reply") = 0 Then
                                     checkforEcho = True
                                 End If
 
