@@ -60,7 +60,7 @@ Partial Module ip_routines
         ' The parameter is ByRef, so the trimmed text is written back to the caller's string.
         The_Address = Trim(The_Address)
         Is_Mask_Valid = False
-        If The_Address = "0.0.0.0" Then Is_Mask_Valid = True
+        If The_Address = "0.0.0.0" Then Is_Mask_Valid = True : Ip_Mask = 0
         ' Valid_Masks is shared and is rebuilt on every call. Each index equals the prefix length
         ' of its mask.
         Valid_Masks(1) = "128.0.0.0"
@@ -165,7 +165,7 @@ Partial Module ip_routines
         For X = 1 To 4
             chopped_mask_list(X) = Trim(Str(thetempip.ip.subnet_octets(X) And thetempip.ip.octets(X)))
         Next X
-        thetempip.ip.subnet_slash = 8 * Y + Ip_Mask
+        thetempip.ip.subnet_slash = Ip_Mask
         thetempip.ip.Subnet = chopped_mask_list(1) & "." & chopped_mask_list(2) & "." & chopped_mask_list(3) & "." & chopped_mask_list(4)
 
     End Function
@@ -547,7 +547,7 @@ Partial Module ip_routines
         For i = 1 To 16 - bytes - 1
             tempstring = tempstring & "255."
         Next
-        If tempval = 0 Then tempstring &= "255."
+        If tempval = 0 AndAlso bytes < 16 Then tempstring &= "255."
         tempstring = Left(tempstring, Len(tempstring) - 1)
         Return tempstring
     End Function
@@ -586,8 +586,8 @@ Partial Module ip_routines
     Public Function Is_Mac_Address_Valid(ByRef macadd As String) As Boolean
         Dim i As Integer
         Dim Temp As String
-        ' The separators are stripped from the caller's string even when validation fails. Only
-        ' lowercase a to f is accepted.
+        ' The separators are stripped from the caller's string even when validation fails. Hex
+        ' digits a to f are accepted in either case.
         macadd = Replace(macadd, ":", "")
         macadd = Replace(macadd, "-", "")
         macadd = Replace(macadd, ".", "")
@@ -595,7 +595,7 @@ Partial Module ip_routines
         If Len(macadd) = 12 Then
             For i = 1 To 12
                 Temp = Mid(macadd, i, 1)
-                If (Asc(Temp) >= Asc("0") And Asc(Temp) <= Asc("9")) Or (Asc(Temp) >= Asc("a") And Asc(Temp) <= Asc("f")) Then
+                If (Asc(Temp) >= Asc("0") And Asc(Temp) <= Asc("9")) Or (Asc(Temp) >= Asc("a") And Asc(Temp) <= Asc("f")) Or (Asc(Temp) >= Asc("A") And Asc(Temp) <= Asc("F")) Then
 
                 Else
                     Is_Mac_Address_Valid = False
@@ -641,8 +641,8 @@ Partial Module ip_routines
         End If
     End Function
     Public Function IsLinkLocalAddressValid(address As String) As Boolean
-        ' StartsWith is case-sensitive here, so "fe80::1" is rejected.
-        Return IPv6Address.IsValidAddress(address) AndAlso address.StartsWith("FE80")
+        ' StartsWith ignores case here, so "fe80::1" is accepted.
+        Return IPv6Address.IsValidAddress(address) AndAlso address.StartsWith("FE80", StringComparison.OrdinalIgnoreCase)
     End Function
     Public Function MacToLinkLocalEui64(pMacAddress As String) As String
         Dim tempmacaddress1 As String
@@ -692,7 +692,7 @@ Partial Module ip_routines
             num_hosts = 2 ^ hostbits
             If num_hosts < 0 Then num_hosts = 0
             num_subnets = 2 ^ (32 - max_mask_size) - 2
-            If num_hosts < 0 Then num_hosts = 0
+            If num_subnets < 0 Then num_subnets = 0
 
         End If
         Return num_subnets
