@@ -145,7 +145,7 @@ Namespace nsEngine
             For Each iniLine As String In IniData
                 ' remove everything except first seletion
                 Dim splitError As Integer = iniLine.IndexOf(SplitChar)
-                If splitError <> IDX_ERROR Then
+                If splitError > 0 Then
                     ' This strips the brackets. "[net]•host=a" has SplitChar at index 5, so
                     ' Substring(1, 3) gives "net". Each name is added once, in first-seen order,
                     ' to the caller's collection, which is not cleared.
@@ -192,9 +192,9 @@ Namespace nsEngine
                     ' EraseKey and WriteString. The first matching line wins.
                     If UCase(tSelection).Equals(UCase(searchString)) Then
                         If UCase(iniLine.Split(AssignChar)(0).Trim).Equals(UCase(key)) Then
-                            ' Only the text between the first and second AssignChar is returned,
-                            ' with leading spaces removed.
-                            result = iniLine.Split(AssignChar)(1).TrimStart()
+                            ' Everything after the first AssignChar is returned, with leading
+                            ' spaces removed.
+                            result = iniLine.Split(New Char() {AssignChar}, 2)(1).TrimStart()
                             Exit For
                         End If
                     End If
@@ -232,7 +232,7 @@ Namespace nsEngine
 
             Try
                 result = True
-                IniData.Item(idx) = searchString + SplitChar + newKey + AssignChar + item.Split(AssignChar)(1)
+                IniData.Item(idx) = searchString + SplitChar + newKey + If(item.IndexOf(AssignChar) <> -1, AssignChar & item.Split(New Char() {AssignChar}, 2)(1), String.Empty)
 
             Catch
                 result = False
@@ -332,15 +332,20 @@ Namespace nsEngine
         Public Sub Update()
             Dim searchString As String = Nothing
             Dim idx As Integer = -1
+            Dim preambleCount As Integer = 0
+            Dim lineCounts As New Dictionary(Of String, Integer)
 
             Selections = New List(Of String)
 
             If Not IsNothing(IniData) Then
                 For Each str As String In IniData
                     Dim splitIdx As Integer = str.IndexOf(SplitChar)
-                    ' Entries with no section part (SplitChar at index 0) are left out of the
-                    ' output.
-                    If splitIdx > 0 Then
+                    ' Entries with no section part (SplitChar at index 0) are written first,
+                    ' before any header, in their original order.
+                    If splitIdx = 0 Then
+                        Selections.Insert(preambleCount, str.Remove(0, 1))
+                        preambleCount += 1
+                    ElseIf splitIdx > 0 Then
                         searchString = str.Substring(0, splitIdx)
                         If Not Selections.Contains(searchString) Then
                             Selections.Add(searchString)
@@ -350,8 +355,11 @@ Namespace nsEngine
                         ' find selection insertion index
                         idx = Selections.IndexOf(searchString)
                         If idx <> -1 Then
-                            ' insert index
-                            Selections.Insert(idx + 1, str)
+                            ' insert after the lines already placed for this section
+                            Dim placed As Integer = 0
+                            lineCounts.TryGetValue(searchString, placed)
+                            Selections.Insert(idx + 1 + placed, str)
+                            lineCounts(searchString) = placed + 1
                         End If
                     End If
                 Next
@@ -372,9 +380,9 @@ Namespace nsEngine
                     Dim tSel As String = item.Substring(0, splitIDX)
                     item = item.Remove(0, splitIDX + 1)
                     If tSel.Equals(searchString) Then
-                        ' This compares the text between the first and second AssignChar with only
-                        ' trailing spaces removed, so the line "k = v" gives the value " v".
-                        If item.Split(AssignChar)(1).TrimEnd.Equals(value) Then
+                        ' This compares the text after the first AssignChar with only trailing
+                        ' spaces removed, so the line "k = v" gives the value " v".
+                        If item.IndexOf(AssignChar) <> -1 AndAlso item.Split(New Char() {AssignChar}, 2)(1).TrimEnd.Equals(value) Then
                             res = True
                             Exit For
                         End If
@@ -397,9 +405,9 @@ Namespace nsEngine
                     Dim tmpSel As String = item.Substring(0, tmpIdx)
                     item = item.Remove(0, tmpIdx + 1)
                     If tmpSel.Equals(searchString) Then
-                        ' The key must match exactly, including spaces and case, so "host " and
+                        ' Spaces around the key are ignored, but case must match, so "Host" and
                         ' "host" are different keys here.
-                        If item.Split(AssignChar)(0).Equals(key) Then
+                        If item.Split(AssignChar)(0).Trim.Equals(key) Then
                             Exit For
                         End If
                     End If
