@@ -67,7 +67,7 @@ Partial Module newswitch
                             temp = temp & "local           "
 
                             'standby address
-                            temp = temp & Left(GetHsrpVrrpStandbyRouterText(temp_router.interface(z).hsrp_vrrp_group(y), "brief") & "               ", 16)
+                            temp = temp & Left(GetHsrpVrrpStandbyRouterText(temp_router.interface(z).hsrp_vrrp_group(y), "brief").Replace(vbCrLf, "") & "               ", 16)
                         ElseIf (temp_router.interface(z).hsrp_vrrp_group(y).State = "BACKUP") Then
 
 
@@ -292,6 +292,7 @@ Partial Module newswitch
                 Else
                     ' Only physical interfaces are scanned. If several are marked as root port,
                     ' the last one wins.
+                    rootid = String.Empty
                     For p = 1 To temp_router.number_of_interfaces
                         If temp_router.interface(p).STP_Int(z).Is_Root_Port Then
                             rootid = temp_router.interface(p).interface_name_pretty
