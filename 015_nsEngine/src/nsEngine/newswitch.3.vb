@@ -272,7 +272,7 @@ Partial Module newswitch
                         Vlan_Count = 0
                         Temp_Show_String = Temp_Show_String & vbCrLf & "                                                "
                     End If
-                    If Vlan_Count < 4 And Vlan_Count > 0 Then
+                    If Vlan_Count > 0 Then
                         Temp_Show_String &= ", " & Return_Short_Int_Name(X)
                     Else
                         Temp_Show_String &= Return_Short_Int_Name(X)
@@ -311,7 +311,7 @@ Partial Module newswitch
                             Vlan_Count = 0
                             Temp_Show_String = Temp_Show_String & vbCrLf & "                                                "
                         End If
-                        If Vlan_Count < 4 And Vlan_Count > 0 Then
+                        If Vlan_Count > 0 Then
                             Temp_Show_String &= ", " & Return_Short_Int_Name(Y)
                         Else
                             Temp_Show_String &= Return_Short_Int_Name(Y)
@@ -367,7 +367,7 @@ Partial Module newswitch
                         End If
 
                         Found_ID_Index = Found_ID_Index + 1
-                        If Found_ID_Index = 4 And Not X = temp_router.number_of_interfaces Then
+                        If Found_ID_Index = 4 And Not Y = temp_router.number_of_interfaces Then
                             Found_ID_Index = 0
                             Temp_String = Temp_String & vbCrLf & "                                                "
                         End If
@@ -515,7 +515,8 @@ Partial Module newswitch
             ' VLAN0005 and 300 gives VLAN0300.
             If Name = "" Then
                 X = CShort(number)
-                temp_name = "VLAN0"
+                temp_name = "VLAN"
+                If X < 1000 Then temp_name = temp_name & "0"
                 If X < 100 Then temp_name = temp_name & "0"
                 If X < 10 Then temp_name = temp_name & "0"
                 temp_name = temp_name & X
@@ -535,6 +536,7 @@ next_step:
             End If
             GoTo last_step
         End If
+        GoTo last_step
 step2:
         If temp_router.Switch.Running_PVST Then
             ' Under PVST each new VLAN gets its own spanning-tree instance, numbered one past the
