@@ -74,9 +74,10 @@ Partial Module newswitch
                 tempString += temp_router.Interface(n).vlan & " ("
                 For l = 1 To temp_router.Switch.Vlan_Number_Of
                     If temp_router.Switch.vlans(l).vlan_number = CDbl(temp_router.Interface(n).vlan) Then
-                        tempString += temp_router.Switch.vlans(l).vlan_name & ")" & vbCrLf
+                        tempString += temp_router.Switch.vlans(l).vlan_name
                     End If
                 Next l
+                tempString += ")" & vbCrLf
 
             End If
             tempString += String.Format("Trunking Native Mode VLAN: {0} (default)", temp_router.interface(n).operating_native_vlan) & vbCrLf
