@@ -75,8 +75,10 @@ Partial Module newswitch
         IsStpShuttingDownInterface = False
 
 
-        ' Interfaces that are not switching are never reported as shut down by STP.
-        If IsDeviceSwitchingOnInterface(pRouter, pInterfaceID) Then Return False
+        ' Interfaces that are not switching are never reported as shut down by STP, and neither
+        ' are switching ones: spanning tree blocks a port through STP_Shutdown and leaves
+        ' shutdown_state, which the callers test first, to the shutdown command.
+        If IsDeviceSwitchingOnInterface(pRouter, pInterfaceID) OrElse pRouter.interface(pInterfaceID).Switchport_Disabled Then Return False
 
 
         If Left(pRouter.Device_Type, 6) = "Switch" Then
@@ -98,7 +100,7 @@ Partial Module newswitch
 
     Sub Reset_STP_on_Single_Interface(ByRef pRouter As router_type, pInterfaceID As Integer, Pinstance As Integer, Optional ByRef active As Boolean = False)
 
-        If Not (active) Then Set_STP_Recalculation(temp_router, CShort(Pinstance), CShort(pInterfaceID), False)
+        If Not (active) Then Set_STP_Recalculation(pRouter, CShort(Pinstance), CShort(pInterfaceID), False)
 
         pRouter.interface(pInterfaceID).STP_Int(Pinstance).STP_Recalculating = True
         pRouter.interface(pInterfaceID).STP_Int(Pinstance).Best_Learned_mac = pRouter.my_Lowest_Mac
