@@ -54,6 +54,8 @@ GET_OUT:
             Next i
         ElseIf instance <> 0 Then
             instanceFound = instance
+        Else
+            Exit Sub
         End If
         ' A VLAN that no instance holds leaves everything unchanged.
         If Not Found_VLAN_Already And vlan <> "" Then Exit Sub
@@ -330,7 +332,7 @@ GET_OUT:
         Dim i_name As String
         Dim vlanlist As String = pRouter.Switch.STP_MST_Inst(instance).vlans
         Dim instname As Short
-        If vlanlist = "1" Or InStr(1, vlanlist, "1-") Or InStr(1, vlanlist, "1,") Then
+        If Is_Vlan_in_List("1", vlanlist) Then
             instname = 0
         Else
             instname = instance
