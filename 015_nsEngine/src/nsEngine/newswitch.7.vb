@@ -38,12 +38,13 @@ Partial Module newswitch
             slash = InStr(2, number, "/", CompareMethod.Binary)
             If slash = 0 Then
                 If IsNumeric(Right(interface_Renamed, 1)) Then
-                    ' Takes at most two trailing digits, so "vlan10" yields "10".
-                    If IsNumeric(Right(interface_Renamed, 2)) Then
-                        int_number = Right(interface_Renamed, 2)
-                    Else
-                        int_number = Right(interface_Renamed, 1)
-                    End If
+                    ' Takes the whole trailing number, so "vlan10" yields "10", "vlan1000" yields
+                    ' "1000" and "s0.1" yields "0.1".
+                    Dim digit_count As Integer = 1
+                    Do While digit_count < Len(interface_Renamed) AndAlso IsNumeric(Right(interface_Renamed, digit_count + 1))
+                        digit_count += 1
+                    Loop
+                    int_number = Right(interface_Renamed, digit_count)
                 Else
                     execute_cmd.Invalid_Input()
                 End If
