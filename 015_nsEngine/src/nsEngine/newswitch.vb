@@ -1487,7 +1487,6 @@ x_over:
                             ' Only routed ports change. Ports already in switchport mode are left
                             ' as they are.
                             If temp_router.interface(x).Switchport_Disabled = True Then
-                                temp_router.interface(x).Switchport_Disabled = False
                                 If temp_router.interface(x).interface_type = "PORTCHANNEL" Then
                                     If temp_router.interface(x).portChannel.NumberofPorts > 0 Then
                                         temp_router.show_output = (vbCrLf & "Command rejected: Not a convertible port.")
@@ -1495,6 +1494,7 @@ x_over:
                                         Exit For
                                     End If
                                 End If
+                                temp_router.interface(x).Switchport_Disabled = False
                                 ' Converting back also leaves any channel group and resets
                                 ' spanning tree on every instance.
                                 If temp_router.interface(x).Etherchannel.channel_group_number > 0 Then
@@ -1719,7 +1719,7 @@ x_over:
                                 temp_router.interface(temp_router.Switch.port_channel_interface_range(r)).mode = ""
                             End If
                             If temp_router.Device_Type = "Switch3550" Or temp_router.Model.Contains("3750") Then
-                                temp_router.interface(temp_router.current_interface_number + r).trunk_encapsulation = ""
+                                temp_router.interface(temp_router.Switch.port_channel_interface_range(r)).trunk_encapsulation = ""
                             End If
                             temp_router.interface(temp_router.Switch.port_channel_interface_range(r)).trunk = ""
                         Next
@@ -1763,8 +1763,8 @@ x_over:
                             'VALUE IS PRETYPED TO SHOW "ACCESS" ONLY NO MATTER WHAT
                             temp_router.interface(temp_router.Switch.port_channel_interface_range(r)).mode = curr.foundcmds(3)
 
-                            If temp_router.interface(temp_router.current_interface_number + r).trunk_encapsulation_Admin = "" Then
-                                temp_router.interface(temp_router.current_interface_number + r).trunk_encapsulation = ""
+                            If temp_router.interface(temp_router.Switch.port_channel_interface_range(r)).trunk_encapsulation_Admin = "" Then
+                                temp_router.interface(temp_router.Switch.port_channel_interface_range(r)).trunk_encapsulation = ""
                             End If
                         Next r
 
@@ -1780,8 +1780,8 @@ x_over:
                         For r = 1 To temp_router.Switch.port_channel_interface_range_count
                             temp_router.interface(temp_router.Switch.port_channel_interface_range(r)).mode = Trim(curr.foundcmds(3) & " " & curr.foundcmds(4))
 
-                            If temp_router.interface(temp_router.current_interface_number + r).trunk_encapsulation_Admin = "" Then
-                                temp_router.interface(temp_router.current_interface_number + r).trunk_encapsulation = ""
+                            If temp_router.interface(temp_router.Switch.port_channel_interface_range(r)).trunk_encapsulation_Admin = "" Then
+                                temp_router.interface(temp_router.Switch.port_channel_interface_range(r)).trunk_encapsulation = ""
                             End If
                         Next r
                     End If
@@ -2027,8 +2027,7 @@ x_over:
                     End If
                 ElseIf curr.foundcmds(2) = "password" Then
                     temp_router.Switch.vtp_passwd = curr.cmds(3)
-                End If
-                If curr.foundcmds(2) = "domain" Then
+                ElseIf curr.foundcmds(2) = "domain" Then
                     Set_Cat_VTP_Domain(curr.cmds_with_case(3), curr.cmds(4))
                 ElseIf curr.foundcmds(2) = "trap" Then
                     Set_VTP_Trap(curr.cmds(3))
