@@ -110,6 +110,7 @@ Partial Module newswitch
                                 For j = temp_router.access_maps_num_of To counter + 1 Step -1
                                     temp_router.access_maps(j) = temp_router.access_maps(j - 1)
                                 Next
+                                temp_router.access_maps(counter).Initialize()
                                 match_number = counter
                                 Exit For
                             End If
@@ -143,6 +144,11 @@ Partial Module newswitch
             Next
             If Remove = True Then
                 If match = True Then
+                    For j = 1 To temp_router.Switch.Vlan_number_of
+                        If temp_router.Switch.vlans(j).vlan_access_map = curr.cmds(3) Then
+                            temp_router.Switch.vlans(j).vlan_access_map = ""
+                        End If
+                    Next
                     ' Removing the last filter only shrinks the array. Otherwise later filters
                     ' shift down first.
                     If match_number = temp_router.Switch.vlan_filter_num_of Then
