@@ -348,6 +348,7 @@ Partial Module show_ipv6_module
                 routes.Add(route)
 
                 If temp_router.ip_routes(i).Protocol = "C" Then
+                    route = New RouteEntry
                     For j = 1 To temp_router.number_of_Created_Interfaces
                         If temp_router.interface(temp_router.interface(temp_router.number_of_interfaces + j).Parent_int_number).interface_name_pretty = temp_router.ip_routes(i).outgoing_interface Then
                             route = New RouteEntry
@@ -366,12 +367,14 @@ Partial Module show_ipv6_module
                         End If
                     Next
 
+                    If Not String.IsNullOrEmpty(route.Prefix) Then
                     ipvpath = New RoutePath
                     ipvpath.PathText = "     via " & temp_router.ip_routes(i).outgoing_interface & ", receive" & vbCrLf
                     ipvpath.PathProtocol = "L"
                     route.Paths.Add(ipvpath)
 
                     routes.Add(route)
+                    End If
 
                 End If
             Else
@@ -650,11 +653,11 @@ Partial Module show_ipv6_module
 
                     Dim d As String
                     Try
-                        ' The expiry date is the current time plus cri seconds. If this fails, d
-                        ' stays Nothing and prints as empty text.
+                        ' The expiry date is the current time plus the seconds left until cri. If
+                        ' this fails, d stays Nothing and prints as empty text.
                         Dim dt = Now
-                        Dim d2 = dt.AddSeconds(dhcpv6.cri)
-                        d = d2.ToString("MMM d yyyy HH:mm tt")
+                        Dim d2 = dt.AddSeconds(CLng(dhcpv6.cri) - Krang_Time)
+                        d = d2.ToString("MMM d yyyy hh:mm tt")
                     Catch
                     End Try
 
