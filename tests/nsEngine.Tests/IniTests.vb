@@ -24,6 +24,19 @@ Public Class IniTests
     End Sub
 
     <Fact>
+    Public Sub IniFileCalls_ChangeOnlyTheValueWritten_AndReadAValueWithAnEqualsSignWhole()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "nsengine-setup-" & Guid.NewGuid().ToString("N") & ".ini")
+        Try
+            IO.File.WriteAllText(path, "; setup" & vbCrLf & "[General]" & vbCrLf & "affiliateid = 77" & vbCrLf & "link=http://localhost/?id=5" & vbCrLf)
+            [global].saveini("General", "affiliateid", "78", path)
+            Assert.Equal({"; setup", "[General]", "affiliateid=78", "link=http://localhost/?id=5"}, IO.File.ReadAllLines(path))
+            Assert.Equal("http://localhost/?id=5", [global].loadini("General", "link", path))
+        Finally
+            IO.File.Delete(path)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub FrameSwitch_IsLoadedFromItsConnectorSection_WithEngineDeviceNames()
         [global].Number_Of_Routers = 2
         [global].Number_Of_Switches = 1
