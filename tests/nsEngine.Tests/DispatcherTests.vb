@@ -50,9 +50,14 @@ Public Class DispatcherTests
         Return r
     End Function
 
-    ''' <summary>Runs one line as clsDocument does: in BGP mode through ExecuteBgpCommand.</summary>
+    ''' <summary>Runs one line as clsDocument does, the words not typed empty as Prepare_to_Parse leaves them: in BGP mode through ExecuteBgpCommand.</summary>
     Friend Shared Sub Run(ByRef r As [global].router_type, ByVal text As String, Optional ByVal no As Boolean = False)
         curr.Initialize()
+        For i As Integer = 0 To 26
+            curr.cmds(i) = String.Empty
+            curr.cmds_with_case(i) = String.Empty
+            curr.foundcmds(i) = String.Empty
+        Next
         curr.full_cmd = text
         curr.a_NO_command = no
         Dim words() As String = Split(text, " ")
