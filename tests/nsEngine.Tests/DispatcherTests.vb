@@ -238,6 +238,16 @@ Public Class DispatcherTests
     End Sub
 
     <Fact>
+    Public Sub ShowCryptoKeyMypubkeyRsa_PrintsEverySectionOfTheKey()
+        Dim r = NewRouter(PrivMode)
+        Dim size As Short = 512
+        cmds_crypto.Generate_RSA_Key(r, size, rsa_key_usage_enum.RSA_GENERAL_USE, "R1.lab")
+        Run(r, "show crypto key mypubkey rsa")
+        Dim sections() As String = Split(r.crypto.Key.rsa_keys(1).key_data, " ")
+        Assert.Contains(" Key Data:" & vbCrLf & "  " & sections(0) & " " & sections(1) & " ", r.show_output)
+    End Sub
+
+    <Fact>
     Public Sub DhcpPool_HostWithClientIdentifier_IsAStaticBinding_AndTheDemoRefusesPools()
         Dim r = NewRouter(GlobMode)
         Dim demo As Boolean = DemoMode
