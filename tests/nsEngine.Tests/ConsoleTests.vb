@@ -82,6 +82,47 @@ Public Class ConsoleTests
     End Sub
 
     <Fact>
+    Public Sub ShowIpv6Route_ListsAConnectedPrefixOnce_AndALocalRouteOnlyForAnAddressInIt()
+        ' Fa0/0 holds 2001:DB8:0:1::1 (its IPv6 child); Fa0/1 holds no address of its prefix.
+        Dim r = NewDevice("router", PrivMode, "FastEthernet0/0", "FastEthernet0/1")
+        r.number_of_Created_Interfaces = 1
+        ReDim Preserve r.interface(3)
+        r.interface(3).Initialize()
+        r.interface(3).interface_type = "IPV6"
+        r.interface(3).Parent_int_number = 1
+        r.interface(3).ip_Address = "2001:DB8:0:1::1"
+        r.interface(3).ip_address_network_portion = "2001:DB8:0:1::"
+        For i As Integer = 1 To 2
+            RouteTable.AddCandidateRoute(r, New [global].routing_table_mail_type With {.route = "2001:DB8:0:" & i & "::", .Mask = "64", .Protocol = "C",
+                .outgoing_interface = r.interface(i).interface_name_pretty, .outgoing_interface_number = CShort(i)})
+        Next
+        DispatcherTests.Run(r, "show ipv6 route")
+        Assert.EndsWith(vbCrLf & "C   2001:DB8:0:1::/64 [0/0]" & vbCrLf & "     via FastEthernet0/0, directly connected" & vbCrLf &
+                        "L   2001:DB8:0:1::1/128 [0/0]" & vbCrLf & "     via FastEthernet0/0, receive" & vbCrLf &
+                        "C   2001:DB8:0:2::/64 [0/0]" & vbCrLf & "     via FastEthernet0/1, directly connected" & vbCrLf &
+                        "L   FF00::/8 [0/0]" & vbCrLf & "     via Null0, receive" & vbCrLf, r.show_output)
+    End Sub
+
+    <Fact>
+    Public Sub ShowIpv6DhcpBinding_ExpiresWhenTheLeasesSecondsRunOut_OnATwelveHourClock()
+        Dim r = NewDevice("router", PrivMode)
+        Dim saved As Short = Krang_Time
+        Try
+            ' The lease ends 30 seconds after 3 PM tomorrow; the device has run for 600 seconds.
+            Krang_Time = 600
+            Dim expiry As Date = Today.AddDays(1).AddHours(15)
+            Dim secondsLeft As Long = CLng((expiry - Now).TotalSeconds) + 30
+            r.dhcpv6_table(1).client_duid = "00030001AABBCCDDEEFF:1"
+            r.dhcpv6_table(1).ipv6_address = "2001:DB8::10"
+            r.dhcpv6_table(1).expiration = Krang_Time + secondsLeft
+            DispatcherTests.Run(r, "show ipv6 dhcp binding")
+            Assert.Contains("expires at " & expiry.ToString("MMM d yyyy hh:mm tt") & " (" & secondsLeft & " seconds)", r.show_output)
+        Finally
+            Krang_Time = saved
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ShowMacAddressTable_KeepsTheLineForTheTableBuiltAfterIt()
         Dim s = NewDevice("Switch3550", PrivMode, "FastEthernet0/1")
         DispatcherTests.Run(s, "show mac-address-table dynamic")
