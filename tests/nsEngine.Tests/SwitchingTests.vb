@@ -107,6 +107,43 @@ Public Class SwitchingTests
     End Sub
 
     <Fact>
+    Public Sub VtpMode_IsTakenWithoutAnInvalidInputMark()
+        Dim s As [global].router_type = main_bas.init_router()
+        s.Device_Type = "Switch2900"
+        s.mode = GlobMode
+        DispatcherTests.Run(s, "vtp mode transparent")
+        Assert.Equal("Transparent", s.Switch.vtp_mode)
+        Assert.DoesNotContain("Invalid input", s.show_output)
+    End Sub
+
+    <Fact>
+    Public Sub NewVlan_WithoutAName_IsNamedInFourDigits()
+        Dim s As [global].router_type = main_bas.init_router()
+        s.Device_Type = "Switch2900"
+        s.mode = GlobMode
+        DispatcherTests.Run(s, "vlan 1000")
+        Assert.Equal("VLAN1000", s.Switch.vlans(1).vlan_name)
+    End Sub
+
+    <Fact>
+    Public Sub Switchport_OnARoutedPortChannelWithMembers_IsRejected_AndThePortStaysRouted()
+        Dim s As [global].router_type = main_bas.init_router()
+        s.Device_Type = "Switch3550"
+        s.mode = FastEtherMode
+        s.number_of_interfaces = 1
+        ReDim s.interface(1)
+        s.interface(1).Initialize()
+        s.interface(1).interface_type = "PORTCHANNEL"
+        s.interface(1).Switchport_Disabled = True
+        s.interface(1).portChannel = New PortChannelInterface()
+        s.interface(1).portChannel.AddPort(2)
+        s.SetCurrentInterfaceNumber(1)
+        DispatcherTests.Run(s, "switchport")
+        Assert.Contains("Command rejected: Not a convertible port.", s.show_output)
+        Assert.True(s.interface(1).Switchport_Disabled)
+    End Sub
+
+    <Fact>
     Public Sub PortChannelHash_SourceXorDestinationIp_PicksTheMember()
         Dim packet As New [global].packet_type With {.ip_source_address = "10.0.0.1", .ip_dest_address = "10.0.0.2"}
         Dim hash As String = Etherchannel.EtherchannelComputeLoadBalanceHash(packet, [global].port_channel_load_balance_enum.src_dst_ip)
