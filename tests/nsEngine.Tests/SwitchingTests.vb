@@ -144,6 +144,47 @@ Public Class SwitchingTests
     End Sub
 
     <Fact>
+    Public Sub ShutPort_IsAdministrativelyDown_SwitchedAndBlockedOrRouted()
+        ' Port 1 was blocked by spanning tree, port 2 was made a routed port (which resets its
+        ' spanning tree to blocked); then both were shut down.
+        Dim s = BuildSwitch()
+        s.Device_Type = "Switch3550"
+        s.interface(1).STP_Int(0).STP_Shutdown = True
+        s.interface(2).STP_Int(0).STP_Shutdown = True
+        s.interface(2).Switchport_Disabled = True
+        For i As Integer = 1 To 2
+            s.interface(i).shutdown_state = True
+            Assert.Equal("disabled", newswitch.GetInterfaceHardwareStatus(s, i))
+            Assert.Equal("administratively down down", Various_Functions.GetLineProtocolText(s, i))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub InterfaceNumber_OfAVlanInterface_TakesAllItsDigits()
+        Dim s = BuildSwitch()
+        s.number_of_Created_Interfaces = 2
+        ReDim Preserve s.interface(5)
+        s.interface(4).interface_name_pretty = "Vlan0100"
+        s.interface(5).interface_name_pretty = "Vlan1000"
+        temp_router = s
+        Assert.Equal(4S, newswitch.Return_Interface_number("vlan", "100"))
+        Assert.Equal(5S, newswitch.Return_Interface_number("vlan1000", ""))
+    End Sub
+
+    <Fact>
+    Public Sub NoInstance0_KeepsTheMstInstances()
+        Dim s = BuildSwitch()
+        s.mode = MSTMode
+        s.STP_Instance_Num_of = 1
+        ReDim s.Switch.STP_MST_Inst(1)
+        s.Switch.STP_MST_Inst(0).vlans = "1,3-4094"
+        s.Switch.STP_MST_Inst(1).vlans = "2"
+        DispatcherTests.Run(s, "instance 0", True)
+        Assert.Equal(1S, s.STP_Instance_Num_of)
+        Assert.Equal("1,3-4094", s.Switch.STP_MST_Inst(0).vlans)
+    End Sub
+
+    <Fact>
     Public Sub PortChannelHash_SourceXorDestinationIp_PicksTheMember()
         Dim packet As New [global].packet_type With {.ip_source_address = "10.0.0.1", .ip_dest_address = "10.0.0.2"}
         Dim hash As String = Etherchannel.EtherchannelComputeLoadBalanceHash(packet, [global].port_channel_load_balance_enum.src_dst_ip)
