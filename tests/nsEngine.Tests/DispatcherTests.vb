@@ -50,9 +50,14 @@ Public Class DispatcherTests
         Return r
     End Function
 
-    ''' <summary>Runs one line as clsDocument does: in BGP mode through ExecuteBgpCommand.</summary>
+    ''' <summary>Runs one line as clsDocument does, the words not typed empty as Prepare_to_Parse leaves them: in BGP mode through ExecuteBgpCommand.</summary>
     Friend Shared Sub Run(ByRef r As [global].router_type, ByVal text As String, Optional ByVal no As Boolean = False)
         curr.Initialize()
+        For i As Integer = 0 To 26
+            curr.cmds(i) = String.Empty
+            curr.cmds_with_case(i) = String.Empty
+            curr.foundcmds(i) = String.Empty
+        Next
         curr.full_cmd = text
         curr.a_NO_command = no
         Dim words() As String = Split(text, " ")
@@ -230,6 +235,16 @@ Public Class DispatcherTests
             Assert.Equal(New Date(2026, 1, 1, 12, 0, 0), .Keys(1).sendLifetimeEndTime)
             Assert.Equal(0, .Keys(1).sendLifetimeDuration)
         End With
+    End Sub
+
+    <Fact>
+    Public Sub ShowCryptoKeyMypubkeyRsa_PrintsEverySectionOfTheKey()
+        Dim r = NewRouter(PrivMode)
+        Dim size As Short = 512
+        cmds_crypto.Generate_RSA_Key(r, size, rsa_key_usage_enum.RSA_GENERAL_USE, "R1.lab")
+        Run(r, "show crypto key mypubkey rsa")
+        Dim sections() As String = Split(r.crypto.Key.rsa_keys(1).key_data, " ")
+        Assert.Contains(" Key Data:" & vbCrLf & "  " & sections(0) & " " & sections(1) & " ", r.show_output)
     End Sub
 
     <Fact>
