@@ -42,7 +42,7 @@ Public Class DispatcherTests
         End Function
     End Class
 
-    Private Shared Function NewRouter(ByVal mode As Short) As [global].router_type
+    Friend Shared Function NewRouter(ByVal mode As Short) As [global].router_type
         Dim r As [global].router_type = main_bas.init_router()
         r.Device_Type = "router"
         r.hostname = "R1"

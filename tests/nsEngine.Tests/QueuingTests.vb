@@ -6,17 +6,9 @@ Imports nsEngine
 ''' </summary>
 Public Class QueuingTests
 
-    Private Shared Function NewRouter() As [global].router_type
-        Dim r As [global].router_type = main_bas.init_router()
-        r.Device_Type = "router"
-        r.hostname = "R1"
-        r.mode = GlobMode
-        Return r
-    End Function
-
     <Fact>
     Public Sub PolicyClass_TakesChangedBandwidthAndPriority_AndAnUnknownClassKeepsThePolicyPrompt()
-        Dim r = NewRouter()
+        Dim r = DispatcherTests.NewRouter(GlobMode)
         cmds_queuing.Edit_Class_Map("any", "VOICE", r)
         DispatcherTests.Run(r, "policy-map QOS")
         DispatcherTests.Run(r, "class VOICE")
@@ -40,7 +32,7 @@ Public Class QueuingTests
 
     <Fact>
     Public Sub QueueList_FindsItsEntriesAgain_ForAListOrAQueueGivenOneSetting()
-        Dim r = NewRouter()
+        Dim r = DispatcherTests.NewRouter(GlobMode)
         DispatcherTests.Run(r, "queue-list 1 protocol ip 2 list 101")
         DispatcherTests.Run(r, "queue-list 1 protocol ip 2 list 101")
         DispatcherTests.Run(r, "queue-list 1 protocol ip 2 list 101", True)
