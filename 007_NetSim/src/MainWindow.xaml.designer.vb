@@ -37,7 +37,7 @@ Imports nsEngine
 
 #End Region
 
-Partial Public Class c
+Partial Public Class MainWindow
     Inherits Global.System.Windows.Window
     Implements IConsoleEventHandler, INotifyPropertyChanged, nsEngine.IUIDeviceHandler, IConfigureProxyHandler, Global.System.Windows.Markup.IComponentConnector, Global.System.Windows.Markup.IStyleConnector
 
