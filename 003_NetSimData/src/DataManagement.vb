@@ -791,10 +791,10 @@ Public Class DataManagement
 
         Dim lFileEntity As Entities.File
 
-        ' FileType 20 is the value read as the topology file. SingleOrDefault throws if a lab
+        ' FileType.Topology marks the topology file. SingleOrDefault throws if a lab
         ' has more than one, and an absent file is still wrapped rather than returned as
         ' Nothing.
-        lFileEntity = mContext.Files.Where(Function(f) f.LabID = pLabID And f.FileType = 20).SingleOrDefault
+        lFileEntity = mContext.Files.Where(Function(f) f.LabID = pLabID And f.FileType = FileType.Topology).SingleOrDefault
         Return New LabFile(lFileEntity)
 
     End Function
@@ -802,7 +802,7 @@ Public Class DataManagement
     Public Function GetLabLoadingNwcByID(pLabID As Guid) As IFile
 
         Dim lFileEntity As Entities.File
-        lFileEntity = mContext.Files.Where(Function(f) f.LabID = pLabID And f.FileType = 30).SingleOrDefault
+        lFileEntity = mContext.Files.Where(Function(f) f.LabID = pLabID And f.FileType = FileType.LoadingNWC).SingleOrDefault
 
         ' Unlike the topology and guide lookups, this returns Nothing when there is no file.
         ' GetSimByLabID and CopyLabToDto use that to skip loading configurations.
@@ -820,7 +820,7 @@ Public Class DataManagement
         Dim lReturn As New List(Of LabFile)
         ' Router files are returned in Ordinal order. The export and import loops carry that
         ' order through unchanged.
-        For Each lFileEntity In mContext.Files.Where(Function(f) f.LabID = pLabID And f.FileType = 50).OrderBy(Function(f) f.Ordinal)
+        For Each lFileEntity In mContext.Files.Where(Function(f) f.LabID = pLabID And f.FileType = FileType.LoadingRTR).OrderBy(Function(f) f.Ordinal)
             lReturn.Add(New LabFile(lFileEntity))
         Next
 
@@ -832,7 +832,7 @@ Public Class DataManagement
 
         Dim lFileEntity As Entities.File
         Dim lReturn As New List(Of LabFile)
-        For Each lFileEntity In mContext.Files.Where(Function(f) f.LabID = pLabID And f.FileType = 60).OrderBy(Function(f) f.Ordinal)
+        For Each lFileEntity In mContext.Files.Where(Function(f) f.LabID = pLabID And f.FileType = FileType.GradingRTR).OrderBy(Function(f) f.Ordinal)
             lReturn.Add(New LabFile(lFileEntity))
         Next
 
@@ -856,7 +856,7 @@ Public Class DataManagement
     Public Function GetLabGuideByID(pLabID As Guid) As LabFile
 
         Dim lFileEntity As Entities.File
-        lFileEntity = mContext.Files.Where(Function(f) f.LabID = pLabID And f.FileType = 10).SingleOrDefault
+        lFileEntity = mContext.Files.Where(Function(f) f.LabID = pLabID And f.FileType = FileType.LabText).SingleOrDefault
         Return New LabFile(lFileEntity)
 
     End Function

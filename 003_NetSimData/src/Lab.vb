@@ -77,18 +77,18 @@ Public Class Lab
                 ' SingleOrDefault returns Nothing when no file has this type. It throws when
                 ' more than one does, so a lab may hold at most one file of this type.
                 Dim tmpEntity = (From f In mEntity.Files
-                    Where f.FileType = 20
+                    Where f.FileType = FileType.Topology
                     Select f).SingleOrDefault
                 If Not tmpEntity Is Nothing Then mTopology = New LabFile(tmpEntity)
             End If
             Return mTopology
         End Get
         Set(value As LabFile)
-            ' The replaced file is retyped to 101 before it is detached, so a later query for
-            ' type 20 cannot match it. The LabText setter does no such retyping.
-            If mTopology Is Nothing Then mTopology = (From f In mEntity.Files Where f.FileType = 20 AndAlso f IsNot value.Entity Select New LabFile(f)).SingleOrDefault
+            ' The replaced file is retyped to Deleted before it is detached, so a later query for
+            ' Topology cannot match it. The LabText setter does no such retyping.
+            If mTopology Is Nothing Then mTopology = (From f In mEntity.Files Where f.FileType = FileType.Topology AndAlso f IsNot value.Entity Select New LabFile(f)).SingleOrDefault
             If Not mTopology Is Nothing Then
-                mTopology.Entity.FileType = 101
+                mTopology.Entity.FileType = FileType.Deleted
                 mEntity.Files.Remove(mTopology.Entity)
             End If
             mTopology = value
@@ -116,16 +116,16 @@ Public Class Lab
     Public Property LabText As LabFile
         Get
             If mLabText Is Nothing Then
-                ' At most one file of type 10 may exist, or SingleOrDefault throws.
+                ' At most one file of type LabText may exist, or SingleOrDefault throws.
                 Dim tmpEntity = (From f In mEntity.Files
-                    Where f.FileType = 10
+                    Where f.FileType = FileType.LabText
                     Select f).SingleOrDefault
                 If Not tmpEntity Is Nothing Then mLabText = New LabFile(tmpEntity)
             End If
             Return mLabText
         End Get
         Set(value As LabFile)
-            If mLabText Is Nothing Then mLabText = (From f In mEntity.Files Where f.FileType = 10 AndAlso f IsNot value.Entity Select New LabFile(f)).SingleOrDefault
+            If mLabText Is Nothing Then mLabText = (From f In mEntity.Files Where f.FileType = FileType.LabText AndAlso f IsNot value.Entity Select New LabFile(f)).SingleOrDefault
             If Not mLabText Is Nothing Then
                 mEntity.Files.Remove(mLabText.Entity)
             End If
@@ -143,7 +143,7 @@ Public Class Lab
         Get
             If mLoadingNwc Is Nothing Then
                 Dim tmpEntity = (From f In mEntity.Files
-                    Where f.FileType = 30
+                    Where f.FileType = FileType.LoadingNWC
                     Select f).SingleOrDefault
                 If Not tmpEntity Is Nothing Then mLoadingNwc = New LabFile(tmpEntity)
             End If
@@ -161,7 +161,7 @@ Public Class Lab
                 ' Router files are ordered by Ordinal, so the list follows their stored
                 ' sequence.
                 For Each f As Entities.File In (From file In mEntity.Files
-                    Where file.FileType = 50
+                    Where file.FileType = FileType.LoadingRTR
                     Order By file.Ordinal)
                     mLoadingRtrs.Add(New LabFile(f))
                 Next
@@ -181,7 +181,7 @@ Public Class Lab
         Get
             If mCompletedNwc Is Nothing Then
                 Dim tmpEntity = (From f In mEntity.Files
-                    Where f.FileType = 40
+                    Where f.FileType = FileType.GradingNWC
                     Select f).SingleOrDefault
                 If Not tmpEntity Is Nothing Then mCompletedNwc = New LabFile(tmpEntity)
             End If
@@ -197,7 +197,7 @@ Public Class Lab
             If mCompletedRtrs Is Nothing Then
                 mCompletedRtrs = New List(Of LabFile)
                 For Each f As Entities.File In (From file In mEntity.Files
-                    Where file.FileType = 60
+                    Where file.FileType = FileType.GradingRTR
                     Order By file.Ordinal)
                     mCompletedRtrs.Add(New LabFile(f))
                 Next
@@ -310,17 +310,17 @@ Public Class Lab
                 Order By file.Ordinal)
                 mFiles.Add(New LabFile(f))
 
-                If f.FileType = 30 Then
+                If f.FileType = FileType.LoadingNWC Then
                     mLoadingNwc = New LabFile(f)
-                ElseIf f.FileType = 50 Then
+                ElseIf f.FileType = FileType.LoadingRTR Then
                     mLoadingRtrs.Add(New LabFile(f))
-                ElseIf f.FileType = 40 Then
+                ElseIf f.FileType = FileType.GradingNWC Then
                     mCompletedNwc = New LabFile(f)
-                ElseIf f.FileType = 60 Then
+                ElseIf f.FileType = FileType.GradingRTR Then
                     mCompletedRtrs.Add(New LabFile(f))
-                ElseIf f.FileType = 10 Then
+                ElseIf f.FileType = FileType.LabText Then
                     mLabText = New LabFile(f)
-                ElseIf f.FileType = 20 Then
+                ElseIf f.FileType = FileType.Topology Then
                     mTopology = New LabFile(f)
                 End If
             Next
@@ -346,14 +346,14 @@ Public Class Lab
     Public Function SetLoadingNetworkConfigurations(pNwcFile As LabFile, ByVal pRtrFiles As IEnumerable(Of LabFile)) As Boolean
         ' The old NWC entity is removed before the new one is added. pNwcFile must not be
         ' Nothing.
-        If mLoadingNwc Is Nothing Then mLoadingNwc = (From f In mEntity.Files Where f.FileType = 30 AndAlso f IsNot pNwcFile.Entity Select New LabFile(f)).SingleOrDefault
+        If mLoadingNwc Is Nothing Then mLoadingNwc = (From f In mEntity.Files Where f.FileType = FileType.LoadingNWC AndAlso f IsNot pNwcFile.Entity Select New LabFile(f)).SingleOrDefault
         If Not mLoadingNwc Is Nothing Then mEntity.Files.Remove(mLoadingNwc.Entity)
         mEntity.Files.Add(pNwcFile.Entity)
         mLoadingNwc = pNwcFile
 
         ' Old router files leave the entity before the new ones are added, so the entity ends
         ' up holding only the new set.
-        If mLoadingRtrs Is Nothing Then mLoadingRtrs = (From f In mEntity.Files Where f.FileType = 50 AndAlso Not pRtrFiles.Any(Function(r) r.Entity Is f) Select New LabFile(f)).ToList
+        If mLoadingRtrs Is Nothing Then mLoadingRtrs = (From f In mEntity.Files Where f.FileType = FileType.LoadingRTR AndAlso Not pRtrFiles.Any(Function(r) r.Entity Is f) Select New LabFile(f)).ToList
         If mLoadingRtrs.Count > 0 Then
             For Each f As LabFile In mLoadingRtrs
                 mEntity.Files.Remove(f.Entity)
@@ -372,11 +372,11 @@ Public Class Lab
     ''' returns True.
     ''' </summary>
     Public Function SetCompletedNetworkConfigurations(pNwcFile As LabFile, pRtrFiles As IEnumerable(Of LabFile)) As Boolean
-        If mCompletedNwc Is Nothing Then mCompletedNwc = (From f In mEntity.Files Where f.FileType = 40 AndAlso f IsNot pNwcFile.Entity Select New LabFile(f)).SingleOrDefault
+        If mCompletedNwc Is Nothing Then mCompletedNwc = (From f In mEntity.Files Where f.FileType = FileType.GradingNWC AndAlso f IsNot pNwcFile.Entity Select New LabFile(f)).SingleOrDefault
         If Not mCompletedNwc Is Nothing Then mEntity.Files.Remove(mCompletedNwc.Entity)
         mEntity.Files.Add(pNwcFile.Entity)
         mCompletedNwc = pNwcFile
-        If mCompletedRtrs Is Nothing Then mCompletedRtrs = (From f In mEntity.Files Where f.FileType = 60 AndAlso Not pRtrFiles.Any(Function(r) r.Entity Is f) Select New LabFile(f)).ToList
+        If mCompletedRtrs Is Nothing Then mCompletedRtrs = (From f In mEntity.Files Where f.FileType = FileType.GradingRTR AndAlso Not pRtrFiles.Any(Function(r) r.Entity Is f) Select New LabFile(f)).ToList
         If mCompletedRtrs.Count > 0 Then
             For Each f As LabFile In mCompletedRtrs
                 mEntity.Files.Remove(f.Entity)

@@ -110,8 +110,8 @@ Namespace Model
 
             Public Function GetCompletedNwcByLab(labID As System.Guid) As IFile Implements IFileManager.GetCompletedNwcByLab
                 ' SingleOrDefault throws if the lab has more than one file of this type. At most
-                ' one FileType 40 file per lab is assumed.
-                Dim file As Entities.File = (From f In mContext.Files Where f.LabID = labID And f.FileType = 40).SingleOrDefault
+                ' one FileType.GradingNWC file per lab is assumed.
+                Dim file As Entities.File = (From f In mContext.Files Where f.LabID = labID And f.FileType = FileType.GradingNWC).SingleOrDefault
                 If file Is Nothing Then Return Nothing
                 Return New LabFile(file)
             End Function
@@ -119,22 +119,22 @@ Namespace Model
             Public Function GetCompletedRtrsByLab(labID As System.Guid) As List(Of IFile) Implements IFileManager.GetCompletedRtrsByLab
                 Dim file As Entities.File
                 Dim completedRtrs As New List(Of IFile)
-                ' Several FileType 60 files may exist per lab. Ordinal fixes their order.
-                For Each file In (From f In mContext.Files Where f.LabID = labID And f.FileType = 60 Order By f.Ordinal)
+                ' Several FileType.GradingRTR files may exist per lab. Ordinal fixes their order.
+                For Each file In (From f In mContext.Files Where f.LabID = labID And f.FileType = FileType.GradingRTR Order By f.Ordinal)
                     completedRtrs.Add(New LabFile(file))
                 Next
                 Return completedRtrs
             End Function
 
             Public Function GetDocumentByLab(labID As System.Guid) As IFile Implements IFileManager.GetDocumentByLab
-                ' SingleOrDefault throws if the lab has more than one FileType 10 file.
-                Dim file As Entities.File = (From f In mContext.Files Where f.LabID = labID And f.FileType = 10).SingleOrDefault
+                ' SingleOrDefault throws if the lab has more than one FileType.LabText file.
+                Dim file As Entities.File = (From f In mContext.Files Where f.LabID = labID And f.FileType = FileType.LabText).SingleOrDefault
                 If file Is Nothing Then Return Nothing
                 Return New LabFile(file)
             End Function
 
             Public Function GetLoadingNwcByLab(labID As System.Guid) As IFile Implements IFileManager.GetLoadingNwcByLab
-                Dim file As Entities.File = (From f In mContext.Files Where f.LabID = labID And f.FileType = 30).SingleOrDefault
+                Dim file As Entities.File = (From f In mContext.Files Where f.LabID = labID And f.FileType = FileType.LoadingNWC).SingleOrDefault
                 If file Is Nothing Then Return Nothing
                 Return New LabFile(file)
             End Function
@@ -142,16 +142,16 @@ Namespace Model
             Public Function GetLoadingRtrsByLab(labID As System.Guid) As List(Of IFile) Implements IFileManager.GetLoadingRtrsByLab
                 Dim file As Entities.File
                 Dim LoadingRtrs As New List(Of IFile)
-                ' Several FileType 50 files may exist per lab, returned in Ordinal order.
-                For Each file In (From f In mContext.Files Where f.LabID = labID And f.FileType = 50 Order By f.Ordinal)
+                ' Several FileType.LoadingRTR files may exist per lab, returned in Ordinal order.
+                For Each file In (From f In mContext.Files Where f.LabID = labID And f.FileType = FileType.LoadingRTR Order By f.Ordinal)
                     LoadingRtrs.Add(New LabFile(file))
                 Next
                 Return LoadingRtrs
             End Function
 
             Public Function GetTopologyByLab(labID As System.Guid) As IFile Implements IFileManager.GetTopologyByLab
-                ' SingleOrDefault throws if the lab has more than one FileType 20 file.
-                Dim file As Entities.File = (From f In mContext.Files Where f.LabID = labID And f.FileType = 20).SingleOrDefault
+                ' SingleOrDefault throws if the lab has more than one FileType.Topology file.
+                Dim file As Entities.File = (From f In mContext.Files Where f.LabID = labID And f.FileType = FileType.Topology).SingleOrDefault
                 If file Is Nothing Then Return Nothing
                 Return New LabFile(file)
             End Function
