@@ -456,8 +456,7 @@ Public Class nsDBClientSync
 		Try
 			memoryStream = New MemoryStream(serializedObject)
 			Dim binaryFormatter As New BinaryFormatter()
-			Dim retObj As Object = binaryFormatter.Deserialize(memoryStream)
-			Return retObj
+			Return binaryFormatter.Deserialize(memoryStream)
 		Catch ex As Exception
 			RaiseEvent ClientSyncError(ex.ToString)
 			Return Nothing
@@ -472,8 +471,7 @@ Public Class nsDBClientSync
 		Try
 			memoryStream = New MemoryStream(Convert.FromBase64String(serializedObject))
 			Dim binaryFormatter As New BinaryFormatter()
-			Dim retObj As Object = binaryFormatter.Deserialize(memoryStream)
-			Return retObj
+			Return binaryFormatter.Deserialize(memoryStream)
 		Catch ex As Exception
 			RaiseEvent ClientSyncError(ex.ToString)
 			Return Nothing
@@ -489,8 +487,7 @@ Public Class nsDBClientSync
 		Try
 			memoryStream = New MemoryStream(Convert.FromBase64String(serializedObject))
 			Dim binaryFormatter As New BinaryFormatter()
-			Dim retObj As Object() = binaryFormatter.Deserialize(memoryStream)
-			Return retObj
+			Return binaryFormatter.Deserialize(memoryStream)
 		Catch ex As Exception
 			RaiseEvent ClientSyncError(ex.ToString)
 			Return Nothing
@@ -526,9 +523,7 @@ Public Class nsDBClientSync
 		End Try
 	End Function
 	Public Function DeserializeDbDescriptors(serializedDescriptors As String) As List(Of List(Of nsDBDescriptor))
-		Dim pList As New List(Of List(Of nsDBDescriptor))
-		pList = TryCast(DeserializeObject(serializedDescriptors), List(Of List(Of nsDBDescriptor)))
-		Return pList
+		Return TryCast(DeserializeObject(serializedDescriptors), List(Of List(Of nsDBDescriptor)))
 	End Function
 #Region "Utility Methods"
 	Private Function GetTableNames() As String()
