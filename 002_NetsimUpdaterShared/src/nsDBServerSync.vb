@@ -216,7 +216,7 @@ Public Class nsDBServerSync
         Dim pTableNames As New List(Of String)
         Dim nsdr As SqlDataReader
         Dim iIndex As Integer
-        Dim message As String
+        Dim sku As String
         Dim product As NetSim.Data.Product
         Dim mProduct As NetSim.Data.Product
         Dim mLp As NetSim.Data.LabPack
@@ -258,18 +258,18 @@ Public Class nsDBServerSync
 
                     nsLst.Add(New List(Of nsDBDescriptor))
 
-               For Each message In productSkus
+               For Each sku In productSkus
 
                     Dim cachedDescriptorObjects As List(Of nsDBDescriptor) = New List(Of nsDBDescriptor)
 
                     Select Case _TableNames(iIndex)
 
                         Case "Products"
-                            product = DataManagementHandler.GetProductBySku(message)
+                            product = DataManagementHandler.GetProductBySku(sku)
                             nsLst(iIndex).Add(New nsDBDescriptor(product.ID, product.ModifiedUtc))
 
                         Case "LabPacks"
-                            mProduct = DataManagementHandler.GetProductBySku(message)
+                            mProduct = DataManagementHandler.GetProductBySku(sku)
                             For Each mLp In From lpf In mProduct.LabPacks Order By New SqlGuid(lpf.ID)
                                 cachedDescriptorObjects.Add(New nsDBDescriptor(mLp.ID, mLp.ModifiedUtc))
                             Next
@@ -280,7 +280,7 @@ Public Class nsDBServerSync
                             Next
 
                         Case "Sections"
-                            mProduct1 = DataManagementHandler.GetProductBySku(message)
+                            mProduct1 = DataManagementHandler.GetProductBySku(sku)
                             For Each mLp1 In From lpf In mProduct1.LabPacks Order By New SqlGuid(lpf.ID)
                                 For Each s In From sf In mLp1.Sections Order By New SqlGuid(sf.ID)
                                     cachedDescriptorObjects.Add(New nsDBDescriptor(s.ID, s.ModifiedUtc))
@@ -293,7 +293,7 @@ Public Class nsDBServerSync
                             Next
 
                         Case "Labs"
-                            mProduct2 = DataManagementHandler.GetProductBySku(message)
+                            mProduct2 = DataManagementHandler.GetProductBySku(sku)
                             For Each mLp2 In From lpf In mProduct2.LabPacks Order By New SqlGuid(lpf.ID)
                                 For Each mS2 In From sf In mLp2.Sections Order By New SqlGuid(sf.ID)
                                     For Each mL In From lf In mS2.Labs Order By New SqlGuid(lf.ID)
@@ -308,7 +308,7 @@ Public Class nsDBServerSync
                             Next
 
                         Case "Files"
-                            mProduct3 = DataManagementHandler.GetProductBySku(message)
+                            mProduct3 = DataManagementHandler.GetProductBySku(sku)
                             For Each mLp3 In From lpf In mProduct3.LabPacks Order By New SqlGuid(lpf.ID)
                                 For Each mS3 In From sf In mLp3.Sections Order By New SqlGuid(sf.ID)
                                     For Each mL3 In From lf In mS3.Labs Order By New SqlGuid(lf.ID)
@@ -325,7 +325,7 @@ Public Class nsDBServerSync
                             Next
 
                         Case "Curriculums"
-                            mProduct4 = DataManagementHandler.GetProductBySku(message)
+                            mProduct4 = DataManagementHandler.GetProductBySku(sku)
                             For Each mLp4 In From lpf In mProduct4.LabPacks Order By New SqlGuid(lpf.ID)
                                 For Each mS4 In From sf In mLp4.Sections Order By New SqlGuid(sf.ID)
                                     For Each mL4 In From lf In mS4.Labs Order By New SqlGuid(lf.ID)
@@ -365,7 +365,7 @@ Public Class nsDBServerSync
 
                             If nsNs.State = ConnectionState.Open Then
 
-                                productX = DataManagementHandler.GetProductBySku(message)
+                                productX = DataManagementHandler.GetProductBySku(sku)
 
                                 For Each lpX In From lpf In productX.LabPacks Order By New SqlGuid(lpf.ID)
                                     For Each sx In From sf In lpX.Sections Order By New SqlGuid(sf.ID)
@@ -412,7 +412,7 @@ Public Class nsDBServerSync
 
                             If nsNs.State = ConnectionState.Open Then
 
-                                productX = DataManagementHandler.GetProductBySku(message)
+                                productX = DataManagementHandler.GetProductBySku(sku)
 
                                 For Each lpX In From lpf In productX.LabPacks Order By New SqlGuid(lpf.ID)
                                     For Each sx In From sf In lpX.Sections Order By New SqlGuid(sf.ID)
