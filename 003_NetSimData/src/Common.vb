@@ -44,7 +44,7 @@ Public Module Common
     Public Function GetUnixTimestamp(ByVal pDate As DateTime) As Integer
         Dim myShortDate As Date = pDate.ToUniversalTime
         Dim start As Date = New DateTime(1970, 1, 1, 0, 0, 0, 0, DateTimeKind.Utc)
-        Dim diff As TimeSpan = CType(myShortDate - start, TimeSpan)
+        Dim diff As TimeSpan = myShortDate - start
         ' CType rounds to the nearest integer, with ties going to the even value, so 90.5 gives
         ' 90.
         Return CType((diff.TotalSeconds), Integer)
