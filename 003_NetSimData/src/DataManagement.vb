@@ -605,8 +605,7 @@ Public Class DataManagement
             lSectionEntity.Ordinal = pLabPackEntity.Sections.Count
             lSectionEntity.LabPack = pLabPackEntity
 
-            Dim lReturn As New Section(lSectionEntity)
-            Return lReturn
+            Return New Section(lSectionEntity)
 
         End If
 
@@ -645,8 +644,7 @@ Public Class DataManagement
             lSectionLabEntity.Lab = lLabEntity
             lSectionLabEntity.Section = pSectionEntity
 
-            Dim lReturn As New Lab(lSectionLabEntity)
-            Return lReturn
+            Return New Lab(lSectionLabEntity)
 
         End If
 
@@ -677,8 +675,7 @@ Public Class DataManagement
         ' once AddLabToSection is called.
         mContext.Labs.AddObject(lLabEntity)
 
-        Dim lReturn As New Lab(lLabEntity)
-        Return lReturn
+        Return New Lab(lLabEntity)
 
     End Function
 
@@ -848,8 +845,7 @@ Public Class DataManagement
 
         ' When the lab is not linked to the section, SingleOrDefault gives the default, False,
         ' so an unknown link reads as unlocked.
-        Dim lReturn As Boolean = mContext.SectionLabs.Where(Function(sl) sl.LabID = pLabID And sl.SectionID = pSectionID).Select(Function(sl) sl.IsLocked).SingleOrDefault
-        Return lReturn
+        Return mContext.SectionLabs.Where(Function(sl) sl.LabID = pLabID And sl.SectionID = pSectionID).Select(Function(sl) sl.IsLocked).SingleOrDefault
 
     End Function
 

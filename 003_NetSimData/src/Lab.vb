@@ -57,10 +57,8 @@ Public Class Lab
         Get
             If mFiles Is Nothing Then
                 Dim tmpLabList As New List(Of LabFile)
-                Dim tmpLabFile As LabFile
                 For Each f As Entities.File In mEntity.Files
-                    tmpLabFile = New LabFile(f)
-                    tmpLabList.Add(tmpLabFile)
+                    tmpLabList.Add(New LabFile(f))
                 Next
 
                 mFiles = tmpLabList
