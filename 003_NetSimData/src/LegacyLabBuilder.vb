@@ -136,22 +136,22 @@ Public Class LegacyLabBuilder
             ' RETURN LAB TEXT
             Dim _doc As SimFile = NetSim.Data.Common.ReturnNewFile(Me.Document, NetSim.Data.FileType.LabText)
             ' CREATE SIM DB OBJECT
-            Dim db As Lab = mDataManager.GetNewLab
+            Dim newLab As Lab = mDataManager.GetNewLab
             ' The new lab is saved before any file is attached; ID takes the lab's ID after
             ' this save.
             mDataManager.Save()
             ' SET ID
-            mID = db.ID
+            mID = newLab.ID
             ' SAVE FILES TO DB
-            db.Name = Me.Name
-            db.Topology = mDataManager.GetNewFileForLab(db.ID, _topology)
-            db.SetCompletedNetworkConfigurations(mDataManager.GetNewFileForLab(db.ID, _nwc), mDataManager.GetNewFileCollectionForLab(db.ID, _rtrs))
+            newLab.Name = Me.Name
+            newLab.Topology = mDataManager.GetNewFileForLab(newLab.ID, _topology)
+            newLab.SetCompletedNetworkConfigurations(mDataManager.GetNewFileForLab(newLab.ID, _nwc), mDataManager.GetNewFileCollectionForLab(newLab.ID, _rtrs))
             ' This must test the same condition as the block above, because _tnwc and _trtrs
             ' are only set there.
             If Not String.IsNullOrEmpty(Me.Loading) Then ' ADD LOADING FILES IF THEY EXIST
-                db.SetLoadingNetworkConfigurations(mDataManager.GetNewFileForLab(db.ID, _tnwc), mDataManager.GetNewFileCollectionForLab(db.ID, _trtrs))
+                newLab.SetLoadingNetworkConfigurations(mDataManager.GetNewFileForLab(newLab.ID, _tnwc), mDataManager.GetNewFileCollectionForLab(newLab.ID, _trtrs))
             End If
-            db.LabText = mDataManager.GetNewFileForLab(db.ID, _doc)
+            newLab.LabText = mDataManager.GetNewFileForLab(newLab.ID, _doc)
             mDataManager.Save()
             Return True
         Catch ex As Exception

@@ -118,8 +118,8 @@ Public Class Sim
     ''' consumed here when the reader is positioned on it.
     ''' </summary>
     Public Sub ReadXml(reader As XmlReader) Implements IXmlSerializable.ReadXml
-        Dim isEmpty As Boolean = (reader.Name = "Sim")
-        If isEmpty Then reader.ReadStartElement("Sim")
+        Dim startsAtSim As Boolean = (reader.Name = "Sim")
+        If startsAtSim Then reader.ReadStartElement("Sim")
         ' =========================================START CUSTOM CODE
         reader.ReadStartElement("Topology")
         mTopology.ReadXml(reader)
@@ -140,9 +140,9 @@ Public Class Sim
             reader.ReadStartElement("Rtrs")
             ' Rtr elements are read until the first node that is not an Rtr. Routers are
             ' appended to the existing list, which is not cleared first.
-            Dim empty As Boolean = True
+            Dim moreRtrs As Boolean = True
             Dim rtr As SimFile
-            Do While empty
+            Do While moreRtrs
                 If reader.Name = "Rtr" Then
                     rtr = New SimFile
                     reader.ReadStartElement("Rtr")
@@ -150,7 +150,7 @@ Public Class Sim
                     reader.ReadEndElement() ' CLOSE RTR OBJ
                     mRtrs.Add(rtr) ' ADD RTR TO COLLECTION
                 Else
-                    empty = False
+                    moreRtrs = False
                 End If
             Loop
             reader.ReadEndElement() ' CLOSE RTRS OBJ
@@ -161,7 +161,7 @@ Public Class Sim
         Me.DBLabID = New Guid(reader.ReadElementString("DBLabID"))
         Me.LabPage = CInt(reader.ReadElementString("LabPage"))
         ' =========================================FINISH CUSTOM CODE
-        If isEmpty Then reader.ReadEndElement()
+        If startsAtSim Then reader.ReadEndElement()
     End Sub
 
     Public Sub WriteXml(writer As XmlWriter) Implements IXmlSerializable.WriteXml
