@@ -577,7 +577,7 @@ Public Class nsApplicationUpdater
 
     Private Function createServerManifest() As List(Of nsFileInfo)
         Dim serverFileList As New List(Of nsFileInfo)
-        Dim x As New NetsimUpdaterShared.nsFileManifest
+        Dim manifest As New NetsimUpdaterShared.nsFileManifest
         Dim serverManiFestByteString() As Byte
         Try
             serverManiFestByteString = DownloadFileBytes(ManifestURL)
@@ -587,7 +587,7 @@ Public Class nsApplicationUpdater
         End Try
 
         If serverManiFestByteString IsNot Nothing Then
-            serverFileList = x.deserializeXmlToList(serverManiFestByteString)
+            serverFileList = manifest.deserializeXmlToList(serverManiFestByteString)
         End If
 
         Return serverFileList

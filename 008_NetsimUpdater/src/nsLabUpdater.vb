@@ -169,8 +169,8 @@ Public Class nsLabUpdater
         Dim lstDbDescriptors As List(Of List(Of nsDBDescriptor))
         Dim remoteDbDescStr As String = ""
         Dim serializedProductSkus As String
-        Dim eAverageTollRoadRunTime As TimeSpan = New TimeSpan
-        Dim astartTime As DateTime
+        Dim descriptionCallTime As TimeSpan = New TimeSpan
+        Dim descriptionCallStart As DateTime
 
         log.Info("authorized product count = " & Products.Count)
         For Each p As String In Products
@@ -187,9 +187,9 @@ Public Class nsLabUpdater
 
 
         Try
-            astartTime = Now
+            descriptionCallStart = Now
             remoteDbDescStr = _nsws.GetDBDescription2(serializedProductSkus)
-            eAverageTollRoadRunTime = Now.Subtract(astartTime)
+            descriptionCallTime = Now.Subtract(descriptionCallStart)
 
 
             lstDbDescriptors = _dbClientSync.DeserializeDbDescriptors(remoteDbDescStr)
