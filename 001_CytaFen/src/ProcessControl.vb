@@ -45,8 +45,7 @@ Public Class ProcessControl
             Dim rv As String
 
             If LaunchableProcess IsNot Nothing Then
-                Dim id As Integer = LaunchableProcess.Id
-                rv = id.ToString()
+                rv = LaunchableProcess.Id.ToString()
             End If
 
             Return rv
@@ -65,8 +64,7 @@ Public Class ProcessControl
             Dim rv As String
 
             If LaunchableProcess IsNot Nothing Then
-                Dim hnd As System.IntPtr = LaunchableProcess.Handle
-                rv = hnd.ToString()
+                rv = LaunchableProcess.Handle.ToString()
             End If
 
             Return rv
@@ -87,8 +85,7 @@ Public Class ProcessControl
             If LaunchableProcess IsNot Nothing Then
                 ' A process without a visible main window yields a zero handle, which returns "0"
                 ' and not Nothing.
-                Dim hnd As System.IntPtr = LaunchableProcess.MainWindowHandle
-                rv = hnd.ToString()
+                rv = LaunchableProcess.MainWindowHandle.ToString()
             End If
 
             Return rv
