@@ -29,10 +29,10 @@ Partial Class ProxyControl
         Me.lblHttpProxyPassword = New System.Windows.Forms.Label
         Me.lblHttpProxyUsername = New System.Windows.Forms.Label
         Me.lblHttpProxyAddress = New System.Windows.Forms.Label
-        Me.TextBox4 = New System.Windows.Forms.TextBox
-        Me.TextBox3 = New System.Windows.Forms.TextBox
-        Me.TextBox2 = New System.Windows.Forms.TextBox
-        Me.TextBox1 = New System.Windows.Forms.TextBox
+        Me.txtHttpProxyDomain = New System.Windows.Forms.TextBox
+        Me.txtHttpProxyPassword = New System.Windows.Forms.TextBox
+        Me.txtHttpProxyUsername = New System.Windows.Forms.TextBox
+        Me.txtHttpProxyAddress = New System.Windows.Forms.TextBox
         Me.radManualProxy = New System.Windows.Forms.RadioButton
         Me.radAutoProxy = New System.Windows.Forms.RadioButton
         Me.radDirectConnection = New System.Windows.Forms.RadioButton
@@ -62,10 +62,10 @@ Partial Class ProxyControl
         Me.grpbxHttpProxy.Controls.Add(Me.lblHttpProxyPassword)
         Me.grpbxHttpProxy.Controls.Add(Me.lblHttpProxyUsername)
         Me.grpbxHttpProxy.Controls.Add(Me.lblHttpProxyAddress)
-        Me.grpbxHttpProxy.Controls.Add(Me.TextBox4)
-        Me.grpbxHttpProxy.Controls.Add(Me.TextBox3)
-        Me.grpbxHttpProxy.Controls.Add(Me.TextBox2)
-        Me.grpbxHttpProxy.Controls.Add(Me.TextBox1)
+        Me.grpbxHttpProxy.Controls.Add(Me.txtHttpProxyDomain)
+        Me.grpbxHttpProxy.Controls.Add(Me.txtHttpProxyPassword)
+        Me.grpbxHttpProxy.Controls.Add(Me.txtHttpProxyUsername)
+        Me.grpbxHttpProxy.Controls.Add(Me.txtHttpProxyAddress)
         Me.grpbxHttpProxy.Location = New System.Drawing.Point(6, 89)
         Me.grpbxHttpProxy.Name = "grpbxHttpProxy"
         Me.grpbxHttpProxy.Size = New System.Drawing.Size(384, 156)
@@ -120,42 +120,42 @@ Partial Class ProxyControl
         Me.lblHttpProxyAddress.TabIndex = 4
         Me.lblHttpProxyAddress.Text = "Proxy Server Address (example: http://my.proxy.server:80)"
         '
-        'TextBox4
+        'txtHttpProxyDomain
         '
-        Me.TextBox4.Enabled = False
-        Me.TextBox4.Location = New System.Drawing.Point(126, 132)
-        Me.TextBox4.Name = "TextBox4"
-        Me.TextBox4.ReadOnly = True
-        Me.TextBox4.Size = New System.Drawing.Size(252, 20)
-        Me.TextBox4.TabIndex = 3
+        Me.txtHttpProxyDomain.Enabled = False
+        Me.txtHttpProxyDomain.Location = New System.Drawing.Point(126, 132)
+        Me.txtHttpProxyDomain.Name = "txtHttpProxyDomain"
+        Me.txtHttpProxyDomain.ReadOnly = True
+        Me.txtHttpProxyDomain.Size = New System.Drawing.Size(252, 20)
+        Me.txtHttpProxyDomain.TabIndex = 3
         '
-        'TextBox3
+        'txtHttpProxyPassword
         '
-        Me.TextBox3.Enabled = False
-        Me.TextBox3.Location = New System.Drawing.Point(126, 106)
-        Me.TextBox3.Name = "TextBox3"
-        Me.TextBox3.ReadOnly = True
-        Me.TextBox3.Size = New System.Drawing.Size(252, 20)
-        Me.TextBox3.TabIndex = 2
-        Me.TextBox3.UseSystemPasswordChar = True
+        Me.txtHttpProxyPassword.Enabled = False
+        Me.txtHttpProxyPassword.Location = New System.Drawing.Point(126, 106)
+        Me.txtHttpProxyPassword.Name = "txtHttpProxyPassword"
+        Me.txtHttpProxyPassword.ReadOnly = True
+        Me.txtHttpProxyPassword.Size = New System.Drawing.Size(252, 20)
+        Me.txtHttpProxyPassword.TabIndex = 2
+        Me.txtHttpProxyPassword.UseSystemPasswordChar = True
         '
-        'TextBox2
+        'txtHttpProxyUsername
         '
-        Me.TextBox2.Enabled = False
-        Me.TextBox2.Location = New System.Drawing.Point(126, 80)
-        Me.TextBox2.Name = "TextBox2"
-        Me.TextBox2.ReadOnly = True
-        Me.TextBox2.Size = New System.Drawing.Size(252, 20)
-        Me.TextBox2.TabIndex = 1
+        Me.txtHttpProxyUsername.Enabled = False
+        Me.txtHttpProxyUsername.Location = New System.Drawing.Point(126, 80)
+        Me.txtHttpProxyUsername.Name = "txtHttpProxyUsername"
+        Me.txtHttpProxyUsername.ReadOnly = True
+        Me.txtHttpProxyUsername.Size = New System.Drawing.Size(252, 20)
+        Me.txtHttpProxyUsername.TabIndex = 1
         '
-        'TextBox1
+        'txtHttpProxyAddress
         '
-        Me.TextBox1.Enabled = False
-        Me.TextBox1.Location = New System.Drawing.Point(55, 54)
-        Me.TextBox1.Name = "TextBox1"
-        Me.TextBox1.ReadOnly = True
-        Me.TextBox1.Size = New System.Drawing.Size(323, 20)
-        Me.TextBox1.TabIndex = 0
+        Me.txtHttpProxyAddress.Enabled = False
+        Me.txtHttpProxyAddress.Location = New System.Drawing.Point(55, 54)
+        Me.txtHttpProxyAddress.Name = "txtHttpProxyAddress"
+        Me.txtHttpProxyAddress.ReadOnly = True
+        Me.txtHttpProxyAddress.Size = New System.Drawing.Size(323, 20)
+        Me.txtHttpProxyAddress.TabIndex = 0
         '
         'radManualProxy
         '
@@ -219,10 +219,10 @@ Partial Class ProxyControl
     Friend WithEvents lblHttpProxyPassword As System.Windows.Forms.Label
     Friend WithEvents lblHttpProxyUsername As System.Windows.Forms.Label
     Friend WithEvents lblHttpProxyAddress As System.Windows.Forms.Label
-    Friend WithEvents TextBox4 As System.Windows.Forms.TextBox
-    Friend WithEvents TextBox3 As System.Windows.Forms.TextBox
-    Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
-    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtHttpProxyDomain As System.Windows.Forms.TextBox
+    Friend WithEvents txtHttpProxyPassword As System.Windows.Forms.TextBox
+    Friend WithEvents txtHttpProxyUsername As System.Windows.Forms.TextBox
+    Friend WithEvents txtHttpProxyAddress As System.Windows.Forms.TextBox
     Friend WithEvents radManualProxy As System.Windows.Forms.RadioButton
     Friend WithEvents radAutoProxy As System.Windows.Forms.RadioButton
     Friend WithEvents radDirectConnection As System.Windows.Forms.RadioButton

@@ -22,20 +22,20 @@ Public Class ProxyControl
     ''' read-only with Edit unchecked.
     ''' </summary>
     Private Sub ChangeControlEditValue()
-        TextBox1.ReadOnly = Not TextBox1.ReadOnly
-        TextBox2.ReadOnly = Not TextBox2.ReadOnly
-        TextBox3.ReadOnly = Not TextBox3.ReadOnly
-        TextBox4.ReadOnly = Not TextBox4.ReadOnly
+        txtHttpProxyAddress.ReadOnly = Not txtHttpProxyAddress.ReadOnly
+        txtHttpProxyUsername.ReadOnly = Not txtHttpProxyUsername.ReadOnly
+        txtHttpProxyPassword.ReadOnly = Not txtHttpProxyPassword.ReadOnly
+        txtHttpProxyDomain.ReadOnly = Not txtHttpProxyDomain.ReadOnly
     End Sub
 
     ''' <summary>
     ''' Enabled follows the manual choice, and ReadOnly follows Edit.
     ''' </summary>
     Private Sub radManualProxy_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radManualProxy.CheckedChanged
-        TextBox1.Enabled = radManualProxy.Checked
-        TextBox2.Enabled = radManualProxy.Checked
-        TextBox3.Enabled = radManualProxy.Checked
-        TextBox4.Enabled = radManualProxy.Checked
+        txtHttpProxyAddress.Enabled = radManualProxy.Checked
+        txtHttpProxyUsername.Enabled = radManualProxy.Checked
+        txtHttpProxyPassword.Enabled = radManualProxy.Checked
+        txtHttpProxyDomain.Enabled = radManualProxy.Checked
         chkEditProxy.Enabled = radManualProxy.Checked
     End Sub
 

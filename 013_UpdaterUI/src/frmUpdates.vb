@@ -159,13 +159,13 @@ Public Class frmUpdates
             .chkEditProxy.CheckState = CheckState.Unchecked
             ' Address and port are joined as host:port. "proxy.local" and "8080" give
             ' "proxy.local:8080". An empty port leaves the address alone.
-            .TextBox1.Text = _proxyInfo.Address
+            .txtHttpProxyAddress.Text = _proxyInfo.Address
             If Not String.IsNullOrEmpty(_proxyInfo.Port) Then
-                .TextBox1.Text = .TextBox1.Text & ":" & _proxyInfo.Port
+                .txtHttpProxyAddress.Text = .txtHttpProxyAddress.Text & ":" & _proxyInfo.Port
             End If
-            .TextBox2.Text = _proxyInfo.Username
-            .TextBox3.Text = _proxyInfo.Password
-            .TextBox4.Text = _proxyInfo.Domain
+            .txtHttpProxyUsername.Text = _proxyInfo.Username
+            .txtHttpProxyPassword.Text = _proxyInfo.Password
+            .txtHttpProxyDomain.Text = _proxyInfo.Domain
             ' A method outside these three cases leaves the radio buttons as the designer set
             ' them.
             Select Case _proxyInfo.Method
@@ -398,11 +398,11 @@ Public Class frmUpdates
     End Sub
 
     Private Sub SetProxyForUpdaters()
-        Dim proxyServer As String = ctrlProxy.TextBox1.Text.Trim
+        Dim proxyServer As String = ctrlProxy.txtHttpProxyAddress.Text.Trim
         If Not proxyServer.StartsWith("http://") Then proxyServer = "http://" & proxyServer
-        Dim proxyUsername As String = ctrlProxy.TextBox2.Text.Trim
-        Dim proxyPassword As String = ctrlProxy.TextBox3.Text.Trim.ToString
-        Dim proxyDomain As String = ctrlProxy.TextBox4.Text
+        Dim proxyUsername As String = ctrlProxy.txtHttpProxyUsername.Text.Trim
+        Dim proxyPassword As String = ctrlProxy.txtHttpProxyPassword.Text.Trim.ToString
+        Dim proxyDomain As String = ctrlProxy.txtHttpProxyDomain.Text
 
         If ctrlProxy.radAutoProxy.Checked = True Then
             Me.Proxy = Nothing
