@@ -84,8 +84,7 @@ Public Class DataCacherV2(Of T As ITinCanable)
             If data.Count > 0 Then
                 Dim uploadStatements As New List(Of String)
                 For Each element In data
-                    Dim statementJSON = element.ToTinCanStatement.ToJSON(True)
-                    uploadStatements.Add(statementJSON)
+                    uploadStatements.Add(element.ToTinCanStatement.ToJSON(True))
                 Next
                 Dim result = UploadStatementsFunc.Invoke(uploadStatements)
                 ' Any positive count means success; zero or negative returns False.
