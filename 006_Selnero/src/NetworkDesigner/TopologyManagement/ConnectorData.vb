@@ -199,7 +199,7 @@ Namespace NetworkDesigner.TopologyManagement
             ' every device.
             If Me.ConnectorType = ConnectorTypes.Serial.ToString() Then
                 Dim pm As PathManager = CType(CType(Me.Devices(0), Device).ListOfPathManagers(0), PathManager)
-                pm.DeleteLink(CType(CType(Me, SerialConnectorData).m_SerialLink.ID, Integer))
+                pm.DeleteLink(CType(Me, SerialConnectorData).m_SerialLink.ID)
             Else
                 For Each dev As Device In Me.Devices()
                     For Each Path As Integer In Me.m_ListOfPathIds
@@ -327,8 +327,8 @@ Namespace NetworkDesigner.TopologyManagement
                 Me.m_ListOfPathIds.Add(_pathID)
                 SimpleP.Name = "path" + _pathID.ToString
                 ' Each path is registered with both devices, once from each side.
-                LocalNode.UpdateListOfPathManagers(CType(RemoteNode, Device), CType(SimpleP, Path))
-                RemoteNode.UpdateListOfPathManagers(CType(LocalNode, Device), CType(SimpleP, Path))
+                LocalNode.UpdateListOfPathManagers(RemoteNode, SimpleP)
+                RemoteNode.UpdateListOfPathManagers(LocalNode, SimpleP)
                 If m_ConnectorType = ConnectorTypes.Serial Then
                     PathListSerial.Add(SimpleP)
                 End If
@@ -349,8 +349,8 @@ Namespace NetworkDesigner.TopologyManagement
                 CType(Me, SerialConnectorData).m_SerialLink = SerialLink
 
                 'Update the paths of PathManager objects in both Devices which contain a reference to the newly created link in the PathManager object.
-                LocalNode.UpdateListOfPathManagers(CType(RemoteNode, Device), CType(SerialLink, Link))
-                RemoteNode.UpdateListOfPathManagers(CType(LocalNode, Device), CType(SerialLink, Link))
+                LocalNode.UpdateListOfPathManagers(RemoteNode, SerialLink)
+                RemoteNode.UpdateListOfPathManagers(LocalNode, SerialLink)
 
                 'Create an ICommand for this serial link connection (a serial link may have several paths connected with inbetween device, but we need only one command to create the link).
                 Dim ComPairVS As New Command_AddLink(LocalNode, RemoteNode, -1, SerialLink)
