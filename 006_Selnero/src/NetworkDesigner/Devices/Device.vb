@@ -865,8 +865,7 @@ Namespace NetworkDesigner.Devices
         ''' throws InvalidCastException otherwise. Each tab therefore owns its own undo history.
         ''' </summary>
         Public Function GetCommandManager() As Invoker
-            Dim Tabitem As nvTabitem = CType(m_ParentTopology.ParentScrollViewer.Parent, nvTabitem)
-            Return Tabitem.m_CommandManager
+            Return CType(m_ParentTopology.ParentScrollViewer.Parent, nvTabitem).m_CommandManager
         End Function
 
         'Notice that the MouseLeave Event does not fire if another Element is placed in front of it (in the ZIndex)

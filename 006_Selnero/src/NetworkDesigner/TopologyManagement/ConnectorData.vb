@@ -103,8 +103,7 @@ Namespace NetworkDesigner.TopologyManagement
         ''' </summary>
         Default ReadOnly Property Node(ByVal _NodeNumber As Integer) As Device
             Get
-                Dim IT As DeviceInterface = CType(Me.Interfaces(_NodeNumber - 1), DeviceInterface)
-                Return IT.ParentDevice
+                Return CType(Me.Interfaces(_NodeNumber - 1), DeviceInterface).ParentDevice
             End Get
         End Property
 
