@@ -63,8 +63,8 @@ Partial Public Class FrameRelayConnectionDialog : Inherits Window
     End Sub
 
     Private Sub ClearAllDLCIs()
-        For IndexNodeNumber As Integer = 1 To 8
-            For IndexDestination As Integer = 1 To 7
+        For IndexNodeNumber As Integer = 1 To NetworkDesigner.Miscellaneous.GlobalVariables.maximumNumberOfNodes
+            For IndexDestination As Integer = 1 To NetworkDesigner.Miscellaneous.GlobalVariables.maximumNumberOfDestinations
                 GetDLCITextBox(IndexNodeNumber, IndexDestination).Clear()
             Next
         Next
@@ -87,7 +87,7 @@ Partial Public Class FrameRelayConnectionDialog : Inherits Window
             End If
             _Counter = _Counter + 1
         Next
-        For C As Integer = 1 To 8
+        For C As Integer = 1 To NetworkDesigner.Miscellaneous.GlobalVariables.maximumNumberOfNodes
             Dim _ComboBox As ComboBox = GetSourceRouterComboBox(C)
             _ComboBox.ItemsSource = Nothing
             _ComboBox.ItemsSource = m_ListOfCaptions
@@ -364,7 +364,7 @@ Partial Public Class FrameRelayConnectionDialog : Inherits Window
         Next
         Dim _Line As New ArrayList
         ' All eight lines are read, whatever the node count.
-        For L As Integer = 1 To 8
+        For L As Integer = 1 To NetworkDesigner.Miscellaneous.GlobalVariables.maximumNumberOfNodes
             _Line.Add(_Cloud.Line(L))
         Next
         _Cloud = New Cloud(_Topology, txtCloudCaption.Text, _InsertionPoint, _ListOfInterfaces, _Line)
@@ -460,7 +460,7 @@ Partial Public Class FrameRelayConnectionDialog : Inherits Window
 
     Private Sub UnselectThisNodesValueFromNodesWhereItWasPreviouslySelected(ByVal _NumberOfSelectedNode As Integer)
         Dim _SelectedItem As String = CStr(GetSourceRouterComboBox(_NumberOfSelectedNode).SelectedItem)
-        For N As Integer = 1 To 8
+        For N As Integer = 1 To NetworkDesigner.Miscellaneous.GlobalVariables.maximumNumberOfNodes
             Dim _ComboBox As ComboBox = GetSourceRouterComboBox(N)
             If N <> _NumberOfSelectedNode Then
                 If CStr(_ComboBox.SelectedItem) = _SelectedItem And CStr(_ComboBox.SelectedItem) <> "<none>" Then
@@ -472,8 +472,8 @@ Partial Public Class FrameRelayConnectionDialog : Inherits Window
 
     Private Sub HideDestinationLabelsThatHaveKeywordNoneAsTheirContent()
         Dim _Destination As New Label
-        For IndexNodeNumber As Integer = 1 To 8
-            For IndexDestination As Integer = 1 To 7
+        For IndexNodeNumber As Integer = 1 To NetworkDesigner.Miscellaneous.GlobalVariables.maximumNumberOfNodes
+            For IndexDestination As Integer = 1 To NetworkDesigner.Miscellaneous.GlobalVariables.maximumNumberOfDestinations
                 _Destination = GetDestinationLabel(IndexNodeNumber, IndexDestination)
                 Dim _Content As String = CStr(_Destination.Content)
                 If _Content = "<none>" Then
@@ -489,8 +489,8 @@ Partial Public Class FrameRelayConnectionDialog : Inherits Window
         ' SelectedIndex + 1 is the node count minus one, which equals the number of DLCIs per
         ' node. For example, position 0 means 2 nodes and 1 visible DLCI box per node.
         Dim _NumberOfNodes As Integer = cboNumberOfNodes.SelectedIndex + 1
-        For IndexNodeNumber As Integer = 1 To 8
-            For IndexDestination As Integer = 1 To 7
+        For IndexNodeNumber As Integer = 1 To NetworkDesigner.Miscellaneous.GlobalVariables.maximumNumberOfNodes
+            For IndexDestination As Integer = 1 To NetworkDesigner.Miscellaneous.GlobalVariables.maximumNumberOfDestinations
                 Select Case IndexDestination
                     Case Is <= _NumberOfNodes
                         GetDLCITextBox(IndexNodeNumber, IndexDestination).Visibility = Visibility.Visible
@@ -684,7 +684,7 @@ Partial Public Class FrameRelayConnectionDialog : Inherits Window
     Private Sub cboNumberOfNodes_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles cboNumberOfNodes.SelectionChanged
         Dim _NumberOfNodes As Integer = cboNumberOfNodes.SelectedIndex + 2
         Try
-            For IndexN As Integer = 1 To 8
+            For IndexN As Integer = 1 To NetworkDesigner.Miscellaneous.GlobalVariables.maximumNumberOfNodes
                 ' XAML sets SelectedIndex="0" on this combo while the window is still being
                 ' parsed, so this handler runs before the node borders declared after it
                 ' exist. GetNode then returns Nothing and the handler stops early.
@@ -695,7 +695,7 @@ Partial Public Class FrameRelayConnectionDialog : Inherits Window
                     Case Is > _NumberOfNodes
                         GetNode(IndexN).Visibility = Visibility.Hidden
                         GetSourceRouterComboBox(IndexN).SelectedIndex = 0
-                        For IndexCounter As Integer = 1 To 7
+                        For IndexCounter As Integer = 1 To NetworkDesigner.Miscellaneous.GlobalVariables.maximumNumberOfDestinations
                             GetDLCITextBox(IndexN, IndexCounter).Clear()
                         Next
                 End Select
@@ -723,8 +723,8 @@ Partial Public Class FrameRelayConnectionDialog : Inherits Window
     ''' </summary>
     Private Sub AttachTextChangedEventToTextBoxes()
         AddHandler txtCloudCaption.TextChanged, AddressOf TextChanged
-        For IndexNodeNumber As Integer = 1 To 8
-            For IndexDestination As Integer = 1 To 7
+        For IndexNodeNumber As Integer = 1 To NetworkDesigner.Miscellaneous.GlobalVariables.maximumNumberOfNodes
+            For IndexDestination As Integer = 1 To NetworkDesigner.Miscellaneous.GlobalVariables.maximumNumberOfDestinations
                 AddHandler GetDLCITextBox(IndexNodeNumber, IndexDestination).TextChanged, AddressOf TextChanged
             Next
         Next
