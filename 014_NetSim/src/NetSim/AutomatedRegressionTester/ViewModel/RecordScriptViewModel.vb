@@ -260,8 +260,7 @@ Namespace NetSim.AutomatedRegressionTester.ViewModel
         End Property
 
         Private Sub ExecuteSetProduct(ByVal parameters As Object)
-            Dim product As String = TryCast(parameters, String)
-            Me.Product = product
+            Me.Product = TryCast(parameters, String)
         End Sub
 
         ''' <summary>

@@ -46,8 +46,7 @@ Public Class LabManager
   Private Function GetConvertedData(ByVal pData() As Byte) As String()
     ' ASCII decoding turns every byte above 127 into '?'. Split on CRLF leaves lines that end in a
     ' bare LF joined together. A trailing CRLF yields an empty last element.
-    Dim myTempString = System.Text.ASCIIEncoding.ASCII.GetString(pData)
-    Return Split(myTempString, vbCrLf)
+    Return Split(System.Text.ASCIIEncoding.ASCII.GetString(pData), vbCrLf)
   End Function
 
 
