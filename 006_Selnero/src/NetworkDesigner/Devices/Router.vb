@@ -24,7 +24,7 @@ Public Class Router
         ' 0-1 in slot 1, and "1/0/2" also sets module 1. An empty entry makes CInt throw.
         Dim rangeArray As Array = Split(_ConfigurationString, ",")
         Dim tempDeviceInterface As Interfaces.DeviceInterface
-        Dim upperRange, module_Renamed, slot As Integer
+        Dim upperRange, moduleNumber, slot As Integer
         Dim rangeObjects() As String
         Dim loopIndex As Integer
         Dim currentItem As String
@@ -34,13 +34,13 @@ Public Class Router
             rangeObjects = Split(currentItem, "/")
             upperRange = 0
             slot = -1
-            module_Renamed = -1
+            moduleNumber = -1
             'The last value represents the port numbers that we want to install.
             upperRange = CInt(rangeObjects(UBound(rangeObjects)))
 
             If UBound(rangeObjects) > 1 Then
                 'The second to last object is always the slot.
-                module_Renamed = CInt(rangeObjects(UBound(rangeObjects) - 2))
+                moduleNumber = CInt(rangeObjects(UBound(rangeObjects) - 2))
             End If
 
             'Install the slot number only if it exists.
@@ -79,7 +79,7 @@ Public Class Router
                         End If
                         ' Only serial interfaces receive the parsed module. Every other type
                         ' passes -1.
-                        tempDeviceInterface = New Interfaces.SerialInterface(Me, module_Renamed, slot, loopIndex)
+                        tempDeviceInterface = New Interfaces.SerialInterface(Me, moduleNumber, slot, loopIndex)
                     Case NetworkDesigner.Interfaces.InterfaceTypes.GigabitEthernet
                         tempDeviceInterface = New Interfaces.GigabitEthernetInterface(Me, -1, slot, loopIndex)
                     Case NetworkDesigner.Interfaces.InterfaceTypes.Ethernet
@@ -233,13 +233,13 @@ Public Class Router
         Dim rangeArray As Array = Split(_DCEString, ",")
         Dim lookupString As String
         Dim currentInterface As Interfaces.SerialInterface
-        Dim portNumber, slot, module_Renamed As Integer
+        Dim portNumber, slot, moduleNumber As Integer
         Dim rangeObjects() As String
         Dim currentItem As String
         For Each currentItem In rangeArray
             'Split the range by slot. This determines which slot we will be installing interfaces into.
             rangeObjects = Split(currentItem, "/")
-            module_Renamed = -1
+            moduleNumber = -1
             slot = -1
             portNumber = -1
             lookupString = NetworkDesigner.Interfaces.InterfaceTypes.Serial.ToString
@@ -252,8 +252,8 @@ Public Class Router
             If UBound(rangeObjects) > 0 And SlotSupport And m_UseSlotNumbersInDCESetup Then
                 ' A module is read only when the entry has exactly three parts.
                 If UBound(rangeObjects) = 2 Then
-                    module_Renamed = CInt(rangeObjects(UBound(rangeObjects) - 2))
-                    lookupString &= CStr(module_Renamed) & "/"
+                    moduleNumber = CInt(rangeObjects(UBound(rangeObjects) - 2))
+                    lookupString &= CStr(moduleNumber) & "/"
                 End If
                 slot = CInt(rangeObjects(UBound(rangeObjects) - 1))
                 lookupString &= CStr(slot) & "/"

@@ -84,7 +84,7 @@ Public Class [Switch]
     Private Sub InstallSwitchInterfaces(ByVal _InterfaceType As Interfaces.InterfaceTypes, ByVal _ConfigurationString As String)
         Dim startIndex As Integer
         Dim rangeArray As Array = Split(_ConfigurationString, ",")
-        Dim lastIndex, upperRange, module_Renamed As Integer
+        Dim lastIndex, upperRange, moduleNumber As Integer
         Dim rangeObjects() As String
         Dim slot As Integer
         Dim currentItem As String
@@ -122,13 +122,13 @@ Public Class [Switch]
                 rangeObjects = Split(currentItem, "/")
                 upperRange = 0
                 slot = -1
-                module_Renamed = -1
+                moduleNumber = -1
                 'The last value represents the port numbers that we want to install.
                 upperRange = CInt(rangeObjects(UBound(rangeObjects)))
 
                 If UBound(rangeObjects) > 1 Then
                     'The second to last object is always the slot.
-                    module_Renamed = CInt(rangeObjects(UBound(rangeObjects) - 2))
+                    moduleNumber = CInt(rangeObjects(UBound(rangeObjects) - 2))
                 End If
 
                 If UBound(rangeObjects) > 0 Then
@@ -139,7 +139,7 @@ Public Class [Switch]
                 If Series = "3700" Then
                     ' For the 3700 series, the parsed slot becomes the module and the slot is
                     ' fixed at 0. For example, "1/24" gives module 1, slot 0, ports 1-24.
-                    module_Renamed = slot
+                    moduleNumber = slot
                     slot = 0
                 End If
 
@@ -153,13 +153,13 @@ Public Class [Switch]
                                 Case "3700"
                                     If slot = -1 Then slot = 0
                             End Select
-                            Dim tempInterface As New Interfaces.FastEthernetInterface(Me, module_Renamed, slot, loopIndex)
+                            Dim tempInterface As New Interfaces.FastEthernetInterface(Me, moduleNumber, slot, loopIndex)
                         Case NetworkDesigner.Interfaces.InterfaceTypes.GigabitEthernet
                             Select Case Series
                                 Case "3700"
                                     If slot = -1 Then slot = 0
                             End Select
-                            Dim tempInterface As New Interfaces.GigabitEthernetInterface(Me, module_Renamed, slot, loopIndex)
+                            Dim tempInterface As New Interfaces.GigabitEthernetInterface(Me, moduleNumber, slot, loopIndex)
                         Case NetworkDesigner.Interfaces.InterfaceTypes.Ethernet
                             ' Ethernet ports never get a module, even when the entry supplies one.
                             Dim tempInterface As New Interfaces.EthernetInterface(Me, -1, slot, loopIndex)
