@@ -141,13 +141,12 @@ Namespace NetworkDesigner.TopologyManagement
             'This method reads a topology from a list of strings
             'and adds the data there in to the EntireTopology ArrayList
 
-            Const True_const As Boolean = True
             Dim l_ThisLine As String
             m_EntireTopology.Clear()
             Dim l_ThisSectionList As New ArrayList
             Dim l_WasASectionBeginning, l_ThisIsTheFirstTime As Boolean
-            l_ThisIsTheFirstTime = True_const
-            l_WasASectionBeginning = True_const
+            l_ThisIsTheFirstTime = True
+            l_WasASectionBeginning = True
             For Each temp As String In pData
 
                 l_ThisLine = temp
@@ -161,7 +160,7 @@ Namespace NetworkDesigner.TopologyManagement
                         l_ThisSectionList.Add(DissectLine(l_ThisLine))
                     End If
                 Else
-                    If l_WasASectionBeginning = True_const Then
+                    If l_WasASectionBeginning = True Then
                         'Is there a section before this. If not,then.....
                         If l_ThisIsTheFirstTime Then
                             l_ThisLine = RemoveAllSpacesFromThisString(l_ThisLine)
