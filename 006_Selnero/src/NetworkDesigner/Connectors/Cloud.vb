@@ -362,10 +362,10 @@ Namespace NetworkDesigner.Connectors
             Get
                 ' The second argument is a destination slot, not a node number. DLCI(3, 3) is R3's
                 ' DLCI toward R4.
-                Return GetSavedDCLI(_NodeNumber, destination).Text
+                Return GetSavedDLCI(_NodeNumber, destination).Text
             End Get
             Set(ByVal value As String)
-                GetSavedDCLI(_NodeNumber, destination).Text = value
+                GetSavedDLCI(_NodeNumber, destination).Text = value
             End Set
         End Property 'DLCI
 
@@ -375,7 +375,7 @@ Namespace NetworkDesigner.Connectors
 
         'Description:   Manages savings of DLCI values here
         '               There are 56 fields that are saved
-        Private Function GetSavedDCLI(ByVal _NodeNumber As Integer, ByVal _Destination As Integer) As TextBox
+        Private Function GetSavedDLCI(ByVal _NodeNumber As Integer, ByVal _Destination As Integer) As TextBox
             ' Valid ranges are node 1 to 8 and destination 1 to 7. Anything else falls through and
             ' returns Nothing, so the DLCI property then fails with a null reference.
             Select Case _NodeNumber
