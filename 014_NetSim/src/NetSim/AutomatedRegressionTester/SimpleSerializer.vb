@@ -25,10 +25,10 @@ Public Class SimpleSerializer(Of T)
 
             ' StreamWriter creates the file or truncates an existing one. Serialization exceptions
             ' propagate to the caller.
-            Using result As New StreamWriter(fileName)
+            Using writer As New StreamWriter(fileName)
                 Dim xmlSerializer As New XmlSerializer(GetType(T))
-                xmlSerializer.Serialize(result, [object])
-                result.Close()
+                xmlSerializer.Serialize(writer, [object])
+                writer.Close()
             End Using
 
             Return True
