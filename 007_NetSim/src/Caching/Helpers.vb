@@ -13,7 +13,7 @@ Module Helpers
         ' Each helper catches and logs its own exceptions, so recording an event never interrupts
         ' the user action that triggered it.
         Try
-            Dim t As NetSimCacher = NetSimCacher.GetInstance
+            Dim cacher As NetSimCacher = NetSimCacher.GetInstance
             ' Username and Email both take the user's email, so the two fields always carry the
             ' same value.
             Dim labAttemptedStatement As New LabAttempted() With
@@ -23,7 +23,7 @@ Module Helpers
                     .LabName = labName,
                     .LabPack = labPack
                 }
-            t.Store(labAttemptedStatement)
+            cacher.Store(labAttemptedStatement)
         Catch ex As Exception
             Application.Logger.Error(ex)
         End Try
@@ -34,17 +34,16 @@ Module Helpers
     ''' </summary>
     Public Sub LabResumed(ByVal user As User, ByVal labName As String, ByVal labPack As String)
         Try
-            Dim t As NetSimCacher = NetSimCacher.GetInstance
-            ' The statement is a LabResumed even though the variable name says attempted;
+            Dim cacher As NetSimCacher = NetSimCacher.GetInstance
             ' LabResumed inherits LabName and LabPack from LabAttempted.
-            Dim labAttemptedStatement As New LabResumed() With
+            Dim labResumedStatement As New LabResumed() With
                 {
                     .Username = user.Email,
                     .Email = user.Email,
                     .LabName = labName,
                     .LabPack = labPack
                 }
-            t.Store(labAttemptedStatement)
+            cacher.Store(labResumedStatement)
         Catch ex As Exception
             Application.Logger.Error(ex)
         End Try
@@ -56,7 +55,7 @@ Module Helpers
     ''' <param name="result">The 0-1 value of how they did on the lab.</param>
     Public Sub LabCompleted(ByVal user As User, ByVal labName As String, ByVal labPack As String, ByVal result As Double)
         Try
-            Dim t As NetSimCacher = NetSimCacher.GetInstance
+            Dim cacher As NetSimCacher = NetSimCacher.GetInstance
             Dim labCompletedStatement As New LabCompleted() With
                 {
                     .Username = user.Email,
@@ -65,7 +64,7 @@ Module Helpers
                     .LabPack = labPack,
                     .Result = result
                 }
-            t.Store(labCompletedStatement)
+            cacher.Store(labCompletedStatement)
         Catch ex As Exception
             Application.Logger.Error(ex)
         End Try
@@ -76,14 +75,14 @@ Module Helpers
     ''' </summary>
     Public Sub Searched(ByVal user As User, ByVal term As String)
         Try
-            Dim t As NetSimCacher = NetSimCacher.GetInstance
+            Dim cacher As NetSimCacher = NetSimCacher.GetInstance
             Dim searchedStatement As New Searched() With
                 {
                     .Username = user.Email,
                     .Email = user.Email,
                     .Term = term
                 }
-            t.Store(searchedStatement)
+            cacher.Store(searchedStatement)
         Catch ex As Exception
             Application.Logger.Error(ex)
         End Try
@@ -95,7 +94,7 @@ Module Helpers
     ''' </summary>
     Public Sub OptedOut(ByVal user As User)
         Try
-            Dim t As NetSimCacher = NetSimCacher.GetInstance
+            Dim cacher As NetSimCacher = NetSimCacher.GetInstance
             Dim optedOutStatement As New OptedOut() With
                 {
                     .Username = user.Email,
@@ -103,7 +102,7 @@ Module Helpers
                 }
             ' The opt-out statement is stored before the upload so it goes out in the same final
             ' batch.
-            t.Store(optedOutStatement)
+            cacher.Store(optedOutStatement)
             'upload everything
             NetSimCacher.GetInstance.Upload(user)
         Catch ex As Exception
@@ -117,7 +116,7 @@ Module Helpers
     ''' </summary>
     Public Sub RunTopology(ByVal user As User, ByVal topologyName As String, ByVal topologyData As String)
         Try
-            Dim t As NetSimCacher = NetSimCacher.GetInstance
+            Dim cacher As NetSimCacher = NetSimCacher.GetInstance
             ' TopologyData is later Base64 encoded into the statement, so larger topologies
             ' produce larger cached and uploaded statements.
             Dim runTopology As New RunTopology() With
@@ -127,7 +126,7 @@ Module Helpers
                     .TopologyName = topologyName,
                     .TopologyData = topologyData
                 }
-            t.Store(runTopology)
+            cacher.Store(runTopology)
         Catch ex As Exception
             Application.Logger.Error(ex)
         End Try
