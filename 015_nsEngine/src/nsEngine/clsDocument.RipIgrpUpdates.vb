@@ -6,7 +6,7 @@ Partial Public Class clsDocument
 
     ''' <summary>
     ''' The periodic RIP (pProtocol "RIP") or IGRP ("IGRP") update, which the receiving side in
-    ''' clsDocument.9 reads: out of every interface that is up, has an address and runs the
+    ''' clsDocument.SwitchRouting reads: out of every interface that is up, has an address and runs the
     ''' protocol (RIP: not passive), one packet with the connected networks of the protocol's
     ''' interfaces and the routes learned through it, leaving out (split horizon) those whose
     ''' interface is the sending one, then the redistributed routes. Masks go as prefix lengths.
