@@ -59,8 +59,7 @@ Module GlbpReport
 
         Catch ex As Exception
             ' Errors are logged and not rethrown.
-            Dim a As String = ex.ToString : Dim b As String = "GlbpSelectMacAddressForArpReply"
-            nsEngine.global.LogError(a, b)
+            nsEngine.global.LogError(ex.ToString, "GlbpSelectMacAddressForArpReply")
         End Try
         Return strOutput
 
@@ -103,8 +102,7 @@ Module GlbpReport
                 temp_interface(index) = router.interface(int)
             Next
         Catch ex As Exception
-            Dim a As String = ex.ToString : Dim b As String = "BuildGlbpSummary"
-            nsEngine.global.LogError(a, b)
+            nsEngine.global.LogError(ex.ToString, "BuildGlbpSummary")
         End Try
         ' The header spacing gives columns of 12, 5, 4, 4, 9, 16 and 16 characters. Keep it in
         ' step with the FormatString widths below.

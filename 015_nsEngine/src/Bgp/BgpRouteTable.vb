@@ -31,8 +31,7 @@ Namespace Bgp
         Implements IComparer(Of INeighborConfig)
         Public Function Compare(x As INeighborConfig, y As INeighborConfig) As Integer Implements IComparer(Of INeighborConfig).Compare
 
-            Dim result As Integer = x.Neighbor.CompareTo(y.Neighbor)
-            Return result
+            Return x.Neighbor.CompareTo(y.Neighbor)
         End Function
     End Class
 

@@ -69,8 +69,7 @@ Friend Class BgpTableCommand
         If statusCodes.Contains(BgpAttributes.BgpStatusCode.Internal) Then
             text += "i"
         End If
-        Dim result As String = text
-        Return result
+        Return text
     End Function
 
     Private Function GetPathText(ByVal asPath As BgpAttributes.AsPath, ByVal origin As BgpAttributes.BgpOrigin) As String
@@ -91,8 +90,7 @@ Friend Class BgpTableCommand
         ' The origin code is added first, so reversing puts it last and also reverses the AS
         ' numbers: [100, 200] with IGP gives "200 100 i".
         parts.Reverse()
-        Dim result As String = String.Join(" ", parts)
-        Return result
+        Return String.Join(" ", parts)
     End Function
 End Class
 End Namespace

@@ -19,9 +19,7 @@ Friend Class NeighborRouteTable
     Public Function GetRoutes() As System.Collections.Generic.IEnumerable(Of IBgpRoute) Implements IBgpRouteTable.GetRoutes
 
         ' Routes keep the instance's chronological order and are not re-sorted by prefix.
-        Dim routes = Me._Protocol.GetInjectedRoutesChronologically(_LocalAddress)
-
-        Return routes
+        Return Me._Protocol.GetInjectedRoutesChronologically(_LocalAddress)
 
 
     End Function
@@ -29,9 +27,7 @@ Friend Class NeighborRouteTable
 
     Public Function GetRoutesByAddress(ByVal address As nsEngine.IPv4Address) As System.Collections.Generic.IEnumerable(Of IBgpRoute) Implements IBgpRouteTable.GetRoutesByAddress
 
-        Dim routes As System.Collections.Generic.IEnumerable(Of IBgpRoute) = Nothing
-
-        Return routes
+        Return Nothing
 
     End Function
 

@@ -67,8 +67,7 @@ Friend Class RouteDetailCommand
         If route.StatusCodes.Contains(BgpAttributes.BgpStatusCode.Best) Then
             parts.Add("best")
         End If
-        Dim result As String = String.Join(", ", parts)
-        Return result
+        Return String.Join(", ", parts)
     End Function
 
     ''' <summary>
@@ -101,8 +100,7 @@ Friend Class RouteDetailCommand
             End If
         Next
 
-        Dim result As IEnumerable(Of nsEngine.IPv4Subnet) = networks
-        Return result
+        Return networks
     End Function
 
     Private Function GetRoutesForNetwork(ByVal network As nsEngine.IPv4Subnet, ByVal routes As IEnumerable(Of IBgpRoute)) As IEnumerable(Of IBgpRoute)
@@ -113,8 +111,7 @@ Friend Class RouteDetailCommand
             End If
         Next
 
-        Dim result As IEnumerable(Of IBgpRoute) = matches
-        Return result
+        Return matches
     End Function
 End Class
 End Namespace
