@@ -11,11 +11,11 @@ Namespace Multilink
         ''' </summary>
         Function GetUpMultilinkInterfaces(ByRef router As router_type) As IEnumerable(Of int_type)
             Dim interfaces As New List(Of int_type)()
-            For z As Integer = router.number_of_interfaces + 1 To CShort(router.number_of_interfaces + router.number_of_Created_Interfaces)
+            For z As Integer = router.number_of_interfaces + 1 To router.number_of_interfaces + router.number_of_Created_Interfaces
                 ' The type must equal "MULTILINK" exactly, while the protocol state is compared
                 ' after UCase. GetDownMultilinkInterfaces takes every other state, so together the
                 ' two lists cover all multilink interfaces in that range.
-                If (CStr(router.interface(z).interface_type) = "MULTILINK") AndAlso
+                If (router.interface(z).interface_type = "MULTILINK") AndAlso
                     (UCase(router.interface(z).protocol_state) = "UP") Then
                     interfaces.Add(router.interface(z))
                 End If
@@ -27,8 +27,8 @@ Namespace Multilink
         ''' </summary>
         Function GetDownMultilinkInterfaces(ByRef router As router_type) As IEnumerable(Of int_type)
             Dim interfaces As New List(Of int_type)()
-            For z As Integer = router.number_of_interfaces + 1 To CShort(router.number_of_interfaces + router.number_of_Created_Interfaces)
-                If (CStr(router.interface(z).interface_type) = "MULTILINK") AndAlso
+            For z As Integer = router.number_of_interfaces + 1 To router.number_of_interfaces + router.number_of_Created_Interfaces
+                If (router.interface(z).interface_type = "MULTILINK") AndAlso
                     (UCase(router.interface(z).protocol_state) <> "UP") Then
                     interfaces.Add(router.interface(z))
                 End If

@@ -408,7 +408,7 @@ Partial Friend NotInheritable Class BgpPeer
                     If Me._instance.LocalAS = Me.RemoteAS Then
                         route.dfp.Add(BgpStatusCode.INTERNAL)
                     Else
-                        route.dfl.dfj.Add(CInt(Me._instance.LocalAS))
+                        route.dfl.dfj.Add(Me._instance.LocalAS)
                         route.dfn = -2147483647
                         route.dfp.Remove(BgpStatusCode.INTERNAL)
                     End If
@@ -434,7 +434,7 @@ Partial Friend NotInheritable Class BgpPeer
                     If Me._instance.LocalAS = Me.RemoteAS Then
                         route.dfp.Add(BgpStatusCode.INTERNAL)
                     Else
-                        route.dfl.dfj.Add(CInt(Me._instance.LocalAS))
+                        route.dfl.dfj.Add(Me._instance.LocalAS)
                         route.dfn = -2147483647
                         route.dfp.Remove(BgpStatusCode.INTERNAL)
                     End If
@@ -640,7 +640,7 @@ Partial Friend NotInheritable Class BgpPeer
                     Dim withdrawnPaths As New List(Of BgpPath)
                     For Each path As BgpPath In message.WithdrawnRoutes
                         ' Loop prevention: a path whose dfj already holds the local AS is skipped.
-                        If Not path.dfl.dfj.Contains(CInt(Me._instance.LocalAS)) Then
+                        If Not path.dfl.dfj.Contains(Me._instance.LocalAS) Then
                             If MyBase._debugFlags.ddc Or MyBase._debugFlags.ddd Then Me._device.Logger.LogDebuggingFormat("BGP: withdrawal route {0}/{1}:{2} from {3} received and uninstalled; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.dfl.dfj), Me._instance.LocalAS, message.UpdateId)
                             ' Withdrawn paths get the same rewriting as added paths below, so both
                             ' carry matching LearnedFromPeer, weight, INTERNAL flag, next hop and
@@ -672,7 +672,7 @@ Partial Friend NotInheritable Class BgpPeer
                 If message.AddedRoutes.Count() > 0 Then
                     Dim addedPaths As New List(Of BgpPath)
                     For Each path As BgpPath In message.AddedRoutes
-                        If Not path.dfl.dfj.Contains(CInt(Me._instance.LocalAS)) Then
+                        If Not path.dfl.dfj.Contains(Me._instance.LocalAS) Then
                             If MyBase._debugFlags.ddc Or MyBase._debugFlags.ddd Then Me._device.Logger.LogDebuggingFormat("BGP: route {0}/{1}:{2} from {3} received and installed; ASSegment: {4}; LocalAS: {5}; RemoteAS: {6} ({7})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.dfl.dfj), Me._instance.LocalAS, Me.RemoteAS, message.UpdateId)
                             path = New BgpPath(path)
                             path.LearnedFromPeer = Me
