@@ -100,7 +100,7 @@ Partial Friend Module EigrpFunctions
             If load = 256 Then load = 255
             ' A zero sum would make the K5 division below divide by zero. Reliability is forced to
             ' 255 and k4 to 0, since both assignments belong to the single-line If.
-            If reliability + k4 = 0 Then reliability = 255 : k4 = 0
+            If reliability + k4 = 0 Then reliability = MaxReliability : k4 = 0
             Dim reliabilityFactor As Double
             If k5 = 0 Then
                 reliabilityFactor = 1
@@ -114,7 +114,7 @@ Partial Friend Module EigrpFunctions
             metric = 256 * (k1 * bandwidth + (k2 * bandwidth) / (256 - load) + k3 * delay * reliabilityFactor)
         Catch ex As Exception
             nsEngine.Common.NetSimLogError("CalculateEigrpMetric(...)", ex.ToString)
-            Return 2147483468
+            Return nsEngine.Common.LONGMAX
         End Try
         Return metric
     End Function
@@ -134,7 +134,7 @@ Partial Friend Module EigrpFunctions
             Return router.interface(interfaceIndex).Delay / 10
         Catch ex As Exception
             nsEngine.Common.NetSimLogError("GetEigrpDelayForInterface(...)", ex.ToString)
-            Return 2147483468
+            Return nsEngine.Common.LONGMAX
         End Try
     End Function
 
@@ -161,7 +161,7 @@ Partial Friend Module EigrpFunctions
             Return Math.Max(1, CInt(Fix(10000000 / nsEngine.TrafficFunctions.GetBandwidthByInterface(router, interfaceIndex))))
         Catch ex As Exception
             nsEngine.Common.NetSimLogError("GetEigrpBandwidthCostForInterface(...)", ex.ToString)
-            Return 2147483468
+            Return nsEngine.Common.LONGMAX
         End Try
     End Function
 
@@ -322,14 +322,14 @@ L0:
                                         ' QuerySent set, so each neighbor holds a link for the
                                         ' outstanding query.
                                         Dim newLink As New nsEngine.EigrpRouteLink
-                                        newLink.AdvertisedDistance = 2147483468
-                                        newLink.FeasibleDistance = 2147483468
-                                        newLink.Bandwidth = 2147483468
-                                        newLink.Delay = 2147483468
-                                        newLink.HopCount = 2147483468
+                                        newLink.AdvertisedDistance = nsEngine.Common.LONGMAX
+                                        newLink.FeasibleDistance = nsEngine.Common.LONGMAX
+                                        newLink.Bandwidth = nsEngine.Common.LONGMAX
+                                        newLink.Delay = nsEngine.Common.LONGMAX
+                                        newLink.HopCount = nsEngine.Common.LONGMAX
                                         newLink.QuerySent = True
-                                        newLink.ReportedBandwidth = 2147483468
-                                        newLink.ReportedDelay = 2147483468
+                                        newLink.ReportedBandwidth = nsEngine.Common.LONGMAX
+                                        newLink.ReportedDelay = nsEngine.Common.LONGMAX
                                         newLink.NextHopAddress = router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).NextHop
                                         newLink.ViaInterface = router.rtr.eigrp_neighbors(asIndex)(neighborIndex).interface
                                         newLink.LearnedFromAddress = router.rtr.eigrp_neighbors(asIndex)(neighborIndex).ip_Address
@@ -389,7 +389,7 @@ L0:
                         replyRoutes(routeCount) = ConvertRouteToRouteUdt(router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex), True)
                         routeCount += 1
                         router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).ReplySent = True
-                        If router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).FeasibleDistance = 2147483468 Then
+                        If router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).FeasibleDistance = nsEngine.Common.LONGMAX Then
                             ' The route is removed only after it has been copied into the reply,
                             ' so the reply still carries it while the topology drops it.
                             router.rtr.eigrp_Topology(asIndex).mEigrpRoutes.RemoveAt(routeIndex)
@@ -549,9 +549,9 @@ L0:
                         If router.rtr.eigrp_AS(asIndex).IpVersion = nsEngine.Common.ChecksumMode.IPv4 Then
                             ' Split horizon here poisons rather than omits: a route reached
                             ' through this interface is still sent, but with delay 2147483468.
-                            If routes(routeIndex).mLocalViaInterfaces.Contains(router.interface(interfaceIndex).interface_name_pretty) Then updateRoutes(selected).mDelay = 2147483468
+                            If routes(routeIndex).mLocalViaInterfaces.Contains(router.interface(interfaceIndex).interface_name_pretty) Then updateRoutes(selected).mDelay = nsEngine.Common.LONGMAX
                         Else
-                            If routes(routeIndex).mLocalViaInterfaces.Contains(router.interface(interfaceIndex).interface_name_pretty) AndAlso updateRoutes(selected).mNextHop <> "0.0.0.0" AndAlso LCase(updateRoutes(selected).mNextHop) <> "connected" AndAlso LCase(updateRoutes(selected).mNextHop) <> "redistributed" Then updateRoutes(selected).mDelay = 2147483468
+                            If routes(routeIndex).mLocalViaInterfaces.Contains(router.interface(interfaceIndex).interface_name_pretty) AndAlso updateRoutes(selected).mNextHop <> "0.0.0.0" AndAlso LCase(updateRoutes(selected).mNextHop) <> "connected" AndAlso LCase(updateRoutes(selected).mNextHop) <> "redistributed" Then updateRoutes(selected).mDelay = nsEngine.Common.LONGMAX
                         End If
                     End If
                     'use the interface address as next hop
@@ -569,7 +569,7 @@ L0:
 
                     ' Routes that the filter or summarization left out are still listed, carrying
                     ' the same unreachable delay 2147483468 used by split horizon.
-                    updateRoutes(selected).mDelay = 2147483468
+                    updateRoutes(selected).mDelay = nsEngine.Common.LONGMAX
                     selected += 1
                 End If
             Next routeIndex

@@ -76,7 +76,7 @@ Namespace EigrpRouting
             ' MTU, reliability and load are fixed values here, not copied from the route.
             routeUdt.mMtu = -1
             routeUdt.mHopCount = .HopCount
-            routeUdt.mReliability = 255
+            routeUdt.mReliability = MaxReliability
             routeUdt.mLoad = 1
             routeUdt.mDestination = .network
             routeUdt.mDestinationSubnet = .subnet

@@ -602,7 +602,7 @@ Partial Module EigrpFunctions
                             End If
                             If (packet.mRoutes(routesCount).mDestination = "10.2.134.0" AndAlso Router.hostname = "BBRouter1" AndAlso packet.mRoutes(routesCount).mNextHop = "10.2.112.1") Then packet.mRoutes(routesCount).mNextHop = "10.2.115.2"
                             ' shouldn't break other network
-                            topology_temp.UpdateLink(packet.mRoutes(routesCount).mNextHop, Router.interface(interface_id).interface_name_pretty, topology_temp.HopCount, 2147483468, topology_temp.Bandwidth, packet.mRoutes(routesCount).mDelay, packet.mRoutes(routesCount).mBandwidth, 2147483468, 2147483468, neighbor_ip, 0)
+                            topology_temp.UpdateLink(packet.mRoutes(routesCount).mNextHop, Router.interface(interface_id).interface_name_pretty, topology_temp.HopCount, nsEngine.Common.LONGMAX, topology_temp.Bandwidth, packet.mRoutes(routesCount).mDelay, packet.mRoutes(routesCount).mBandwidth, nsEngine.Common.LONGMAX, nsEngine.Common.LONGMAX, neighbor_ip, 0)
                         End If
 
                         ' only add if not going through this neighbor back
@@ -637,7 +637,7 @@ Partial Module EigrpFunctions
                         reply_packet.mRoutes(reply_packet.mRoutesCount) = packet.mRoutes(routesCount)
 
                         reply_packet.mRoutes(reply_packet.mRoutesCount).mBandwidth = 0
-                        reply_packet.mRoutes(reply_packet.mRoutesCount).mDelay = 2147483468
+                        reply_packet.mRoutes(reply_packet.mRoutesCount).mDelay = nsEngine.Common.LONGMAX
                         reply_packet.mRoutes(reply_packet.mRoutesCount).mHopCount = 0
                         reply_packet.mRoutes(reply_packet.mRoutesCount).mLocalViaInterfaces = New List(Of String)
                         reply_packet.mRoutesCount = reply_packet.mRoutesCount + 1

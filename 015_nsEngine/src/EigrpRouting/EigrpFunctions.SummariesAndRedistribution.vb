@@ -147,7 +147,7 @@ Partial Module EigrpFunctions
         Try
             If topology.mEigrpRoutes IsNot Nothing Then
                 Dim bestIndex As Integer
-                Dim bestDistance As Integer = 2147483468
+                Dim bestDistance As Integer = nsEngine.Common.LONGMAX
                 Dim routeIndex As Integer
                 For routeIndex = 0 To topology.mEigrpRoutes.Count - 1
                     ' A candidate must be strictly more specific than the summary, fall inside its
@@ -165,7 +165,7 @@ Partial Module EigrpFunctions
                     End If
                 Next
 
-                If bestDistance <> 2147483468 Then
+                If bestDistance <> nsEngine.Common.LONGMAX Then
                     Dim summaryRoute As New nsEngine.EigrpRoute
                     summaryRoute.network = network
                     summaryRoute.subnet = subnetMask
@@ -329,7 +329,7 @@ Partial Module EigrpFunctions
                                         Dim bestDistance As Integer
                                         Dim bestIndex As Integer
                                         Dim candidateIndex As Integer
-                                        bestDistance = 2147483468
+                                        bestDistance = nsEngine.Common.LONGMAX
                                         For w = 0 To indexCount - 1
                                             candidateIndex = CInt(indexes(w))
                                             ' Excludes the lost route and the summary entry. The
@@ -344,14 +344,14 @@ Partial Module EigrpFunctions
                                                 End If
                                             End If
                                         Next
-                                        If bestDistance <> 2147483468 Then
+                                        If bestDistance <> nsEngine.Common.LONGMAX Then
                                             With router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(bestIndex)
                                                 router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(subnetIndex).UpdateLink("0.0.0.0", "Null0", 0, .Delay, .Bandwidth, 0, 0, 0, bestDistance, "Summary", 0)
                                             End With
                                         Else
                                             ' No member is left, so the summary link gets the
                                             ' sentinel in its metric fields.
-                                            router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(subnetIndex).UpdateLink("0.0.0.0", "Null0", 0, 2147483468, 0, 2147483468, 0, 2147483468, 2147483468, "Summary", 0)
+                                            router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(subnetIndex).UpdateLink("0.0.0.0", "Null0", 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, nsEngine.Common.LONGMAX, "Summary", 0)
                                         End If
                                     End If
                                 End If
@@ -367,7 +367,7 @@ Partial Module EigrpFunctions
                                             ' Only a summary entry is touched; a real route with
                                             ' the same network and mask keeps its link.
                                             If router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(otherIndex).IsSummary = True Then
-                                                router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(otherIndex).UpdateLink("0.0.0.0", "Null0", 0, 2147483468, 0, 2147483468, 0, 2147483468, 2147483468, "Summary", 0)
+                                                router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(otherIndex).UpdateLink("0.0.0.0", "Null0", 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, nsEngine.Common.LONGMAX, "Summary", 0)
                                             End If
                                         End If
                                     End If
@@ -420,7 +420,7 @@ Partial Module EigrpFunctions
                         newRoutes = True
                     ElseIf match = False And currentInfo.Redistributed = True Then
                         Dim networkIndex As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, currentInfo.Route.NetworkAddress.Address.ToString, currentInfo.Route.NetworkAddress.Mask.ToString_Renamed())
-                        router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(networkIndex).UpdateLink("0.0.0.0", currentInfo.Route.OutInterfaceName, 0, 2147483468, 0, 2147483468, 0, 2147483468, 2147483468, "Redistributed", currentInfo.Route.Tag.GetValueOrDefault())
+                        router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(networkIndex).UpdateLink("0.0.0.0", currentInfo.Route.OutInterfaceName, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, nsEngine.Common.LONGMAX, "Redistributed", currentInfo.Route.Tag.GetValueOrDefault())
                         ' The entry is removed only when no link remains, so paths learned
                         ' elsewhere keep it.
                         If router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(networkIndex).AllLinksCount = 0 Then
@@ -571,7 +571,7 @@ Partial Module EigrpFunctions
                         If currentSubnetIndex <> -1 Then
                             'Unregistration
                             ' Try to find another path that can reach this destination (instead of just deleting it)
-                            router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(currentSubnetIndex).UpdateLink("0.0.0.0", routeUpdate.outgoing_interface, 0, 2147483468, 0, 2147483468, 0, 2147483468, 2147483468, "Redistributed", tmpMetricTag)
+                            router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(currentSubnetIndex).UpdateLink("0.0.0.0", routeUpdate.outgoing_interface, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, nsEngine.Common.LONGMAX, "Redistributed", tmpMetricTag)
                             If router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(currentSubnetIndex).AllLinksCount = 0 Then
                                 router.rtr.eigrp_Topology(asIndex).mEigrpRoutes.RemoveAt(currentSubnetIndex)
                             End If

@@ -23,7 +23,7 @@ Namespace EigrpRouting
                                 Dim network = router.interface(interfaceIndex).ip_address_network_portion
                                 Dim mask = router.interface(interfaceIndex).subnet_mask
                                 Dim wildcard As String = Common.ConvertSubnetMaskToWildcardMask(router.interface(interfaceIndex).subnet_mask)
-                                AddRouteToEigrpTopologyTable2(router, interfaceIndex, asIndex, "Connected", "Internal", "0.0.0.0", 0, 0, 1500, 0, 255, 1, network, mask, wildcard, -1, "", -1, "", 0)
+                                AddRouteToEigrpTopologyTable2(router, interfaceIndex, asIndex, "Connected", "Internal", "0.0.0.0", 0, 0, 1500, 0, MaxReliability, 1, network, mask, wildcard, -1, "", -1, "", 0)
                                 ' The summary is recomputed only when summarizing is on for this
                                 ' AS, after the connected route exists so that it can be found by
                                 ' network and mask.
@@ -69,7 +69,7 @@ Namespace EigrpRouting
                                 Dim network = router.interface(ipv6Index).ip_address_network_portion
                                 Dim mask = router.interface(ipv6Index).subnet_mask
                                 Dim wildcard As String = ""
-                                AddRouteToEigrpTopologyTable2(router, interfaceIndex, asIndex, "Connected", "Internal", "0.0.0.0", 0, 0, 1500, 0, 255, 1, network, mask, wildcard, -1, "", -1, "", 0)
+                                AddRouteToEigrpTopologyTable2(router, interfaceIndex, asIndex, "Connected", "Internal", "0.0.0.0", 0, 0, 1500, 0, MaxReliability, 1, network, mask, wildcard, -1, "", -1, "", 0)
                             End If
                             If sendUpdate Then
                                 BroadcastEigrpPacketAS3(router, asIndex, "UPDATE", True, "")
@@ -189,8 +189,8 @@ Namespace EigrpRouting
                         Dim routeIndex As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, router.interface(interfaceIndex).ip_address_network_portion, router.interface(interfaceIndex).subnet_mask)
                         If routeIndex <> -1 Then
                             OnEigrpRouteLost(router, asIndex, routeIndex)
-                            router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).UpdateLink("0.0.0.0", router.interface(interfaceIndex).interface_name_pretty, 0, 2147483468, 0, 2147483468, _
-                                                                               0, 2147483468, 2147483468, "Connected", 0)
+                            router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).UpdateLink("0.0.0.0", router.interface(interfaceIndex).interface_name_pretty, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, _
+                                                                               0, nsEngine.Common.LONGMAX, nsEngine.Common.LONGMAX, "Connected", 0)
                             ' A connected route is deleted only when no link remains. Routes still
                             ' reachable through other links stay with the connected link marked
                             ' down.
@@ -256,15 +256,15 @@ Namespace EigrpRouting
                                     ' 2147483468 for delay, distances and metric, the same value
                                     ' the state checks below and the metric recalculation test
                                     ' for. The link is kept rather than deleted.
-                                    router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).UpdateLink(router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).NextHop, ViaInterface, 0, 2147483468, 0, 2147483468, _
-                                                                                        0, 2147483468, 2147483468, address, 0)
+                                    router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).UpdateLink(router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).NextHop, ViaInterface, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, _
+                                                                                        0, nsEngine.Common.LONGMAX, nsEngine.Common.LONGMAX, address, 0)
                                     ' A route that moves from P to A because of this loss is
                                     ' marked as having its query started by this router. That mark
                                     ' is what later lets the A-to-P case below drop the route.
                                     If prevCode = "P" And router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).Code = "A" Then
                                         router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).QueryOriginatedByMe = True
                                         OnEigrpRouteLost(router, asIndex, routeIndex)
-                                    ElseIf prevCode = "A" And router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).Code = "P" And router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).FeasibleDistance = 2147483468 AndAlso router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).QueryOriginatedByMe Then
+                                    ElseIf prevCode = "A" And router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).Code = "P" And router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).FeasibleDistance = nsEngine.Common.LONGMAX AndAlso router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).QueryOriginatedByMe Then
                                         router.rtr.eigrp_Topology(asIndex).mEigrpRoutes.RemoveAt(routeIndex)
                                     End If
                                 End If
@@ -316,14 +316,14 @@ Namespace EigrpRouting
                                             ' that way by a neighbor or interface going down. They
                                             ' are skipped so that their metric stays at that
                                             ' value.
-                                            If .ReportedDelay <> 2147483468 Then
+                                            If .ReportedDelay <> nsEngine.Common.LONGMAX Then
                                                 ' The path delay is the interface delay plus what
                                                 ' the neighbor reported. For example, 100 locally
                                                 ' plus a reported 2560 gives 2660. The larger of the
                                                 ' two bandwidth costs is kept.
                                                 Delay += .ReportedDelay
                                                 bw = System.Math.Max(.ReportedBandwidth, bw)
-                                                Dim metric As Integer = CalculateEigrpMetric2(k1, k2, k3, k4, k5, bw, 1, Delay, 255)
+                                                Dim metric As Integer = CalculateEigrpMetric2(k1, k2, k3, k4, k5, bw, 1, Delay, MaxReliability)
                                                 router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).UpdateLink(.NextHopAddress, .ViaInterface, .HopCount, Delay, bw, .ReportedDelay, .ReportedBandwidth, _
                                                                 .AdvertisedDistance, metric, .LearnedFromAddress, 0)
                                                 whether_to_send_update = True
@@ -406,8 +406,8 @@ Namespace EigrpRouting
                                         ' withdrawn here separately.
                                         Dim routeIndex As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, oldNetwork, oldMask)
                                         If routeIndex <> -1 Then
-                                            router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).UpdateLink("0.0.0.0", router.interface(interfaceIndex).interface_name_pretty, 0, 2147483468, 0, 2147483468, _
-                                                                                               0, 2147483468, 2147483468, "Connected", 0)
+                                            router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).UpdateLink("0.0.0.0", router.interface(interfaceIndex).interface_name_pretty, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, _
+                                                                                               0, nsEngine.Common.LONGMAX, nsEngine.Common.LONGMAX, "Connected", 0)
                                             If router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).AllLinksCount = 0 Then
                                                 router.rtr.eigrp_Topology(asIndex).mEigrpRoutes.RemoveAt(routeIndex)
                                             End If
