@@ -417,7 +417,7 @@ Partial Friend NotInheritable Class BgpPeer
                     ' neither. Because route is a fresh BgpPath, this match depends on BgpPath's
                     ' Equals.
                     If Me._pendingAdditions.Contains(route) Then
-                        If MyBase._debugFlags.ddc Or MyBase._debugFlags.ddd Then Me._device.Logger.LogDebuggingFormat("BGP: adjacency out table changed; route {0}/{1}:{2} from {3} removed form pending new list instead of added to pending withdrawl", route.Destination.ToString, route.Mask.Slash.ToString, route.NextHop2.ToString, Neighbor)
+                        If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: adjacency out table changed; route {0}/{1}:{2} from {3} removed form pending new list instead of added to pending withdrawl", route.Destination.ToString, route.Mask.Slash.ToString, route.NextHop2.ToString, Neighbor)
                         Me._pendingAdditions.Remove(route)
                     Else
                         Me._pendingWithdrawals.Add(route)
@@ -444,7 +444,7 @@ Partial Friend NotInheritable Class BgpPeer
         End SyncLock
         ' One update is sent per table change, carrying every withdrawal and addition queued so
         ' far.
-        If MyBase._debugFlags.ddc Or MyBase._debugFlags.ddd Then Me._device.Logger.LogDebuggingFormat("BGP: adjacency out table changed, sending update to peer {0}", Me.Identifier)
+        If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: adjacency out table changed, sending update to peer {0}", Me.Identifier)
         Me.SendUpdate()
     End Sub
 #End Region
@@ -489,16 +489,16 @@ Partial Friend NotInheritable Class BgpPeer
         Try
             ' No open is sent while LocalHost is still 0.0.0.0.
             If Me.LocalHost <> "0.0.0.0" AndAlso Me._instance IsNot Nothing Then
-                If MyBase._debugFlags.dcw Or MyBase._debugFlags.ddb Then Me._device.Logger.LogDebuggingFormat("BGP: initial update sequence for peer {0} is {1}; {2}", Me.NeighborID, Me._updateSequence, Me.SeenPeer)
+                If MyBase._debugFlags.Messages Or MyBase._debugFlags.UpdateMessages Then Me._device.Logger.LogDebuggingFormat("BGP: initial update sequence for peer {0} is {1}; {2}", Me.NeighborID, Me._updateSequence, Me.SeenPeer)
 
 
                 Dim openMessage As New OpenMessage(Me._instance.Identifier, Me.AdvertisedHoldtime, Me._instance.dcr, Me._ackedSequence)
                 openMessage.Password = MyBase._peerDescription
-                If MyBase._debugFlags.dcw Or MyBase._debugFlags.dda Then Me._device.Logger.LogDebuggingFormat("BGP: sending open to peer {0}", Me.NeighborID)
+                If MyBase._debugFlags.Messages Or MyBase._debugFlags.OpenMessages Then Me._device.Logger.LogDebuggingFormat("BGP: sending open to peer {0}", Me.NeighborID)
                 Me.SendPacket(openMessage)
                 MyBase.OnOpenMessageSent(openMessage)
             Else
-                If MyBase._debugFlags.dcw Or MyBase._debugFlags.dda Then Me._device.Logger.LogDebuggingFormat("BGP: skipped sending open to peer {0}", Me.NeighborID)
+                If MyBase._debugFlags.Messages Or MyBase._debugFlags.OpenMessages Then Me._device.Logger.LogDebuggingFormat("BGP: skipped sending open to peer {0}", Me.NeighborID)
             End If
         Catch
         End Try
@@ -507,7 +507,7 @@ Partial Friend NotInheritable Class BgpPeer
     Protected Overrides Sub SendOpenConfirm()
         Dim confirmMessage As New OpenConfirmMessage(Me._instance.Identifier, Me.AdvertisedHoldtime, Me._instance.dcr, Me._ackedSequence)
         confirmMessage.Password = MyBase._peerDescription
-        If MyBase._debugFlags.dcw Or MyBase._debugFlags.dda Then Me._device.Logger.LogDebuggingFormat("BGP: sending open confirm to peer {0}", Me.NeighborID)
+        If MyBase._debugFlags.Messages Or MyBase._debugFlags.OpenMessages Then Me._device.Logger.LogDebuggingFormat("BGP: sending open confirm to peer {0}", Me.NeighborID)
         Me.SendPacket(confirmMessage)
         MyBase.OnOpenConfirmMessageSent(confirmMessage)
     End Sub
@@ -515,7 +515,7 @@ Partial Friend NotInheritable Class BgpPeer
     Protected Overrides Sub SendKeepalive()
         ' The number increments only after a send, so the first keepalive carries 0.
         Dim keepaliveMessage As New KeepaliveMessage(Me._keepaliveNumber)
-        If MyBase._debugFlags.dcw Or MyBase._debugFlags.dcx Then Me._device.Logger.LogDebuggingFormat("BGP: sending keepalive to peer {0}; {1}", Me.NeighborID, Me._keepaliveNumber)
+        If MyBase._debugFlags.Messages Or MyBase._debugFlags.KeepaliveMessages Then Me._device.Logger.LogDebuggingFormat("BGP: sending keepalive to peer {0}; {1}", Me.NeighborID, Me._keepaliveNumber)
         Me.SendPacket(keepaliveMessage)
         MyBase.OnKeepaliveMessageSent(keepaliveMessage)
         Me._keepaliveNumber += 1
@@ -523,7 +523,7 @@ Partial Friend NotInheritable Class BgpPeer
 
     Protected Overrides Sub SendClose()
         Dim closeMessage As New CloseMessage
-        If MyBase._debugFlags.dcw Or MyBase._debugFlags.dcz Then Me._device.Logger.LogDebuggingFormat("BGP: sending close to peer {0}", Me.NeighborID)
+        If MyBase._debugFlags.Messages Or MyBase._debugFlags.CloseMessages Then Me._device.Logger.LogDebuggingFormat("BGP: sending close to peer {0}", Me.NeighborID)
         Me.SendPacket(closeMessage)
         MyBase.OnCloseMessageSent(closeMessage)
     End Sub
@@ -545,7 +545,7 @@ Partial Friend NotInheritable Class BgpPeer
                 Me._pendingAdditions.Clear()
             End SyncLock
             Dim updateMessage As New UpdateMessage(addedRoutes, withdrawnRoutes, Me._updateSequence)
-            If MyBase._debugFlags.dcw Or MyBase._debugFlags.ddb Then
+            If MyBase._debugFlags.Messages Or MyBase._debugFlags.UpdateMessages Then
                 Me._device.Logger.LogDebuggingFormat("BGP: sending update to peer {0} ({1}) #{2}", Me.NeighborID, updateMessage.UpdateId, Me._updateSequence)
                 For Each route As BgpPath In withdrawnRoutes
                     Me._device.Logger.LogDebuggingFormat("     withdrawl route {0}/{1}:{2} from {3} ", route.Destination.ToString, route.Mask.Slash.ToString, route.NextHop2.ToString, Me.Neighbor)
@@ -557,13 +557,13 @@ Partial Friend NotInheritable Class BgpPeer
             Me.SendPacket(updateMessage)
             MyBase.OnUpdateMessageSent(updateMessage)
         Else
-            If MyBase._debugFlags.dcw Or MyBase._debugFlags.ddb Then Me._device.Logger.LogDebuggingFormat("BGP: aborted sending update b/c peer is less than UPDATING: {0}", Me.NeighborID)
+            If MyBase._debugFlags.Messages Or MyBase._debugFlags.UpdateMessages Then Me._device.Logger.LogDebuggingFormat("BGP: aborted sending update b/c peer is less than UPDATING: {0}", Me.NeighborID)
         End If
     End Sub
 
     Protected Overrides Sub SendAcknowledge(ByVal updateID As Guid)
         Dim ackMessage As New AckMessage(updateID)
-        If MyBase._debugFlags.dcw Or MyBase._debugFlags.dcy Then Me._device.Logger.LogDebuggingFormat("BGP: sending ack to peer {0} ({1})", Me.NeighborID, updateID)
+        If MyBase._debugFlags.Messages Or MyBase._debugFlags.AckMessages Then Me._device.Logger.LogDebuggingFormat("BGP: sending ack to peer {0} ({1})", Me.NeighborID, updateID)
         Me.SendPacket(ackMessage)
         MyBase.OnAckMessageSent(ackMessage)
     End Sub
@@ -592,7 +592,7 @@ Partial Friend NotInheritable Class BgpPeer
     End Sub
 
     Protected Overrides Sub OnCloseMessageReceived(ByVal message As CloseMessage)
-        If MyBase._debugFlags.dcw Or MyBase._debugFlags.dcz Then Me._device.Logger.LogDebuggingFormat("BGP: received close from peer {0}", Me.NeighborID)
+        If MyBase._debugFlags.Messages Or MyBase._debugFlags.CloseMessages Then Me._device.Logger.LogDebuggingFormat("BGP: received close from peer {0}", Me.NeighborID)
         Me._device.Logger.LogNoticeFormat("%BGP-5-NBR_RESET: Neighbor {0} reset (Peer closed the session)", Me._neighborAddress.ToString)
         MyBase.OnCloseMessageReceived(message)
     End Sub
@@ -620,16 +620,16 @@ Partial Friend NotInheritable Class BgpPeer
                 Me._lastBadAuthLog = DateTime.Now
             End If
         Else
-            If MyBase._debugFlags.dcw Or MyBase._debugFlags.dda Then Me._device.Logger.LogDebuggingFormat("BGP: received open from peer {0}, current state '{1}'", Me.NeighborID, Me._state)
+            If MyBase._debugFlags.Messages Or MyBase._debugFlags.OpenMessages Then Me._device.Logger.LogDebuggingFormat("BGP: received open from peer {0}, current state '{1}'", Me.NeighborID, Me._state)
             MyBase.OnOpenMessageReceived(message)
         End If
     End Sub
     Protected Overrides Sub OnKeepaliveMessageReceived(ByVal message As KeepaliveMessage)
-        If MyBase._debugFlags.dcw Or MyBase._debugFlags.dcx Then Me._device.Logger.LogDebuggingFormat("BGP: received keepalive from peer {0}; {1}", Me.NeighborID, message.KeepaliveNumber)
+        If MyBase._debugFlags.Messages Or MyBase._debugFlags.KeepaliveMessages Then Me._device.Logger.LogDebuggingFormat("BGP: received keepalive from peer {0}; {1}", Me.NeighborID, message.KeepaliveNumber)
         MyBase.OnKeepaliveMessageReceived(message)
     End Sub
     Protected Overrides Sub OnUpdateMessageReceived(ByVal message As UpdateMessage)
-        If MyBase._debugFlags.dcw Or MyBase._debugFlags.ddb Then Me._device.Logger.LogDebuggingFormat("BGP: received update from peer {0} ({1}) #{2}", Me.NeighborID, message.UpdateId, message.SequenceNumber)
+        If MyBase._debugFlags.Messages Or MyBase._debugFlags.UpdateMessages Then Me._device.Logger.LogDebuggingFormat("BGP: received update from peer {0} ({1}) #{2}", Me.NeighborID, message.UpdateId, message.SequenceNumber)
         SyncLock Me._inboundLock
             ' Only the expected sequence number changes the inbound table, and the expected number
             ' then moves up by one. Example: expected 5, message 5, routes applied, expected
@@ -641,7 +641,7 @@ Partial Friend NotInheritable Class BgpPeer
                     For Each path As BgpPath In message.WithdrawnRoutes
                         ' Loop prevention: a path whose dfj already holds the local AS is skipped.
                         If Not path.dfl.dfj.Contains(Me._instance.LocalAS) Then
-                            If MyBase._debugFlags.ddc Or MyBase._debugFlags.ddd Then Me._device.Logger.LogDebuggingFormat("BGP: withdrawal route {0}/{1}:{2} from {3} received and uninstalled; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.dfl.dfj), Me._instance.LocalAS, message.UpdateId)
+                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: withdrawal route {0}/{1}:{2} from {3} received and uninstalled; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.dfl.dfj), Me._instance.LocalAS, message.UpdateId)
                             ' Withdrawn paths get the same rewriting as added paths below, so both
                             ' carry matching LearnedFromPeer, weight, INTERNAL flag, next hop and
                             ' dfn.
@@ -663,7 +663,7 @@ Partial Friend NotInheritable Class BgpPeer
                             If path.dfn = -2147483647 Then path.dfn = Me.DefaultLocalPreference
                             withdrawnPaths.Add(path)
                         Else
-                            If MyBase._debugFlags.ddc Or MyBase._debugFlags.ddd Then Me._device.Logger.LogDebuggingFormat("BGP: withdrawal route {0}/{1}:{2} from {3} ignored because BGP split-horizon; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.dfl.dfj), Me._instance.LocalAS, message.UpdateId)
+                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: withdrawal route {0}/{1}:{2} from {3} ignored because BGP split-horizon; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.dfl.dfj), Me._instance.LocalAS, message.UpdateId)
                         End If
                     Next
                     Me._inboundTable.Remove(withdrawnPaths)
@@ -673,7 +673,7 @@ Partial Friend NotInheritable Class BgpPeer
                     Dim addedPaths As New List(Of BgpPath)
                     For Each path As BgpPath In message.AddedRoutes
                         If Not path.dfl.dfj.Contains(Me._instance.LocalAS) Then
-                            If MyBase._debugFlags.ddc Or MyBase._debugFlags.ddd Then Me._device.Logger.LogDebuggingFormat("BGP: route {0}/{1}:{2} from {3} received and installed; ASSegment: {4}; LocalAS: {5}; RemoteAS: {6} ({7})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.dfl.dfj), Me._instance.LocalAS, Me.RemoteAS, message.UpdateId)
+                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: route {0}/{1}:{2} from {3} received and installed; ASSegment: {4}; LocalAS: {5}; RemoteAS: {6} ({7})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.dfl.dfj), Me._instance.LocalAS, Me.RemoteAS, message.UpdateId)
                             path = New BgpPath(path)
                             path.LearnedFromPeer = Me
                             path.dfq = DateTime.Now
@@ -688,7 +688,7 @@ Partial Friend NotInheritable Class BgpPeer
                             If path.dfn = -2147483647 Then path.dfn = Me.DefaultLocalPreference
                             addedPaths.Add(path)
                         Else
-                            If MyBase._debugFlags.ddc Or MyBase._debugFlags.ddd Then Me._device.Logger.LogDebuggingFormat("BGP: route {0}/{1}:{2} from {3} ignored because BGP split-horizon; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.dfl.dfj), Me._instance.LocalAS, message.UpdateId)
+                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: route {0}/{1}:{2} from {3} ignored because BGP split-horizon; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.dfl.dfj), Me._instance.LocalAS, message.UpdateId)
                         End If
                     Next
                     Me._inboundTable.Add(addedPaths)
@@ -701,7 +701,7 @@ Partial Friend NotInheritable Class BgpPeer
                 If Me._remoteSequence > message.SequenceNumber Then
                     MyBase.OnUpdateMessageReceived(message)
                 Else
-                    If MyBase._debugFlags.dcw Or MyBase._debugFlags.ddb Then Me._instance.dct.LogDebuggingFormat("BGP: ignored out of order update from peer {0}; received: {1}; expected: {2}", Me.Identifier, message.SequenceNumber, Me._remoteSequence)
+                    If MyBase._debugFlags.Messages Or MyBase._debugFlags.UpdateMessages Then Me._instance.dct.LogDebuggingFormat("BGP: ignored out of order update from peer {0}; received: {1}; expected: {2}", Me.Identifier, message.SequenceNumber, Me._remoteSequence)
                 End If
             End If
         End SyncLock
