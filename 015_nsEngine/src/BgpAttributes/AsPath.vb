@@ -2,7 +2,7 @@ Namespace BgpAttributes
     ''' <summary>
     ''' The AS_PATH attribute: the AS numbers a route has crossed, the nearest AS last. Each AS
     ''' that passes the route on, or prepends to it, adds its number at the end; the table output
-    ''' reverses the list. AsNumbers, Segments and dfj are the one list.
+    ''' reverses the list. AsNumbers and Segments are the one list.
     ''' </summary>
     Friend Class AsPath
         Private ReadOnly _asNumbers As List(Of Integer)
@@ -30,12 +30,6 @@ Namespace BgpAttributes
             End Get
         End Property
 
-        Public ReadOnly Property dfj() As List(Of Integer)
-            Get
-                Return _asNumbers
-            End Get
-        End Property
-
         Public Overrides Function ToString() As String
             Return String.Join(" ", _asNumbers)
         End Function
@@ -43,9 +37,8 @@ Namespace BgpAttributes
 
     ''' <summary>
     ''' The attributes a BGP route carries in an update: AS path, status codes, learn time,
-    ''' local preference, MED, origin, weight and tag. The short names are those the peer code
-    ''' uses for the same values (dfl AS path, dfp status codes, dfq age, dfn local preference,
-    ''' dfo weight); Med is the metric and RouteLocalPreference the status codes.
+    ''' local preference, MED, origin, weight and tag. Med is the metric and RouteLocalPreference
+    ''' the status codes.
     ''' </summary>
     Friend Class RouteItem
         Private _routePath As AsPath = New AsPath()
@@ -66,12 +59,6 @@ Namespace BgpAttributes
             End Get
         End Property
 
-        Public ReadOnly Property dfl() As AsPath
-            Get
-                Return _routePath
-            End Get
-        End Property
-
         Public Property StatusCodes() As List(Of BgpStatusCode)
             Get
                 Return _statusCodes
@@ -79,12 +66,6 @@ Namespace BgpAttributes
             Set(ByVal value As List(Of BgpStatusCode))
                 _statusCodes = value
             End Set
-        End Property
-
-        Public ReadOnly Property dfp() As List(Of BgpStatusCode)
-            Get
-                Return _statusCodes
-            End Get
         End Property
 
         Public ReadOnly Property RouteLocalPreference() As List(Of BgpStatusCode)
@@ -98,25 +79,7 @@ Namespace BgpAttributes
         ''' </summary>
         Public Property Age() As DateTime
 
-        Public Property dfq() As DateTime
-            Get
-                Return Age
-            End Get
-            Set(ByVal value As DateTime)
-                Age = value
-            End Set
-        End Property
-
         Public Property LocalPreference() As Integer
-
-        Public Property dfn() As Integer
-            Get
-                Return LocalPreference
-            End Get
-            Set(ByVal value As Integer)
-                LocalPreference = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' The multi-exit discriminator.
@@ -135,15 +98,6 @@ Namespace BgpAttributes
         Public Property Origin() As BgpOrigin
 
         Public Property Weight() As Integer
-
-        Public Property dfo() As Integer
-            Get
-                Return Weight
-            End Get
-            Set(ByVal value As Integer)
-                Weight = value
-            End Set
-        End Property
 
         Public Property Tag() As Integer?
     End Class

@@ -48,20 +48,6 @@ Friend NotInheritable Class BgpInstance
         End Get
     End Property
 
-    ''' <summary>The router ID used in opens.</summary>
-    Public ReadOnly Property dcr() As nsEngine.IPv4Address
-        Get
-            Return RouterId
-        End Get
-    End Property
-
-    ''' <summary>The device log.</summary>
-    Public ReadOnly Property dct() As Logging.ILogger
-        Get
-            Return Logger
-        End Get
-    End Property
-
     Public ReadOnly Property LocalRouterId() As nsEngine.IPv4Address Implements IBgpRouteTable.LocalRouterID, IBgpProcess.RouterID
         Get
             Return RouterId

@@ -334,7 +334,7 @@ Partial Friend NotInheritable Class BgpPeer
         Using routes As IEnumerator(Of BgpPath) = Me._inboundTable.GetRouteEnumerator()
             While routes.MoveNext()
                 ' Only inbound paths flagged PATH_SELECTED are counted.
-                If routes.Current.dfp.Contains(BgpStatusCode.PATH_SELECTED) Then count += 1
+                If routes.Current.StatusCodes.Contains(BgpStatusCode.PATH_SELECTED) Then count += 1
             End While
         End Using
         Return count
@@ -398,19 +398,19 @@ Partial Friend NotInheritable Class BgpPeer
                     ' Each route is rewritten on a new BgpPath built from it, not on the instance
                     ' carried by the event.
                     route = New BgpPath(route)
-                    route.dfq = DateTime.MinValue
+                    route.Age = DateTime.MinValue
                     route.LearnedFromPeer = Nothing
                     route.NextHopSelf = Me._nextHopSelf
-                    route.dfp.Remove(BgpStatusCode.PATH_SELECTED)
+                    route.StatusCodes.Remove(BgpStatusCode.PATH_SELECTED)
                     ' Same AS on both ends marks the copy INTERNAL. Toward a peer in another AS,
-                    ' the local AS is appended to dfj and dfn is set to the marker value that
+                    ' the local AS is appended to AsNumbers and LocalPreference is set to the marker value that
                     ' OnUpdateMessageReceived replaces with DefaultLocalPreference.
                     If Me._instance.LocalAS = Me.RemoteAS Then
-                        route.dfp.Add(BgpStatusCode.INTERNAL)
+                        route.StatusCodes.Add(BgpStatusCode.INTERNAL)
                     Else
-                        route.dfl.dfj.Add(Me._instance.LocalAS)
-                        route.dfn = -2147483647
-                        route.dfp.Remove(BgpStatusCode.INTERNAL)
+                        route.AsPath.AsNumbers.Add(Me._instance.LocalAS)
+                        route.LocalPreference = -2147483647
+                        route.StatusCodes.Remove(BgpStatusCode.INTERNAL)
                     End If
                     ' A route added and then withdrawn before the next update is dropped from the
                     ' pending additions instead of being queued for withdrawal, so it is sent as
@@ -427,16 +427,16 @@ Partial Friend NotInheritable Class BgpPeer
             If e.NewRoutes.Count > 0 Then
                 For Each route As BgpPath In e.NewRoutes
                     route = New BgpPath(route)
-                    route.dfq = DateTime.MinValue
+                    route.Age = DateTime.MinValue
                     route.LearnedFromPeer = Nothing
                     route.NextHopSelf = Me._nextHopSelf
-                    route.dfp.Remove(BgpStatusCode.PATH_SELECTED)
+                    route.StatusCodes.Remove(BgpStatusCode.PATH_SELECTED)
                     If Me._instance.LocalAS = Me.RemoteAS Then
-                        route.dfp.Add(BgpStatusCode.INTERNAL)
+                        route.StatusCodes.Add(BgpStatusCode.INTERNAL)
                     Else
-                        route.dfl.dfj.Add(Me._instance.LocalAS)
-                        route.dfn = -2147483647
-                        route.dfp.Remove(BgpStatusCode.INTERNAL)
+                        route.AsPath.AsNumbers.Add(Me._instance.LocalAS)
+                        route.LocalPreference = -2147483647
+                        route.StatusCodes.Remove(BgpStatusCode.INTERNAL)
                     End If
                     Me._pendingAdditions.Add(route)
                 Next
@@ -492,7 +492,7 @@ Partial Friend NotInheritable Class BgpPeer
                 If MyBase._debugFlags.Messages Or MyBase._debugFlags.UpdateMessages Then Me._device.Logger.LogDebuggingFormat("BGP: initial update sequence for peer {0} is {1}; {2}", Me.NeighborID, Me._updateSequence, Me.SeenPeer)
 
 
-                Dim openMessage As New OpenMessage(Me._instance.Identifier, Me.AdvertisedHoldtime, Me._instance.dcr, Me._ackedSequence)
+                Dim openMessage As New OpenMessage(Me._instance.Identifier, Me.AdvertisedHoldtime, Me._instance.RouterId, Me._ackedSequence)
                 openMessage.Password = MyBase._peerDescription
                 If MyBase._debugFlags.Messages Or MyBase._debugFlags.OpenMessages Then Me._device.Logger.LogDebuggingFormat("BGP: sending open to peer {0}", Me.NeighborID)
                 Me.SendPacket(openMessage)
@@ -505,7 +505,7 @@ Partial Friend NotInheritable Class BgpPeer
     End Sub
 
     Protected Overrides Sub SendOpenConfirm()
-        Dim confirmMessage As New OpenConfirmMessage(Me._instance.Identifier, Me.AdvertisedHoldtime, Me._instance.dcr, Me._ackedSequence)
+        Dim confirmMessage As New OpenConfirmMessage(Me._instance.Identifier, Me.AdvertisedHoldtime, Me._instance.RouterId, Me._ackedSequence)
         confirmMessage.Password = MyBase._peerDescription
         If MyBase._debugFlags.Messages Or MyBase._debugFlags.OpenMessages Then Me._device.Logger.LogDebuggingFormat("BGP: sending open confirm to peer {0}", Me.NeighborID)
         Me.SendPacket(confirmMessage)
@@ -604,7 +604,7 @@ Partial Friend NotInheritable Class BgpPeer
             ' OnOpenMessageReceived. It starts at DateTime.MinValue, so the first mismatch always
             ' logs.
             If Me._lastBadAuthLog.AddSeconds(4) < DateTime.Now Then
-                Me._device.Logger.LogInformationalFormat("%TCP-6-BADAUTH: Invalid MD5 digest from {0}({1}) to {2}(179) tableid - 0", Me._neighborAddress.ToString, Me._localSequence, Me._instance.dcr)
+                Me._device.Logger.LogInformationalFormat("%TCP-6-BADAUTH: Invalid MD5 digest from {0}({1}) to {2}(179) tableid - 0", Me._neighborAddress.ToString, Me._localSequence, Me._instance.RouterId)
                 Me._lastBadAuthLog = DateTime.Now
             End If
         Else
@@ -616,7 +616,7 @@ Partial Friend NotInheritable Class BgpPeer
         ' seconds.
         If Not String.IsNullOrEmpty(MyBase._peerDescription) AndAlso MyBase._peerDescription <> message.Password Then
             If Me._lastBadAuthLog.AddSeconds(4) < DateTime.Now Then
-                Me._device.Logger.LogInformationalFormat("%TCP-6-BADAUTH: Invalid MD5 digest from {0}({1}) to {2}(179) tableid - 0", Me._neighborAddress.ToString, Me._localSequence, Me._instance.dcr)
+                Me._device.Logger.LogInformationalFormat("%TCP-6-BADAUTH: Invalid MD5 digest from {0}({1}) to {2}(179) tableid - 0", Me._neighborAddress.ToString, Me._localSequence, Me._instance.RouterId)
                 Me._lastBadAuthLog = DateTime.Now
             End If
         Else
@@ -639,31 +639,31 @@ Partial Friend NotInheritable Class BgpPeer
                 If message.WithdrawnRoutes.Count() > 0 Then
                     Dim withdrawnPaths As New List(Of BgpPath)
                     For Each path As BgpPath In message.WithdrawnRoutes
-                        ' Loop prevention: a path whose dfj already holds the local AS is skipped.
-                        If Not path.dfl.dfj.Contains(Me._instance.LocalAS) Then
-                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: withdrawal route {0}/{1}:{2} from {3} received and uninstalled; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.dfl.dfj), Me._instance.LocalAS, message.UpdateId)
+                        ' Loop prevention: a path whose AsNumbers already hold the local AS is skipped.
+                        If Not path.AsPath.AsNumbers.Contains(Me._instance.LocalAS) Then
+                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: withdrawal route {0}/{1}:{2} from {3} received and uninstalled; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.AsPath.AsNumbers), Me._instance.LocalAS, message.UpdateId)
                             ' Withdrawn paths get the same rewriting as added paths below, so both
                             ' carry matching LearnedFromPeer, weight, INTERNAL flag, next hop and
-                            ' dfn.
+                            ' LocalPreference.
                             path = New BgpPath(path)
                             path.LearnedFromPeer = Me
-                            path.dfq = DateTime.Now
-                            path.dfo = Me.EffectiveWeight
+                            path.Age = DateTime.Now
+                            path.Weight = Me.EffectiveWeight
                             If Me._instance.LocalAS = Me.RemoteAS Then
-                                path.dfp.Add(BgpStatusCode.INTERNAL)
+                                path.StatusCodes.Add(BgpStatusCode.INTERNAL)
                                 If path.NextHop2.ToString = "0.0.0.0" OrElse path.NextHopSelf = AdminState.NEVER Then path.NextHop2 = Me.Neighbor : path.NextHopSelf = AdminState.ANY
                             Else
-                                path.dfp.Remove(BgpStatusCode.INTERNAL)
+                                path.StatusCodes.Remove(BgpStatusCode.INTERNAL)
                                 ' Between different ASes the next hop is always the neighbor
                                 ' address.
                                 path.NextHop2 = Me.Neighbor
                             End If
                             ' The marker set on outgoing copies toward an external peer is
                             ' replaced by this peer's DefaultLocalPreference.
-                            If path.dfn = -2147483647 Then path.dfn = Me.DefaultLocalPreference
+                            If path.LocalPreference = -2147483647 Then path.LocalPreference = Me.DefaultLocalPreference
                             withdrawnPaths.Add(path)
                         Else
-                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: withdrawal route {0}/{1}:{2} from {3} ignored because BGP split-horizon; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.dfl.dfj), Me._instance.LocalAS, message.UpdateId)
+                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: withdrawal route {0}/{1}:{2} from {3} ignored because BGP split-horizon; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.AsPath.AsNumbers), Me._instance.LocalAS, message.UpdateId)
                         End If
                     Next
                     Me._inboundTable.Remove(withdrawnPaths)
@@ -672,23 +672,23 @@ Partial Friend NotInheritable Class BgpPeer
                 If message.AddedRoutes.Count() > 0 Then
                     Dim addedPaths As New List(Of BgpPath)
                     For Each path As BgpPath In message.AddedRoutes
-                        If Not path.dfl.dfj.Contains(Me._instance.LocalAS) Then
-                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: route {0}/{1}:{2} from {3} received and installed; ASSegment: {4}; LocalAS: {5}; RemoteAS: {6} ({7})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.dfl.dfj), Me._instance.LocalAS, Me.RemoteAS, message.UpdateId)
+                        If Not path.AsPath.AsNumbers.Contains(Me._instance.LocalAS) Then
+                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: route {0}/{1}:{2} from {3} received and installed; ASSegment: {4}; LocalAS: {5}; RemoteAS: {6} ({7})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.AsPath.AsNumbers), Me._instance.LocalAS, Me.RemoteAS, message.UpdateId)
                             path = New BgpPath(path)
                             path.LearnedFromPeer = Me
-                            path.dfq = DateTime.Now
-                            path.dfo = Me.EffectiveWeight
+                            path.Age = DateTime.Now
+                            path.Weight = Me.EffectiveWeight
                             If Me._instance.LocalAS = Me.RemoteAS Then
-                                path.dfp.Add(BgpStatusCode.INTERNAL)
+                                path.StatusCodes.Add(BgpStatusCode.INTERNAL)
                                 If path.NextHop2.ToString = "0.0.0.0" OrElse path.NextHopSelf = AdminState.NEVER Then path.NextHop2 = Me.Neighbor : path.NextHopSelf = AdminState.ANY
                             Else
-                                path.dfp.Remove(BgpStatusCode.INTERNAL)
+                                path.StatusCodes.Remove(BgpStatusCode.INTERNAL)
                                 path.NextHop2 = Me.Neighbor
                             End If
-                            If path.dfn = -2147483647 Then path.dfn = Me.DefaultLocalPreference
+                            If path.LocalPreference = -2147483647 Then path.LocalPreference = Me.DefaultLocalPreference
                             addedPaths.Add(path)
                         Else
-                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: route {0}/{1}:{2} from {3} ignored because BGP split-horizon; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.dfl.dfj), Me._instance.LocalAS, message.UpdateId)
+                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: route {0}/{1}:{2} from {3} ignored because BGP split-horizon; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.AsPath.AsNumbers), Me._instance.LocalAS, message.UpdateId)
                         End If
                     Next
                     Me._inboundTable.Add(addedPaths)
@@ -701,7 +701,7 @@ Partial Friend NotInheritable Class BgpPeer
                 If Me._remoteSequence > message.SequenceNumber Then
                     MyBase.OnUpdateMessageReceived(message)
                 Else
-                    If MyBase._debugFlags.Messages Or MyBase._debugFlags.UpdateMessages Then Me._instance.dct.LogDebuggingFormat("BGP: ignored out of order update from peer {0}; received: {1}; expected: {2}", Me.Identifier, message.SequenceNumber, Me._remoteSequence)
+                    If MyBase._debugFlags.Messages Or MyBase._debugFlags.UpdateMessages Then Me._instance.Logger.LogDebuggingFormat("BGP: ignored out of order update from peer {0}; received: {1}; expected: {2}", Me.Identifier, message.SequenceNumber, Me._remoteSequence)
                 End If
             End If
         End SyncLock
