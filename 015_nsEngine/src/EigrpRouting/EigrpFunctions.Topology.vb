@@ -92,7 +92,7 @@ Partial Module EigrpFunctions
                 Dim keys() As String
 
                 For i = 0 To rtr.rtr.eigrp_AS.Count - 1
-                    If rtr.rtr.eigrp_AS(i).dgz = ipv6 Then
+                    If rtr.rtr.eigrp_AS(i).AddressFamily = ipv6 Then
                         tmpcount = 0
                         If rtr.rtr.eigrp_Topology(i).mEigrpRoutes IsNot Nothing Then
                             tmpcount = rtr.rtr.eigrp_Topology(i).mEigrpRoutes.Count
@@ -536,7 +536,7 @@ Partial Module EigrpFunctions
                 Exit Sub
             End If
 
-            If rtr.rtr.eigrp_AS(ProcessID).dgz = Common.ChecksumMode.IPv4 Then
+            If rtr.rtr.eigrp_AS(ProcessID).AddressFamily = Common.ChecksumMode.IPv4 Then
                 If Not Is_Ip_Valid(Destination) Then
                     Exit Sub
                 End If

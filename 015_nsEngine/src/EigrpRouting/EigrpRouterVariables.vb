@@ -23,7 +23,7 @@ Class EigrpInterfaceView : Implements IEigrpInterface
             ' The authentication entry is matched by this process's AS number and address family.
             ' -1 means there is no entry, and the empty string it produces makes the writer skip
             ' the line.
-            Dim mAuthenticationIndex = nsEngine.EigrpAuthentication.GetIndexOfEigrpAuthenticationByAS(mInterface.eigrp_authentication, mRouter.rtr.eigrp_AS(mAsID).dgy, mRouter.rtr.eigrp_AS(mAsID).dgz)
+            Dim mAuthenticationIndex = nsEngine.EigrpAuthentication.GetIndexOfEigrpAuthenticationByAS(mInterface.eigrp_authentication, mRouter.rtr.eigrp_AS(mAsID).ASNumber, mRouter.rtr.eigrp_AS(mAsID).AddressFamily)
 
             If mAuthenticationIndex <> -1 Then
                 Return mInterface.eigrp_authentication(mAuthenticationIndex).keychainName
@@ -35,7 +35,7 @@ Class EigrpInterfaceView : Implements IEigrpInterface
 
     Public ReadOnly Property AuthenticationMode As String Implements IEigrpInterface.AuthenticationMode
         Get
-            Dim mAuthenticationIndex = nsEngine.EigrpAuthentication.GetIndexOfEigrpAuthenticationByAS(mInterface.eigrp_authentication, mRouter.rtr.eigrp_AS(mAsID).dgy, mRouter.rtr.eigrp_AS(mAsID).dgz)
+            Dim mAuthenticationIndex = nsEngine.EigrpAuthentication.GetIndexOfEigrpAuthenticationByAS(mInterface.eigrp_authentication, mRouter.rtr.eigrp_AS(mAsID).ASNumber, mRouter.rtr.eigrp_AS(mAsID).AddressFamily)
 
             If mAuthenticationIndex <> -1 Then
                 Return mInterface.eigrp_authentication(mAuthenticationIndex).hashAlgorithm
@@ -109,7 +109,7 @@ Class EigrpInterfaceView : Implements IEigrpInterface
         Get
             Dim mSummaries As New List(Of String)
 
-            If mRouter.rtr.eigrp_AS(mAsID).dgz = nsEngine.Common.ChecksumMode.IPv4 Then
+            If mRouter.rtr.eigrp_AS(mAsID).AddressFamily = nsEngine.Common.ChecksumMode.IPv4 Then
                 For intCount = 0 To mInterface.eigrp_summaries_count(mAsID) - 1
                     mSummaries.Add(String.Format("{0} {1}", mInterface.eigrp_summaries(mAsID)(intCount).mNetwork, mInterface.eigrp_summaries(mAsID)(intCount).mSubnet))
                 Next
@@ -144,13 +144,13 @@ Class EigrpProcessView : Implements IEigrpProcess
 
     Public ReadOnly Property AddressFamily As nsEngine.Common.ChecksumMode Implements IEigrpProcess.AddressFamily
         Get
-            Return _Router.rtr.eigrp_AS(_AsId).dgz
+            Return _Router.rtr.eigrp_AS(_AsId).AddressFamily
         End Get
     End Property
 
     Public ReadOnly Property AutonomousSystem As Integer Implements IEigrpProcess.AutonomousSystem
         Get
-            Return _Router.rtr.eigrp_AS(_AsId).dgy
+            Return _Router.rtr.eigrp_AS(_AsId).ASNumber
         End Get
     End Property
 

@@ -10,18 +10,16 @@ Namespace EigrpRouting
         ReadOnly Property SummaryComparer() As Generic.IComparer(Of nsEngine.EigrpInterfaceSummaryType)
         ReadOnly Property SummaryFormat() As String
         ' The same members under the names the EIGRP functions use: the AS number (ASNumber, AS_Number,
-        ' as_num, dgy), the address family (ip_version, IpVersion, Type, mode, dgz, AddressFamily,
+        ' as_num), the address family (ip_version, IpVersion, Type, mode, AddressFamily,
         ' AddressFamilyType), the multicast group (multicast_address, DestinationAddress), the
         ' enabled state, the summary order and cover test, and the interface route filter.
         ReadOnly Property ASNumber() As Integer
         ReadOnly Property AS_Number() As Integer
         ReadOnly Property as_num() As Integer
-        ReadOnly Property dgy() As Integer
         ReadOnly Property ip_version() As nsEngine.Common.ChecksumMode
         ReadOnly Property IpVersion() As nsEngine.Common.ChecksumMode
         ReadOnly Property Type() As nsEngine.Common.ChecksumMode
         ReadOnly Property mode() As nsEngine.Common.ChecksumMode
-        ReadOnly Property dgz() As nsEngine.Common.ChecksumMode
         ReadOnly Property AddressFamily() As nsEngine.Common.ChecksumMode
         ReadOnly Property AddressFamilyType() As nsEngine.Common.ChecksumMode
         ReadOnly Property multicast_address() As String

@@ -31,7 +31,7 @@ Friend Class Ipv4Family
     ''' Gets a number that identifies this instance among others of the same routing protocol on a router.
     ''' </summary>
     ''' <returns>The instance number.</returns>
-    Public ReadOnly Property Number() As Integer Implements IRouterConfigurator.Number, IRouterConfigurator.ASNumber, IRouterConfigurator.AS_Number, IRouterConfigurator.as_num, IRouterConfigurator.dgy
+    Public ReadOnly Property Number() As Integer Implements IRouterConfigurator.Number, IRouterConfigurator.ASNumber, IRouterConfigurator.AS_Number, IRouterConfigurator.as_num
         Get
             Return mNumber
         End Get
@@ -41,7 +41,7 @@ Friend Class Ipv4Family
     ''' Gets the network layer protocol that this instance carries.
     ''' </summary>
     ''' <returns>The network layer protocol.</returns>
-    Public ReadOnly Property Version() As Common.ChecksumMode Implements IRouterConfigurator.Version, IRouterConfigurator.ip_version, IRouterConfigurator.IpVersion, IRouterConfigurator.Type, IRouterConfigurator.mode, IRouterConfigurator.dgz, IRouterConfigurator.AddressFamily, IRouterConfigurator.AddressFamilyType
+    Public ReadOnly Property Version() As Common.ChecksumMode Implements IRouterConfigurator.Version, IRouterConfigurator.ip_version, IRouterConfigurator.IpVersion, IRouterConfigurator.Type, IRouterConfigurator.mode, IRouterConfigurator.AddressFamily, IRouterConfigurator.AddressFamilyType
         Get
             Return Common.ChecksumMode.IPv4
         End Get

@@ -27,7 +27,7 @@ Friend Class Ipv6Family
 
 #Region "Properties"
 
-    Public ReadOnly Property Version() As Common.ChecksumMode Implements IRouterConfigurator.Version, IRouterConfigurator.ip_version, IRouterConfigurator.IpVersion, IRouterConfigurator.Type, IRouterConfigurator.mode, IRouterConfigurator.dgz, IRouterConfigurator.AddressFamily, IRouterConfigurator.AddressFamilyType
+    Public ReadOnly Property Version() As Common.ChecksumMode Implements IRouterConfigurator.Version, IRouterConfigurator.ip_version, IRouterConfigurator.IpVersion, IRouterConfigurator.Type, IRouterConfigurator.mode, IRouterConfigurator.AddressFamily, IRouterConfigurator.AddressFamilyType
         Get
             Return Common.ChecksumMode.IPv6
         End Get
@@ -56,7 +56,7 @@ Friend Class Ipv6Family
 
 #End Region
 
-    Public ReadOnly Property Number() As Integer Implements IRouterConfigurator.Number, IRouterConfigurator.ASNumber, IRouterConfigurator.AS_Number, IRouterConfigurator.as_num, IRouterConfigurator.dgy
+    Public ReadOnly Property Number() As Integer Implements IRouterConfigurator.Number, IRouterConfigurator.ASNumber, IRouterConfigurator.AS_Number, IRouterConfigurator.as_num
         Get
             Return mNumber
         End Get
