@@ -75,10 +75,10 @@ Namespace Logging
 
             Dim NTP_string As String
 
-            ' Only an unset clock whose Ntp.dns equals 16 gets a leading "*". Every other case
+            ' Only an unset clock whose Ntp.Stratum equals 16 gets a leading "*". Every other case
             ' returns the timestamp unchanged.
             If (Not Me._device.Clock.clock_is_set) Then
-                If Me._device.Ntp.dns = 16 Then
+                If Me._device.Ntp.Stratum = 16 Then
                     NTP_string = "*" & dateStringFinal
                 Else
                     NTP_string = dateStringFinal

@@ -34,17 +34,12 @@ Namespace NtpClient
         Public Property TrustedKeys As List(Of Integer)
         Public Property Servers As List(Of PeerAssociation)
         Public Property IsMaster As Boolean
-        Public Property Stratum As Integer = 16
-        Public Property ReferenceId As IIPAddress = New IPv4Address("127.127.1.1")
-        Public Property Uptime As Integer
         ''' <summary>
         ''' The stratum the device's clock runs at; 16 means unsynchronized.
         ''' </summary>
-        Public ReadOnly Property dns As Integer
-            Get
-                Return Stratum
-            End Get
-        End Property
+        Public Property Stratum As Integer = 16
+        Public Property ReferenceId As IIPAddress = New IPv4Address("127.127.1.1")
+        Public Property Uptime As Integer
         Public Sub New()
             TrustedKeys = New List(Of Integer)
             AuthenticationKeys = New List(Of AuthenticationKey)
