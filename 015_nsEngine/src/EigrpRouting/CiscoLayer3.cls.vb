@@ -24,7 +24,7 @@ Partial Friend Module EigrpFunctions
     ''' </summary>
     ''' <param name="parameters">EIGRP packet parameters.</param>
     Public Sub SetDefaultParameters(ByRef parameters As nsEngine.global.EigrpPacketParameters)
-        ' These weights reduce CalculateEigrpMetric2 to 256 * (bandwidth + delay).
+        ' These weights reduce CalculateEigrpMetric to 256 * (bandwidth + delay).
         parameters.mK1 = DefaultMetricWeight
         parameters.mK2 = 0
         parameters.mK3 = DefaultMetricWeight
@@ -92,7 +92,7 @@ Partial Friend Module EigrpFunctions
     ''' <param name="delay">Delay.</param>
     ''' <param name="reliability">Reliability.</param>
     ''' <returns>The composite metric, or 2147483468 in case of failure.</returns>
-    Public Function CalculateEigrpMetric2(ByVal k1 As Integer, ByVal k2 As Integer, ByVal k3 As Integer, ByVal k4 As Integer, ByVal k5 As Integer, ByVal bandwidth As Integer, ByVal load As Integer, ByVal delay As Integer, ByVal reliability As Integer) As Integer
+    Public Function CalculateEigrpMetric(ByVal k1 As Integer, ByVal k2 As Integer, ByVal k3 As Integer, ByVal k4 As Integer, ByVal k5 As Integer, ByVal bandwidth As Integer, ByVal load As Integer, ByVal delay As Integer, ByVal reliability As Integer) As Integer
         Dim metric As Integer
         Try
             ' A load of 256 would make the K2 divisor 256 - load zero; clamping to 255 leaves a
@@ -271,7 +271,7 @@ L0:
     ''' <param name="router">Router type variables.</param>
     ''' <param name="asIndex">EIGRP AS identification.</param>
     ''' <returns>List of EIGRP neighbors who triggered the query for routes or empty list if failure.</returns>
-    Private Function GetListOfNeighborsForReplies2(ByRef router As nsEngine.global.router_type, ByVal asIndex As Integer) As IList(Of String)
+    Private Function GetListOfNeighborsForReplies(ByRef router As nsEngine.global.router_type, ByVal asIndex As Integer) As IList(Of String)
         Try
             Dim queryOrigins As New List(Of String)
             For routeIndex = 0 To router.rtr.eigrp_Topology(asIndex).mEigrpRoutes.Count - 1
@@ -296,7 +296,7 @@ L0:
     ''' <param name="router">Router type variables.</param>
     ''' <param name="asIndex">AS Index.</param>
     ''' <returns>List of EIGRP IP routes for Query, Nothing if there are none or in case of failure.</returns>
-    Private Function GetRoutesForEigrpQuery2(ByRef router As nsEngine.global.router_type, ByVal asIndex As Integer) As nsEngine.global.EigrpIPRoute()
+    Private Function GetRoutesForEigrpQuery(ByRef router As nsEngine.global.router_type, ByVal asIndex As Integer) As nsEngine.global.EigrpIPRoute()
         Try
             If router.rtr.eigrp_Topology(asIndex).mEigrpRoutes Is Nothing Then Return Nothing
             If router.rtr.eigrp_Topology(asIndex).mEigrpRoutes.Count > 0 Then
@@ -372,7 +372,7 @@ L0:
     ''' <param name="asIndex">EIGRP AS identification.</param>
     ''' <param name="queryOrigin">Route's QueryOrigin.</param>
     ''' <returns>EIGRP routes for Reply for neighbor EIGRP peers who triggered the query for routes, Nothing if there are none or in case of failure.</returns>
-    Private Function GetRoutesForEigrpReply2(ByRef router As nsEngine.global.router_type, ByVal asIndex As Integer, ByVal queryOrigin As String) As nsEngine.global.EigrpIPRoute()
+    Private Function GetRoutesForEigrpReply(ByRef router As nsEngine.global.router_type, ByVal asIndex As Integer, ByVal queryOrigin As String) As nsEngine.global.EigrpIPRoute()
         Try
             If router.rtr.eigrp_Topology(asIndex).mEigrpRoutes Is Nothing Then Return Nothing
             If router.rtr.eigrp_Topology(asIndex).mEigrpRoutes.Count > 0 Then
@@ -420,7 +420,7 @@ L0:
     ''' <param name="asIndex">EIGRP AS identification.</param>
     ''' <param name="onlyNewRoutes">Indicate if only new routes are taken.</param>
     ''' <returns>List of EIGRP IP routes for Update, Nothing if there are none or in case of failure.</returns>
-    Public Function GetRoutesForEigrpUpdate2(ByRef router As nsEngine.global.router_type, ByVal asIndex As Integer, Optional ByVal onlyNewRoutes As Boolean = False) As nsEngine.global.EigrpIPRoute()
+    Public Function GetRoutesForEigrpUpdate(ByRef router As nsEngine.global.router_type, ByVal asIndex As Integer, Optional ByVal onlyNewRoutes As Boolean = False) As nsEngine.global.EigrpIPRoute()
         Try
             If router.rtr.eigrp_Topology(asIndex).mEigrpRoutes Is Nothing Then Return Nothing
             If router.rtr.eigrp_Topology(asIndex).mEigrpRoutes.Count > 0 Then
@@ -468,7 +468,7 @@ L0:
     ''' <param name="routes">EIGRP IP route array.</param>
     ''' <param name="blockChangedRoutes">Indicate if routes that are left out are still sent as unreachable.</param>
     ''' <returns>List of EIGRP IP routes for Update of the interface or Nothing in case of failure.</returns>
-    Public Function GetRoutesForEigrpUpdateInterface2(ByRef router As nsEngine.global.router_type, ByVal interfaceIndex As Integer, ByVal asIndex As Integer, ByRef routes As nsEngine.global.EigrpIPRoute(), Optional ByVal blockChangedRoutes As Boolean = False) As nsEngine.global.EigrpIPRoute()
+    Public Function GetRoutesForEigrpUpdateInterface(ByRef router As nsEngine.global.router_type, ByVal interfaceIndex As Integer, ByVal asIndex As Integer, ByRef routes As nsEngine.global.EigrpIPRoute(), Optional ByVal blockChangedRoutes As Boolean = False) As nsEngine.global.EigrpIPRoute()
         Dim strDestClassNetwork As String = String.Empty
         Try
             'set next-hop-self
@@ -506,7 +506,7 @@ L0:
                     ' mLocalIsManualSummary passes. On an interface that does not summarize it,
                     ' manual summaries are dropped and the components pass.
                     If router.rtr.eigrp_summarizing(asIndex) Then
-                        If IsInterfaceSummarizingRoute2(router, interfaceIndex, asIndex, routes(routeIndex)) Then
+                        If IsInterfaceSummarizingRoute(router, interfaceIndex, asIndex, routes(routeIndex)) Then
                             If Not routes(routeIndex).mLocalIsManualSummary Then includeRoute = False
                         Else
                             If routes(routeIndex).mLocalIsManualSummary Then includeRoute = False
@@ -533,7 +533,7 @@ L0:
                                 ' above for this route. Otherwise it is computed here, so the
                                 ' variable never carries a value left over from an earlier route.
                                 If iDestClass <> iInterfaceClass Then strDestClassNetwork = nsEngine.ip_routines.get_classful_network(routes(routeIndex).mDestination)
-                                If GetIndexOfRouteInCollection2(router.rtr.eigrp_Topology(asIndex).mEigrpRoutes, strDestClassNetwork, sMask(iDestClass)) <> -1 AndAlso Not routes(routeIndex).mLocalViaInterfaces(0) = "Null0" AndAlso (routes(routeIndex).mDestination <> strDestClassNetwork Or routes(routeIndex).mDestinationSubnet <> sMask(iDestClass)) Then includeRoute = False
+                                If GetIndexOfRouteInCollection(router.rtr.eigrp_Topology(asIndex).mEigrpRoutes, strDestClassNetwork, sMask(iDestClass)) <> -1 AndAlso Not routes(routeIndex).mLocalViaInterfaces(0) = "Null0" AndAlso (routes(routeIndex).mDestination <> strDestClassNetwork Or routes(routeIndex).mDestinationSubnet <> sMask(iDestClass)) Then includeRoute = False
                             Else
                                 'skip connected interface net
                                 If routes(routeIndex).mLocalViaInterfaces(0) = "Null0" Then includeRoute = False
@@ -592,10 +592,10 @@ L0:
     Public Sub BroadcastEigrpPacket3(ByRef router As nsEngine.global.router_type, ByVal packetType As String, Optional ByVal unicast As Boolean = False)
         Try
             If router.rtr.eigrp_AS Is Nothing Then Exit Sub
-            ' BroadcastEigrpPacketAS3 catches its own exceptions, so a failure in one AS does not
+            ' BroadcastEigrpPacketAS catches its own exceptions, so a failure in one AS does not
             ' stop the others.
             For asIndex As Integer = 0 To router.rtr.eigrp_AS.Count - 1
-                BroadcastEigrpPacketAS3(router, asIndex, packetType, unicast, "")
+                BroadcastEigrpPacketAS(router, asIndex, packetType, unicast, "")
             Next
         Catch ex As Exception
             nsEngine.Common.NetSimLogError("Eigrp::BroadcastEigrpPacket(...)", ex.ToString)
@@ -610,7 +610,7 @@ L0:
     ''' <param name="packetType">EIGRP packet type.</param>
     ''' <param name="unicast">Indicate if the packet is only sent to known neighbors.</param>
     ''' <param name="unicastNeighbors">Send the Unicast only to neighbor of this list.</param>
-    Public Sub BroadcastEigrpPacketAS3(ByRef router As nsEngine.global.router_type, ByVal asIndex As Integer, ByVal packetType As String, Optional ByVal unicast As Boolean = False, Optional ByVal unicastNeighbors As String = "")
+    Public Sub BroadcastEigrpPacketAS(ByRef router As nsEngine.global.router_type, ByVal asIndex As Integer, ByVal packetType As String, Optional ByVal unicast As Boolean = False, Optional ByVal unicastNeighbors As String = "")
         Try
             If router.rtr.eigrp_AS Is Nothing Then Exit Sub
             ' Indexes past the end are ignored quietly. A negative index throws and is logged by
@@ -622,11 +622,11 @@ L0:
                 If router.rtr.eigrp_running_router_id(asIndex) Is Nothing OrElse Not router.rtr.eigrp_AS(asIndex).IsEnabled Then Exit Sub
             End If
             ' And evaluates both sides, so eigrp_neighbors(asIndex) is read even for broadcasts.
-            ' This exit comes before GetRoutesForEigrpUpdate2, which is where IsNew is otherwise
+            ' This exit comes before GetRoutesForEigrpUpdate, which is where IsNew is otherwise
             ' cleared for updates.
             If unicast And router.rtr.eigrp_neighbors(asIndex).Count = 0 Then
                 If packetType = "UPDATE" Then
-                    ClearNewRouteFlags2(router, asIndex)
+                    ClearNewRouteFlags(router, asIndex)
                 End If
                 Exit Sub
             End If
@@ -641,10 +641,10 @@ L0:
                 ' Taking only new routes clears their IsNew flag, and taking Query routes marks
                 ' them QuerySent, before the empty check below. Both changes stay even when
                 ' nothing is sent.
-                packet.mRoutes = GetRoutesForEigrpUpdate2(router, asIndex, True)
+                packet.mRoutes = GetRoutesForEigrpUpdate(router, asIndex, True)
             ElseIf packetType = "QUERY" Then
                 packet = GetEigrpQueryPacket2(router, asIndex)
-                packet.mRoutes = GetRoutesForEigrpQuery2(router, asIndex)
+                packet.mRoutes = GetRoutesForEigrpQuery(router, asIndex)
             Else
                 nsEngine.Common.NetSimLogError("BroadcastEigrpPacketAS(...)", "Unsupported EIGRP packet type.")
                 Exit Sub

@@ -5,7 +5,7 @@ Imports Api
 Namespace EigrpRouting
   Partial Friend Module EigrpFunctions
 
-    Private Function IsInterfaceSummarizingRoute2(ByRef router As router_type, ByVal interfaceIndex As Integer, ByVal asIndex As Integer, ByRef route As EigrpIPRoute) As Boolean
+    Private Function IsInterfaceSummarizingRoute(ByRef router As router_type, ByVal interfaceIndex As Integer, ByVal asIndex As Integer, ByRef route As EigrpIPRoute) As Boolean
       Try
         ' An invalid AS index counts as not summarizing. Any exception is logged and also yields
         ' False.
@@ -41,7 +41,7 @@ Namespace EigrpRouting
       End Try
     End Function
 
-    Private Sub VerifyRouteArraySize2(ByVal size As Integer, ByRef routes As EigrpIPRoute())
+    Private Sub VerifyRouteArraySize(ByVal size As Integer, ByRef routes As EigrpIPRoute())
       Try
         Dim currentSize As Integer
         ' A Nothing array counts as size zero, matching the resize below, which turns size zero

@@ -117,7 +117,7 @@ ContinueIpProcess:
         End If
 
         ' Packets are processed only on interfaces running this AS that are not passive.
-        If router.interface(interfaceIndex).eigrp_running(indexOfEigrpAS) = True AndAlso Not IsEigrpInterfacePassive2(router, interfaceIndex, indexOfEigrpAS) Then
+        If router.interface(interfaceIndex).eigrp_running(indexOfEigrpAS) = True AndAlso Not IsEigrpInterfacePassive(router, interfaceIndex, indexOfEigrpAS) Then
         Else
             Exit Sub
         End If
@@ -228,7 +228,7 @@ ContinueIpProcess:
 
             ' One UPDATE is sent after all newly covered interfaces are up.
             If activated Then
-                BroadcastEigrpPacketAS3(router, indexOfEigrpAS, "UPDATE", True, "")
+                BroadcastEigrpPacketAS(router, indexOfEigrpAS, "UPDATE", True, "")
             End If
 
             Exit Sub
@@ -370,8 +370,8 @@ NextStep:
             Next
 
             ' QUERY then UPDATE are broadcast once, after all affected interfaces are handled.
-            BroadcastEigrpPacketAS3(router, asIndex, "QUERY", True, "")
-            BroadcastEigrpPacketAS3(router, asIndex, "UPDATE", True, "")
+            BroadcastEigrpPacketAS(router, asIndex, "QUERY", True, "")
+            BroadcastEigrpPacketAS(router, asIndex, "UPDATE", True, "")
 
         Catch ex As Exception
             NetSimLogError("remove_eigrp_network(...)", ex.ToString)
@@ -394,7 +394,7 @@ NextStep:
         Next
 
         If activated Then
-            BroadcastEigrpPacketAS3(router, asIndex, "UPDATE", True, "")
+            BroadcastEigrpPacketAS(router, asIndex, "UPDATE", True, "")
         End If
 
     End Sub
@@ -440,7 +440,7 @@ NextStep:
     ''' process takes no packets and EnableAutoSummary brings the interfaces up again.
     ''' </summary>
     Public Sub StopEigrpProcess(ByRef router As nsEngine.global.router_type, ByVal asIndex As Integer)
-        BroadcastEigrpPacketAS3(router, asIndex, "GOODBYE", False, "")
+        BroadcastEigrpPacketAS(router, asIndex, "GOODBYE", False, "")
 
         For k As Integer = 1 To router.number_of_Created_Interfaces + router.number_of_interfaces
             If router.interface(k).eigrp_running(asIndex) Then InterfaceDownAS(router, k, asIndex, False)
@@ -462,7 +462,7 @@ NextStep:
 
                 If router.rtr.eigrp_running_router_id(asIndex) IsNot Nothing AndAlso router.rtr.eigrp_AS(asIndex).enabled Then
                     InterfaceUpAS(router, interfaceIndex, asIndex, False)
-                    BroadcastEigrpPacketAS3(router, asIndex, "UPDATE", True, "")
+                    BroadcastEigrpPacketAS(router, asIndex, "UPDATE", True, "")
                 End If
             End If
         End If
@@ -533,8 +533,8 @@ NextStep:
 
                 SendPacketOutOfDevice(router, interfaceIndex, eth)
                 InterfaceDownAS(router, interfaceIndex, asIndex, False, "interface")
-                BroadcastEigrpPacketAS3(router, asIndex, "QUERY", True, "")
-                BroadcastEigrpPacketAS3(router, asIndex, "UPDATE", True, "")
+                BroadcastEigrpPacketAS(router, asIndex, "QUERY", True, "")
+                BroadcastEigrpPacketAS(router, asIndex, "UPDATE", True, "")
             End If
         End If
 
@@ -695,7 +695,7 @@ NextStep:
                             ' The expired neighbor is still intact at index j here, because
                             ' compaction only writes to indices below j once an entry has expired.
                             NeighborDown(router, i, j, False)
-                            SendEigrpPacket3(router, j, i, "GOODBYE", router.rtr.eigrp_neighbors(i)(j).ip_Address)
+                            SendEigrpPacket(router, j, i, "GOODBYE", router.rtr.eigrp_neighbors(i)(j).ip_Address)
                         Else
                             ' Survivors are copied down by the number of expired entries seen so
                             ' far, so the list stays contiguous. For example, with neighbors A, B,
@@ -710,13 +710,13 @@ NextStep:
                         For e As Integer = 1 To expiredCount
                             router.rtr.eigrp_neighbors(i).RemoveAt(router.rtr.eigrp_neighbors(i).Count - 1)
                         Next
-                        BroadcastEigrpPacketAS3(router, i, "QUERY", True, "")
-                        BroadcastEigrpPacketAS3(router, i, "UPDATE", True, "")
+                        BroadcastEigrpPacketAS(router, i, "QUERY", True, "")
+                        BroadcastEigrpPacketAS(router, i, "UPDATE", True, "")
                     End If
 
                     ' With no neighbors left for this AS, its active routes are removed.
                     If router.rtr.eigrp_neighbors(i).Count = 0 Then
-                        RemoveActiveRoutesAS2(router, i)
+                        RemoveActiveRoutesAS(router, i)
                     End If
                 Next
             End If

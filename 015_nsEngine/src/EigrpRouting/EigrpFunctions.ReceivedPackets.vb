@@ -294,7 +294,7 @@ Partial Module EigrpFunctions
                 End If
 
 
-                ProcessReceivedRoutes2(Router, interface_id, EigrpAS, packet, neighbor_ip)
+                ProcessReceivedRoutes(Router, interface_id, EigrpAS, packet, neighbor_ip)
 
                 ' The neighbor's sequence is stored only after its routes have been processed.
                 Router.rtr.eigrp_neighbors(EigrpAS)(neighborIndex).sequenceNumber = packet.mSequence
@@ -305,15 +305,15 @@ Partial Module EigrpFunctions
                 ' not confirmed the latest update, so the ACK also carries an UPDATE. Otherwise a
                 ' bare ACK is enough.
                 If Router.rtr.eigrp_neighbors(EigrpAS)(neighborIndex).lastAck <> Router.rtr.eigrp_Topology(EigrpAS).mSequence Then
-                    SendEigrpPacket3(Router, neighborIndex, EigrpAS, "UPDATE/ACK", neighbor_ip)
+                    SendEigrpPacket(Router, neighborIndex, EigrpAS, "UPDATE/ACK", neighbor_ip)
                 Else
-                    SendEigrpPacket3(Router, neighborIndex, EigrpAS, "ACK", neighbor_ip)
+                    SendEigrpPacket(Router, neighborIndex, EigrpAS, "ACK", neighbor_ip)
                 End If
 
-                BroadcastEigrpPacketAS3(Router, EigrpAS, "QUERY", True, neighbor_ip)
+                BroadcastEigrpPacketAS(Router, EigrpAS, "QUERY", True, neighbor_ip)
 
                 ' A second UPDATE is broadcast only when this update produced new routes.
-                If (IsNewRoutes2(Router, EigrpAS)) Then BroadcastEigrpPacketAS3(Router, EigrpAS, "UPDATE", True, "")
+                If (IsNewRoutes(Router, EigrpAS)) Then BroadcastEigrpPacketAS(Router, EigrpAS, "UPDATE", True, "")
 
             End If
 
@@ -335,7 +335,7 @@ Partial Module EigrpFunctions
             Router.interface(interface_id).EigrpTraffic(EigrpAS).AddReceivedHello()
 
             If (Router.DebugEigrp.mPacketHello Or debug) Then
-                LogMessages(Router, GetReceivedDebugEigrpHelloMessage2(Router, interface_id, packet, neighbor_ip))
+                LogMessages(Router, GetReceivedDebugEigrpHelloMessage(Router, interface_id, packet, neighbor_ip))
             End If
 
             If (AreParametersEqual(Router.rtr.eigrp_metric_parameters(EigrpAS), packet.mParameters)) Then
@@ -394,7 +394,7 @@ Partial Module EigrpFunctions
                         ' and the topology sequence advanced, in place of sending another UPDATE.
                         Router.rtr.eigrp_Topology(EigrpAS).mSequence += 1
                     Else
-                        SendEigrpPacket3(Router, temp_index, EigrpAS, "UPDATE", neighbor_ip)
+                        SendEigrpPacket(Router, temp_index, EigrpAS, "UPDATE", neighbor_ip)
                     End If
                 Else
                     ' A hello from a known neighbor only refreshes its last-heard time, which
@@ -437,14 +437,14 @@ Partial Module EigrpFunctions
                             ' moved down, so dropping it keeps the survivors in their order.
                             Router.rtr.eigrp_neighbors(EigrpAS).RemoveAt(Router.rtr.eigrp_neighbors(EigrpAS).Count - 1)
                             If Router.rtr.eigrp_neighbors(EigrpAS).Count = 0 Then
-                                RemoveActiveRoutesAS2(Router, EigrpAS)
+                                RemoveActiveRoutesAS(Router, EigrpAS)
                             End If
 
                             If Router.rtr.eigrp_neighbors(EigrpAS).Count = 0 Then
                                 Router.rtr.eigrp_neighbors(EigrpAS).Clear()
                             Else
-                                BroadcastEigrpPacketAS3(Router, EigrpAS, "QUERY", True, "")
-                                BroadcastEigrpPacketAS3(Router, EigrpAS, "UPDATE", True, "")
+                                BroadcastEigrpPacketAS(Router, EigrpAS, "QUERY", True, "")
+                                BroadcastEigrpPacketAS(Router, EigrpAS, "UPDATE", True, "")
                             End If
                         End If
                     End If
@@ -513,14 +513,14 @@ Partial Module EigrpFunctions
                     If count > 0 Then
                         Router.rtr.eigrp_neighbors(EigrpAS).RemoveAt(Router.rtr.eigrp_neighbors(EigrpAS).Count - 1)
                         If Router.rtr.eigrp_neighbors(EigrpAS).Count = 0 Then
-                            RemoveActiveRoutesAS2(Router, EigrpAS)
+                            RemoveActiveRoutesAS(Router, EigrpAS)
                         End If
 
                         If Router.rtr.eigrp_neighbors(EigrpAS).Count = 0 Then
                             Router.rtr.eigrp_neighbors(EigrpAS).Clear()
                         Else
-                            BroadcastEigrpPacketAS3(Router, EigrpAS, "QUERY", True, "")
-                            BroadcastEigrpPacketAS3(Router, EigrpAS, "UPDATE", True, "")
+                            BroadcastEigrpPacketAS(Router, EigrpAS, "QUERY", True, "")
+                            BroadcastEigrpPacketAS(Router, EigrpAS, "UPDATE", True, "")
                         End If
                     End If
                 End If
@@ -554,7 +554,7 @@ Partial Module EigrpFunctions
                 Router.rtr.eigrp_neighbors(EigrpAS)(neighborIndex).sequenceNumber = packet.mSequence
 
                 ' send ack in response
-                SendEigrpPacket3(Router, neighborIndex, EigrpAS, "ACK", neighbor_ip)
+                SendEigrpPacket(Router, neighborIndex, EigrpAS, "ACK", neighbor_ip)
 
                 ' send a reply in response to query
                 Dim reply_packet As nsEngine.global.EigrpPacket = GetEigrpReplyPacket2(Router, EigrpAS)
@@ -583,7 +583,7 @@ Partial Module EigrpFunctions
                 For routesCount As Integer = 0 To packet.mRoutesCount - 1
                     Dim ok As Boolean = True
                     Dim removeEntry As Boolean = False
-                    Dim routeIndex As Integer = GetIndexOfEigrpTopologyRoute2(Router, EigrpAS, packet.mRoutes(routesCount).mDestination, packet.mRoutes(routesCount).mDestinationSubnet)
+                    Dim routeIndex As Integer = GetIndexOfEigrpTopologyRoute(Router, EigrpAS, packet.mRoutes(routesCount).mDestination, packet.mRoutes(routesCount).mDestinationSubnet)
                     If (routeIndex >= 0) Then
                         Dim topology_temp As EigrpRoute = Router.rtr.eigrp_Topology(EigrpAS).mEigrpRoutes(routeIndex)
 
@@ -645,8 +645,8 @@ Partial Module EigrpFunctions
                     End If
                 Next
                 If (reply_packet.mRoutesCount > 0) Then
-                    VerifyRouteArraySize2(reply_packet.mRoutesCount, reply_packet.mRoutes)
-                    reply_packet.mRoutes = GetRoutesForEigrpUpdateInterface2(Router, interface_id, EigrpAS, reply_packet.mRoutes, True)
+                    VerifyRouteArraySize(reply_packet.mRoutesCount, reply_packet.mRoutes)
+                    reply_packet.mRoutes = GetRoutesForEigrpUpdateInterface(Router, interface_id, EigrpAS, reply_packet.mRoutes, True)
 
                     ' The per-interface filter may return Nothing, and then the reply goes out
                     ' with zero routes.
@@ -661,10 +661,10 @@ Partial Module EigrpFunctions
                 End If
 
                 ' add query because the route is in active state
-                BroadcastEigrpPacketAS3(Router, EigrpAS, "QUERY", True, neighbor_ip)
+                BroadcastEigrpPacketAS(Router, EigrpAS, "QUERY", True, neighbor_ip)
 
                 ' add update because the route is in active state
-                BroadcastEigrpPacketAS3(Router, EigrpAS, "UPDATE", True, "")
+                BroadcastEigrpPacketAS(Router, EigrpAS, "UPDATE", True, "")
 
             End If
 

@@ -48,7 +48,7 @@ Partial Module EigrpFunctions
 
                 ' Look for the best route so far
                 network = summary.mNetwork
-                Dim subnetIndex As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, network, subnetMask)
+                Dim subnetIndex As Integer = GetIndexOfEigrpTopologyRoute(router, asIndex, network, subnetMask)
                 ' A topology summary is added only when no entry for this network and mask exists
                 ' yet.
                 If subnetIndex = -1 Then
@@ -62,11 +62,11 @@ Partial Module EigrpFunctions
                                 ' skipped just above.
                                 If router.rtr.eigrp_AS(asIndex).CountMatches(current.subnet) > router.rtr.eigrp_AS(asIndex).CountMatches(subnetMask) Then ' a candidate
                                     If router.rtr.eigrp_AS(asIndex).MatchesWildcard(current.network, network, wildcard) Then ' insert summary route
-                                        ' One candidate is enough here. AddSummaryRoute2 scans the
+                                        ' One candidate is enough here. AddSummaryRoute scans the
                                         ' table again to pick the best route and also requires
                                         ' code "P", so a candidate found here may still add
                                         ' nothing.
-                                        AddSummaryRoute2(router.rtr.eigrp_AS(asIndex), router.rtr.eigrp_Topology(asIndex), network, subnetMask, wildcard, False)
+                                        AddSummaryRoute(router.rtr.eigrp_AS(asIndex), router.rtr.eigrp_Topology(asIndex), network, subnetMask, wildcard, False)
                                         Exit For
                                     End If
                                 End If
@@ -127,7 +127,7 @@ Partial Module EigrpFunctions
                 InterfaceDownAS(router, interfaceIndex, asIndex, True, "summary")
 
                 ' Look for the best route so far
-                Dim subnetIndex As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, network, subnetMask)
+                Dim subnetIndex As Integer = GetIndexOfEigrpTopologyRoute(router, asIndex, network, subnetMask)
                 If subnetIndex <> -1 Then
                     ' Removes the entry only when it is a summary, so a learned route with the
                     ' same network and mask is kept.
@@ -143,7 +143,7 @@ Partial Module EigrpFunctions
         End Try
     End Sub
 
-    Private Sub AddSummaryRoute2(ByVal config As IRouterConfigurator, ByRef topology As nsEngine.Global.EigrpTopologyTableType, ByVal network As String, ByVal subnetMask As String, ByVal wildcard As String, Optional ByVal isAutoSummary As Boolean = True)
+    Private Sub AddSummaryRoute(ByVal config As IRouterConfigurator, ByRef topology As nsEngine.Global.EigrpTopologyTableType, ByVal network As String, ByVal subnetMask As String, ByVal wildcard As String, Optional ByVal isAutoSummary As Boolean = True)
         Try
             If topology.mEigrpRoutes IsNot Nothing Then
                 Dim bestIndex As Integer
@@ -230,8 +230,8 @@ Partial Module EigrpFunctions
                                 End If
                                 If index >= 0 And index <= 2 Then
                                     ' Check if summary exists
-                                    If GetIndexOfEigrpTopologyRoute2(router, asIndex, classfulNetwork, masks(index)) = -1 Then
-                                        AddSummaryRoute2(router.rtr.eigrp_AS(asIndex), router.rtr.eigrp_Topology(asIndex), classfulNetwork, masks(index), wildcards(index), True)
+                                    If GetIndexOfEigrpTopologyRoute(router, asIndex, classfulNetwork, masks(index)) = -1 Then
+                                        AddSummaryRoute(router.rtr.eigrp_AS(asIndex), router.rtr.eigrp_Topology(asIndex), classfulNetwork, masks(index), wildcards(index), True)
                                     End If
                                 End If
                                 ' With exactly two classful networks, the other one is summarized
@@ -247,8 +247,8 @@ Partial Module EigrpFunctions
                                     index = Asc(nsEngine.ip_routines.Return_Class(classfulNetwork)) - Asc("A"c)
                                     If index >= 0 And index <= 2 Then
                                         ' Check if summary exists
-                                        If GetIndexOfEigrpTopologyRoute2(router, asIndex, classfulNetwork, masks(index)) = -1 Then
-                                            AddSummaryRoute2(router.rtr.eigrp_AS(asIndex), router.rtr.eigrp_Topology(asIndex), classfulNetwork, masks(index), wildcards(index), True)
+                                        If GetIndexOfEigrpTopologyRoute(router, asIndex, classfulNetwork, masks(index)) = -1 Then
+                                            AddSummaryRoute(router.rtr.eigrp_AS(asIndex), router.rtr.eigrp_Topology(asIndex), classfulNetwork, masks(index), wildcards(index), True)
                                         End If
                                     End If
                                 End If
@@ -266,11 +266,11 @@ Partial Module EigrpFunctions
                         Dim nt As String = router.interface(npx).eigrp_summaries(asIndex)(m1).mNetwork
                         Dim nst As String = router.interface(npx).eigrp_summaries(asIndex)(m1).mSubnet
                         Dim nsw As String = router.interface(npx).eigrp_summaries(asIndex)(m1).mWildcard
-                        Dim ra As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, nt, nst)
+                        Dim ra As Integer = GetIndexOfEigrpTopologyRoute(router, asIndex, nt, nst)
                         If ra = -1 Then
                             If router.rtr.eigrp_AS(asIndex).CountMatches(nst) < router.rtr.eigrp_AS(asIndex).CountMatches(router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).subnet) Then
                                 If router.rtr.eigrp_AS(asIndex).MatchesWildcard(router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).network, nt, nsw) = True Then
-                                    AddSummaryRoute2(router.rtr.eigrp_AS(asIndex), router.rtr.eigrp_Topology(asIndex), nt, nst, nsw, False)
+                                    AddSummaryRoute(router.rtr.eigrp_AS(asIndex), router.rtr.eigrp_Topology(asIndex), nt, nst, nsw, False)
                                 End If
                             End If
                         End If
@@ -312,7 +312,7 @@ Partial Module EigrpFunctions
                                     index = Asc(router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).ClassCode) - Asc("A"c)
                                 End If
                                 If index >= 0 And index <= 2 Then
-                                    Dim subnetIndex As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, classfulNetwork, masks(index))
+                                    Dim subnetIndex As Integer = GetIndexOfEigrpTopologyRoute(router, asIndex, classfulNetwork, masks(index))
                                     ' Skips the case where the lost route is itself the classful
                                     ' summary.
                                     If subnetIndex <> -1 AndAlso subnetIndex <> routeIndex Then
@@ -362,7 +362,7 @@ Partial Module EigrpFunctions
                                     index = -1
                                     index = Asc(nsEngine.ip_routines.Return_Class(classfulNetwork)) - Asc("A"c)
                                     If index >= 0 And index <= 2 Then
-                                        Dim otherIndex As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, classfulNetwork, masks(index))
+                                        Dim otherIndex As Integer = GetIndexOfEigrpTopologyRoute(router, asIndex, classfulNetwork, masks(index))
                                         If otherIndex <> -1 Then
                                             ' Only a summary entry is touched; a real route with
                                             ' the same network and mask keeps its link.
@@ -384,7 +384,7 @@ Partial Module EigrpFunctions
                         Dim nst As String = router.interface(npx).eigrp_summaries(asIndex)(m1).mSubnet
                         Dim nsw As String = router.interface(npx).eigrp_summaries(asIndex)(m1).mWildcard
 
-                        Dim ra As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, nt, nst)
+                        Dim ra As Integer = GetIndexOfEigrpTopologyRoute(router, asIndex, nt, nst)
                         If ra <> -1 Then
                             Dim mLinks As nsEngine.LongCollection
                             mLinks = GetRouteIndexesCoveredBy(router.rtr.eigrp_Topology(asIndex).mEigrpRoutes, nt, nst, nsw)
@@ -415,11 +415,11 @@ Partial Module EigrpFunctions
                     Dim match As Boolean
                     match = routeMap.ApplyToUpdate(currentInfo.Route)
                     If match = True And currentInfo.Redistributed = False Then
-                        AddRouteToEigrpTopologyTable2(router, currentInfo.LegacyRoute.outgoing_interface_number, asIndex, "Redistributed", "External", "0.0.0.0", currentInfo.Route.Delay, currentInfo.Route.Metric, currentInfo.Route.Mtu, 0, currentInfo.Route.Reliability, currentInfo.Route.Load, currentInfo.Route.NetworkAddress.Address.ToString, currentInfo.Route.NetworkAddress.Mask.ToString_Renamed(), nsEngine.Common.ConvertSubnetMaskToWildcardMask(currentInfo.Route.NetworkAddress.Mask.ToString_Renamed()), currentInfo.LegacyRoute.AS_Number, CStr(currentInfo.LegacyRoute.originating_router), currentInfo.LegacyRoute.metric1, currentInfo.LegacyRoute.Protocol, currentInfo.Route.Tag.GetValueOrDefault())
+                        AddRouteToEigrpTopologyTable(router, currentInfo.LegacyRoute.outgoing_interface_number, asIndex, "Redistributed", "External", "0.0.0.0", currentInfo.Route.Delay, currentInfo.Route.Metric, currentInfo.Route.Mtu, 0, currentInfo.Route.Reliability, currentInfo.Route.Load, currentInfo.Route.NetworkAddress.Address.ToString, currentInfo.Route.NetworkAddress.Mask.ToString_Renamed(), nsEngine.Common.ConvertSubnetMaskToWildcardMask(currentInfo.Route.NetworkAddress.Mask.ToString_Renamed()), currentInfo.LegacyRoute.AS_Number, CStr(currentInfo.LegacyRoute.originating_router), currentInfo.LegacyRoute.metric1, currentInfo.LegacyRoute.Protocol, currentInfo.Route.Tag.GetValueOrDefault())
                         currentInfo.Redistributed = True
                         newRoutes = True
                     ElseIf match = False And currentInfo.Redistributed = True Then
-                        Dim networkIndex As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, currentInfo.Route.NetworkAddress.Address.ToString, currentInfo.Route.NetworkAddress.Mask.ToString_Renamed())
+                        Dim networkIndex As Integer = GetIndexOfEigrpTopologyRoute(router, asIndex, currentInfo.Route.NetworkAddress.Address.ToString, currentInfo.Route.NetworkAddress.Mask.ToString_Renamed())
                         router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(networkIndex).UpdateLink("0.0.0.0", currentInfo.Route.OutInterfaceName, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, nsEngine.Common.LONGMAX, "Redistributed", currentInfo.Route.Tag.GetValueOrDefault())
                         ' The entry is removed only when no link remains, so paths learned
                         ' elsewhere keep it.
@@ -518,7 +518,7 @@ Partial Module EigrpFunctions
                             router.EigrpRouteMapRedistribution.Item(rip_command.Route_Map).Routes.Add(tmpMetric, New RedistributionRecord(tmpMetric, routeUpdate, allowRoute))
                         End If
                         If allowRoute = True Then
-                            AddRouteToEigrpTopologyTable2(router, routeUpdate.outgoing_interface_number, asIndex, "Redistributed", "External", "0.0.0.0", tmpMetric.Delay, tmpMetric.Metric, tmpMetric.Mtu, 0, tmpMetric.Reliability, tmpMetric.Load, routeUpdate.route, subnetMask, nsEngine.Common.ConvertSubnetMaskToWildcardMask(subnetMask), routeUpdate.AS_Number, CStr(routeUpdate.originating_router), routeUpdate.metric1, routeUpdate.Protocol, tmpMetricTag)
+                            AddRouteToEigrpTopologyTable(router, routeUpdate.outgoing_interface_number, asIndex, "Redistributed", "External", "0.0.0.0", tmpMetric.Delay, tmpMetric.Metric, tmpMetric.Mtu, 0, tmpMetric.Reliability, tmpMetric.Load, routeUpdate.route, subnetMask, nsEngine.Common.ConvertSubnetMaskToWildcardMask(subnetMask), routeUpdate.AS_Number, CStr(routeUpdate.originating_router), routeUpdate.metric1, routeUpdate.Protocol, tmpMetricTag)
                         End If
                     End If
                 End If
@@ -557,7 +557,7 @@ Partial Module EigrpFunctions
                         If tmpMetric.Tag.HasValue Then
                             tmpMetricTag = tmpMetric.Tag.Value
                         End If
-                        Dim currentSubnetIndex As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, routeUpdate.route, subnetMask)
+                        Dim currentSubnetIndex As Integer = GetIndexOfEigrpTopologyRoute(router, asIndex, routeUpdate.route, subnetMask)
                         ' The tracking entry is dropped whether or not the route is present in
                         ' the topology table.
                         If String.IsNullOrEmpty(rip_command.Route_Map) = False Then
@@ -632,7 +632,7 @@ Partial Module EigrpFunctions
     ''' Enabled. Names are compared to interface_name_pretty without trimming, so the list must have
     ''' no spaces after commas. Any exception returns False.
     ''' </summary>
-    Public Function IsEigrpInterfacePassive2(ByRef router As nsEngine.Global.router_type, ByVal interfaceIndex As Integer, ByVal asIndex As Integer) As Boolean
+    Public Function IsEigrpInterfacePassive(ByRef router As nsEngine.Global.router_type, ByVal interfaceIndex As Integer, ByVal asIndex As Integer) As Boolean
         Try
             Dim interfaceName As String
             If router.rtr.eigrp_Passive_interfaces(asIndex) IsNot Nothing Then

@@ -11,11 +11,11 @@ Partial Module EigrpFunctions
 #Region "EIGRP IMPLEMENT"
 
 
-    Private Sub ManageOutstandingEigrpQueries2(ByRef rtr As router_type, ByVal ProcessID As Integer)
+    Private Sub ManageOutstandingEigrpQueries(ByRef rtr As router_type, ByVal ProcessID As Integer)
 
         Try
 
-            Dim AffectedRoutes As IList(Of String) = GetListOfNeighborsForReplies2(rtr, ProcessID)
+            Dim AffectedRoutes As IList(Of String) = GetListOfNeighborsForReplies(rtr, ProcessID)
 
             If AffectedRoutes.Count > 0 Then
 
@@ -32,7 +32,7 @@ Partial Module EigrpFunctions
                     ' are instead marked as replied so they are not handled again.
                     If idx <> -1 Then
 
-                        SendEigrpPacket3(rtr, idx, ProcessID, "REPLY", AffectedRoutes(i))
+                        SendEigrpPacket(rtr, idx, ProcessID, "REPLY", AffectedRoutes(i))
 
                     Else
 
@@ -75,7 +75,7 @@ Partial Module EigrpFunctions
         Try
 
             ' When the router has no AS, routes stays Nothing and is returned as Nothing, not as
-            ' an empty list. ManageEigrpRoutes2 calls this only after checking that an AS exists.
+            ' an empty list. ManageEigrpRoutes calls this only after checking that an AS exists.
             Dim routes As List(Of EigrpRoute) = Nothing
 
             If rtr.rtr.eigrp_AS IsNot Nothing AndAlso rtr.rtr.eigrp_AS.Count > 0 Then
@@ -183,7 +183,7 @@ Partial Module EigrpFunctions
 
     End Function
 
-    Public Sub ManageEigrpRoutes2(ByRef rtr As router_type, ByVal IPv6 As Common.ChecksumMode)
+    Public Sub ManageEigrpRoutes(ByRef rtr As router_type, ByVal IPv6 As Common.ChecksumMode)
 
         Try
 
@@ -442,7 +442,7 @@ Partial Module EigrpFunctions
 
             ' One QUERY broadcast per AS covers every stuck route found in that AS.
             If found Then
-                BroadcastEigrpPacketAS3(rtr, i, "QUERY", True, "")
+                BroadcastEigrpPacketAS(rtr, i, "QUERY", True, "")
             End If
 
         Next
@@ -454,15 +454,15 @@ Partial Module EigrpFunctions
         Try
 
             ' EIGRP's routes in the routing table age by one tick. The ones still in the topology
-            ' are offered again below (age 0); ManageEigrpRoutes2 drops those older than one tick.
+            ' are offered again below (age 0); ManageEigrpRoutes drops those older than one tick.
             For i As Integer = 1 To rtr.ip_routes_possible_number_of
                 If rtr.ip_routes_possible(i).Protocol = "D" Or rtr.ip_routes_possible(i).Protocol = "D EX" Then rtr.ip_routes_possible(i).age_timer += 1S
             Next
 
             ' Routes are installed for both address families before hellos are sent and neighbors
             ' are maintained.
-            ManageEigrpRoutes2(rtr, Common.ChecksumMode.IPv4)
-            ManageEigrpRoutes2(rtr, Common.ChecksumMode.IPv6)
+            ManageEigrpRoutes(rtr, Common.ChecksumMode.IPv4)
+            ManageEigrpRoutes(rtr, Common.ChecksumMode.IPv6)
             BroadcastEigrpPacket3(rtr, "HELLO", False)
             MaintainEigrpNeighbors(rtr)
             ApplyRedistributionRouteMaps(rtr)
@@ -505,7 +505,7 @@ Partial Module EigrpFunctions
     ''' <param name="ExternalProtocol"></param>
     ''' <param name="Tag"></param>
     ''' <remarks></remarks>
-    Public Sub AddRouteToEigrpTopologyTable2(ByRef rtr As router_type, ByVal interface_number As Integer, ByVal ProcessID As Integer, ByVal Type As String,
+    Public Sub AddRouteToEigrpTopologyTable(ByRef rtr As router_type, ByVal interface_number As Integer, ByVal ProcessID As Integer, ByVal Type As String,
                                             ByVal RouteType As String, ByVal NextHop As String, ByVal Delay As Integer,
                                             ByVal Bandwidth As Integer, ByVal Mtu As Integer, ByVal Hopcount As Integer,
                                             ByVal Reliability As Integer, ByVal Load As Integer, ByVal Destination As String,
@@ -566,7 +566,7 @@ Partial Module EigrpFunctions
 
             Dim index_o As Integer
 
-            index_o = GetIndexOfEigrpTopologyRoute2(rtr, ProcessID, Destination, DestinationSubnet)
+            index_o = GetIndexOfEigrpTopologyRoute(rtr, ProcessID, Destination, DestinationSubnet)
 
             If index_o = -1 Then
 
@@ -583,7 +583,7 @@ Partial Module EigrpFunctions
                 rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes.Add(new_eigrp_route)
 
                 ' get index.
-                index_o = GetIndexOfEigrpTopologyRoute2(rtr, ProcessID, Destination, DestinationSubnet)
+                index_o = GetIndexOfEigrpTopologyRoute(rtr, ProcessID, Destination, DestinationSubnet)
 
                 ' A freshly created entry has no links, so the existing-link lookup below is
                 ' skipped and a link is always added.
@@ -627,7 +627,7 @@ Partial Module EigrpFunctions
                     If Hopcount = 0 Then
                         reported_distance = 0
                     Else
-                        reported_distance = CalculateEigrpMetric2(K1, K2, K3, K4, K5, Bandwidth,
+                        reported_distance = CalculateEigrpMetric(K1, K2, K3, K4, K5, Bandwidth,
                         Load, Delay, Reliability)
                     End If
 
@@ -637,7 +637,7 @@ Partial Module EigrpFunctions
                     delay2 = delay2 + Delay
                     reported_bandwidth = Bandwidth
                     Bandwidth2 = Math.Max(Bandwidth, Bandwidth2) ' So at least we pass the value passed as argument if is higher.
-                    total_fd = CalculateEigrpMetric2(K1, K2, K3, K4, K5, Bandwidth2,
+                    total_fd = CalculateEigrpMetric(K1, K2, K3, K4, K5, Bandwidth2,
                     Load, delay2, Reliability)
 
                 End With
@@ -692,12 +692,12 @@ Partial Module EigrpFunctions
 
     Public Sub AddReceivedRouteToTopology(ByRef rtr As router_type, ByVal InterfaceNumber As Integer, ByVal ProcessID As Integer, ByVal Type As String, ByRef Route As EigrpIPRoute)
         ' The caller's Type goes in as Type, and the route's own mType goes in as RouteType.
-        AddRouteToEigrpTopologyTable2(rtr, InterfaceNumber, ProcessID, Type, Route.mType, Route.mNextHop, Route.mDelay, Route.mBandwidth, Route.mMtu, Route.mHopCount, Route.mReliability, Route.mLoad, Route.mDestination, Route.mDestinationSubnet, Route.mDestinationWildcard, Route.mOriginatingAS, Route.mOriginatingRouter, Route.mExternalMetric, Route.mExternalProtocol, Route.mTag)
+        AddRouteToEigrpTopologyTable(rtr, InterfaceNumber, ProcessID, Type, Route.mType, Route.mNextHop, Route.mDelay, Route.mBandwidth, Route.mMtu, Route.mHopCount, Route.mReliability, Route.mLoad, Route.mDestination, Route.mDestinationSubnet, Route.mDestinationWildcard, Route.mOriginatingAS, Route.mOriginatingRouter, Route.mExternalMetric, Route.mExternalProtocol, Route.mTag)
     End Sub
 
 #Region "EIGRP TOPOLOGY TABLE"
 
-    Private Function GetIndexOfRouteInCollection2(ByRef collection As List(Of EigrpRoute), ByVal network As String, ByVal subnet As String) As Integer
+    Private Function GetIndexOfRouteInCollection(ByRef collection As List(Of EigrpRoute), ByVal network As String, ByVal subnet As String) As Integer
 
         Try
 
@@ -735,11 +735,11 @@ Partial Module EigrpFunctions
     ''' <param name="network"></param>
     ''' <param name="subnet"></param>
     ''' <returns></returns>
-    Public Function GetIndexOfEigrpTopologyRoute2(ByRef rtr As router_type, ByVal ProcessID As Integer, ByVal network As String, ByVal subnet As String) As Integer
+    Public Function GetIndexOfEigrpTopologyRoute(ByRef rtr As router_type, ByVal ProcessID As Integer, ByVal network As String, ByVal subnet As String) As Integer
 
         Try
 
-            Return GetIndexOfRouteInCollection2(rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes, network, subnet)
+            Return GetIndexOfRouteInCollection(rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes, network, subnet)
 
         Catch ex As Exception
             NetSimLogError("GetIndexOfEigrpTopologyRoute(...)", ex.ToString())
@@ -762,7 +762,7 @@ Partial Module EigrpFunctions
     ''' <param name="eigrp_packet">Packet received</param>
     ''' <param name="Gateway">Neighbor that sent the update message</param>
     ''' <remarks></remarks>
-    Public Sub ProcessReceivedRoutes2(ByRef rtr As router_type, ByVal interface_number As Integer, ByVal ProcessID As Integer, ByRef eigrp_packet As EigrpPacket, ByVal Gateway As String)
+    Public Sub ProcessReceivedRoutes(ByRef rtr As router_type, ByVal interface_number As Integer, ByVal ProcessID As Integer, ByRef eigrp_packet As EigrpPacket, ByVal Gateway As String)
 
         Try
             Dim j As Integer
@@ -772,7 +772,7 @@ Partial Module EigrpFunctions
                 Dim reply As Boolean = False
                 Dim changed As Boolean = False
 
-                Dim index_o As Integer = GetIndexOfEigrpTopologyRoute2(rtr, ProcessID, eigrp_packet.mRoutes(j).mDestination, eigrp_packet.mRoutes(j).mDestinationSubnet)
+                Dim index_o As Integer = GetIndexOfEigrpTopologyRoute(rtr, ProcessID, eigrp_packet.mRoutes(j).mDestination, eigrp_packet.mRoutes(j).mDestinationSubnet)
 
                 ' If the Route is found in Topology Table
                 ' 1. must be immune to outside updates unless changes occurs in the EIGRP topology table
@@ -874,7 +874,7 @@ Partial Module EigrpFunctions
 
 #Region "EIGRP REMOVE ACTIVE ROUTES"
 
-    Public Sub RemoveActiveRoutesAS2(ByRef rtr As router_type, ByVal ProcessID As Integer)
+    Public Sub RemoveActiveRoutesAS(ByRef rtr As router_type, ByVal ProcessID As Integer)
 
         Try
 
@@ -912,7 +912,7 @@ Partial Module EigrpFunctions
 
 #Region "EIGRP HAS NEW ROUTES"
 
-    Public Sub ClearNewRouteFlags2(ByRef rtr As router_type, ByVal ProcessID As Integer)
+    Public Sub ClearNewRouteFlags(ByRef rtr As router_type, ByVal ProcessID As Integer)
 
         Try
 
@@ -938,7 +938,7 @@ Partial Module EigrpFunctions
     ''' <param name="rtr"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function IsNewRoutes2(ByRef rtr As router_type, ByVal ProcessID As Integer) As Boolean
+    Public Function IsNewRoutes(ByRef rtr As router_type, ByVal ProcessID As Integer) As Boolean
 
         Try
 
@@ -975,7 +975,7 @@ Partial Module EigrpFunctions
 
 #Region "SPLIT HORIZON STATES CHANGED NOTIFICATION"
 
-    Public Sub EigrpSplitHorizonsChangedAS2(ByRef rtr As router_type, ByVal ProcessID As Integer)
+    Public Sub EigrpSplitHorizonsChangedAS(ByRef rtr As router_type, ByVal ProcessID As Integer)
 
         Try
             If IsAsIndexValid(rtr, ProcessID) Then

@@ -149,10 +149,10 @@ Partial Module EigrpFunctions
             Dim neighborIndex As Integer = GetIndexOfEigrpNeighbor2(router, neighborIP, asIndex)
             If neighborIndex >= 0 Then
                 router.rtr.eigrp_neighbors(asIndex)(neighborIndex).laskHelloTime = Krang_Time
-                ProcessReceivedRoutes2(router, interfaceIndex, asIndex, packet, neighborIP)
+                ProcessReceivedRoutes(router, interfaceIndex, asIndex, packet, neighborIP)
                 router.rtr.eigrp_neighbors(asIndex)(neighborIndex).sequenceNumber = packet.mSequence
-                SendEigrpPacket3(router, neighborIndex, asIndex, "ACK", neighborIP)
-                If IsNewRoutes2(router, asIndex) Then BroadcastEigrpPacketAS3(router, asIndex, "UPDATE", True, "")
+                SendEigrpPacket(router, neighborIndex, asIndex, "ACK", neighborIP)
+                If IsNewRoutes(router, asIndex) Then BroadcastEigrpPacketAS(router, asIndex, "UPDATE", True, "")
             End If
         Catch ex As Exception
             Common.NetSimLogError("ProcessEigrpReplyPacket(...)", ex.ToString)

@@ -93,7 +93,7 @@ Partial Module EigrpFunctions
                 If Not (IsEigrpAsEnabledOnInterface(r, currentInterfaceNum, AS_index)) Then Continue For
 
                 'Skip the interface if it is passive for this AS.
-                If IsEigrpInterfacePassive2(r, currentInterfaceNum, AS_index) Then Continue For
+                If IsEigrpInterfacePassive(r, currentInterfaceNum, AS_index) Then Continue For
 
                 If r.rtr.eigrp_AS(AS_index).AddressFamily = ChecksumMode.IPv4 Then
 
@@ -121,7 +121,7 @@ Partial Module EigrpFunctions
                 If sPacket = "UPDATE" Then
                     ' Each interface gets its own route list, filtered from the list the caller
                     ' supplied in EigrpPacket.
-                    packet.Eigrp.mRoutes = GetRoutesForEigrpUpdateInterface2(r, currentInterfaceNum, AS_index, EigrpPacket.mRoutes, False)
+                    packet.Eigrp.mRoutes = GetRoutesForEigrpUpdateInterface(r, currentInterfaceNum, AS_index, EigrpPacket.mRoutes, False)
 
                     If packet.Eigrp.mRoutes Is Nothing Then
                         packet.Eigrp.mRoutesCount = 0
@@ -327,7 +327,7 @@ Partial Module EigrpFunctions
     ''' Builds a packet of type pType for one neighbor and passes it to SendEigrpPacketDirect. That
     ''' method repeats the neighbor and interface checks.
     ''' </summary>
-    Public Sub SendEigrpPacket3(ByRef r As router_type, ByVal neighbor_index As Integer, ByVal AS_index As Integer, ByVal pType As String, ByVal p_ip_dest_address As String)
+    Public Sub SendEigrpPacket(ByRef r As router_type, ByVal neighbor_index As Integer, ByVal AS_index As Integer, ByVal pType As String, ByVal p_ip_dest_address As String)
 
         'Initialize the EigrpPacket
         Dim Eigrp_Packet As New EigrpPacket
@@ -364,10 +364,10 @@ Partial Module EigrpFunctions
                         Eigrp_Packet.mFlag = 1
                     End If
 
-                    Dim routeList = GetRoutesForEigrpUpdate2(r, AS_index, False)
+                    Dim routeList = GetRoutesForEigrpUpdate(r, AS_index, False)
                     ' The AS-wide route list is narrowed to what this neighbor's interface
                     ' advertises.
-                    Eigrp_Packet.mRoutes = GetRoutesForEigrpUpdateInterface2(r, interface_index, AS_index, routeList, False)
+                    Eigrp_Packet.mRoutes = GetRoutesForEigrpUpdateInterface(r, interface_index, AS_index, routeList, False)
 
                     If Eigrp_Packet.mRoutes Is Nothing Then
                         Eigrp_Packet.mRoutesCount = 0
@@ -400,7 +400,7 @@ Partial Module EigrpFunctions
                     Eigrp_Packet.mSourceIP = r.interface(interface_index).ip_Address
 
                     ' Reply routes are selected by the destination address.
-                    Eigrp_Packet.mRoutes = GetRoutesForEigrpReply2(r, AS_index, p_ip_dest_address)
+                    Eigrp_Packet.mRoutes = GetRoutesForEigrpReply(r, AS_index, p_ip_dest_address)
 
                     If Eigrp_Packet.mRoutes Is Nothing Then
                         Eigrp_Packet.mRoutesCount = 0
@@ -462,7 +462,7 @@ Partial Module EigrpFunctions
                     End If
 
                     'Finally process the summarizations with this in mind.
-                    EigrpSplitHorizonsChangedAS2(e, as_index)
+                    EigrpSplitHorizonsChangedAS(e, as_index)
                 End If
             Else
                 NetSimLogError("Eigrp::SetEigrpAutoSummary()", "Invalid AS Index")
@@ -536,7 +536,7 @@ Partial Module EigrpFunctions
             ' A goodbye goes to every neighbor of the AS on 224.0.0.10. The neighbor entries
             ' themselves are not removed here.
             For i = 0 To r.rtr.eigrp_neighbors(as_index).Count - 1
-                SendEigrpPacket3(r, i, as_index, "GOODBYE", "224.0.0.10")
+                SendEigrpPacket(r, i, as_index, "GOODBYE", "224.0.0.10")
                 If r.rtr.eigrp_log_neighbor_change(as_index) Or is_debug Then LogRouterEvent(r, "%DUAL-5-NBRCHANGE: IP-EIGRP(0) " & r.rtr.eigrp_AS(as_index).AsNumber & ": Neighbor " & r.rtr.eigrp_neighbors(as_index)(i).ip_Address & " (" & r.interface(r.rtr.eigrp_neighbors(as_index)(i).interfaceIndex).interface_name_pretty & ") is down: interface passive")
             Next
         End If
@@ -567,7 +567,7 @@ Partial Module EigrpFunctions
                         ' the interface is listed as passive.
                         For j = 0 To r.rtr.eigrp_neighbors(as_index).Count - 1
                             If Not (r.rtr.eigrp_neighbors(as_index)(j).interfaceIndex = interface_index) Then Continue For
-                            SendEigrpPacket3(r, j, as_index, "GOODBYE", "224.0.0.10")
+                            SendEigrpPacket(r, j, as_index, "GOODBYE", "224.0.0.10")
                             If r.rtr.eigrp_log_neighbor_change(as_index) Or is_debug Then LogRouterEvent(r, "%DUAL-5-NBRCHANGE: IP-EIGRP(0) " & r.rtr.eigrp_AS(as_index).AsNumber & ": Neighbor " & r.rtr.eigrp_neighbors(as_index)(j).ip_Address & " (" & r.interface(interface_index).interface_name_pretty & ") is down: interface passive")
                         Next
                         ' Each entry is the interface name followed by a comma, such as
@@ -605,7 +605,7 @@ Partial Module EigrpFunctions
     ''' Returns two debug lines. Flags are always shown as 0x0, and Seq is shown as
     ''' sequence/acknowledge. On an exception, the lines built so far are returned, possibly none.
     ''' </summary>
-    Public Function GetReceivedDebugEigrpHelloMessage2(ByRef r As router_type, ByRef receivedInterface As Integer, ByRef EigrpPacket As EigrpPacket, ByVal helloFrom As String) As String()
+    Public Function GetReceivedDebugEigrpHelloMessage(ByRef r As router_type, ByRef receivedInterface As Integer, ByRef EigrpPacket As EigrpPacket, ByVal helloFrom As String) As String()
         Dim pckText As New List(Of String)
         Try
             'Build the text for the HELLO message

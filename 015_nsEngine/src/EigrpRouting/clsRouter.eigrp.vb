@@ -23,12 +23,12 @@ Namespace EigrpRouting
                                 Dim network = router.interface(interfaceIndex).ip_address_network_portion
                                 Dim mask = router.interface(interfaceIndex).subnet_mask
                                 Dim wildcard As String = Common.ConvertSubnetMaskToWildcardMask(router.interface(interfaceIndex).subnet_mask)
-                                AddRouteToEigrpTopologyTable2(router, interfaceIndex, asIndex, "Connected", "Internal", "0.0.0.0", 0, 0, 1500, 0, MaxReliability, 1, network, mask, wildcard, -1, "", -1, "", 0)
+                                AddRouteToEigrpTopologyTable(router, interfaceIndex, asIndex, "Connected", "Internal", "0.0.0.0", 0, 0, 1500, 0, MaxReliability, 1, network, mask, wildcard, -1, "", -1, "", 0)
                                 ' The summary is recomputed only when summarizing is on for this
                                 ' AS, after the connected route exists so that it can be found by
                                 ' network and mask.
                                 If router.rtr.eigrp_summarizing(asIndex) Then
-                                    OnEigrpRouteAdded(router, asIndex, GetIndexOfEigrpTopologyRoute2(router, asIndex, network, mask))
+                                    OnEigrpRouteAdded(router, asIndex, GetIndexOfEigrpTopologyRoute(router, asIndex, network, mask))
                                 End If
 
                                 If Not router.rtr.REDISTRIBUTION Is Nothing Then
@@ -69,10 +69,10 @@ Namespace EigrpRouting
                                 Dim network = router.interface(ipv6Index).ip_address_network_portion
                                 Dim mask = router.interface(ipv6Index).subnet_mask
                                 Dim wildcard As String = ""
-                                AddRouteToEigrpTopologyTable2(router, interfaceIndex, asIndex, "Connected", "Internal", "0.0.0.0", 0, 0, 1500, 0, MaxReliability, 1, network, mask, wildcard, -1, "", -1, "", 0)
+                                AddRouteToEigrpTopologyTable(router, interfaceIndex, asIndex, "Connected", "Internal", "0.0.0.0", 0, 0, 1500, 0, MaxReliability, 1, network, mask, wildcard, -1, "", -1, "", 0)
                             End If
                             If sendUpdate Then
-                                BroadcastEigrpPacketAS3(router, asIndex, "UPDATE", True, "")
+                                BroadcastEigrpPacketAS(router, asIndex, "UPDATE", True, "")
                             End If
                         End If
                     End If
@@ -155,7 +155,7 @@ Namespace EigrpRouting
                                 ' address and plain interface-down changes drop the neighbor
                                 ' without sending one.
                                 If reason = "split-horizons" Or reason = "summary" Or reason = "next-hop-self" Or reason = "authentication mode" Then
-                                    SendEigrpPacket3(router, neighborIndex, asIndex, "GOODBYE", router.rtr.eigrp_neighbors(asIndex)(neighborIndex).ip_Address)
+                                    SendEigrpPacket(router, neighborIndex, asIndex, "GOODBYE", router.rtr.eigrp_neighbors(asIndex)(neighborIndex).ip_Address)
                                 End If
                                 ' sendUpdate is False here, so QUERY and UPDATE are broadcast only
                                 ' once, after every neighbor on the interface has been torn down.
@@ -183,10 +183,10 @@ Namespace EigrpRouting
                         ' With no neighbors left in the AS, no query can be answered, so routes
                         ' still active are cleared.
                         If router.rtr.eigrp_neighbors(asIndex).Count = 0 Then
-                            RemoveActiveRoutesAS2(router, asIndex)
+                            RemoveActiveRoutesAS(router, asIndex)
                         End If
 
-                        Dim routeIndex As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, router.interface(interfaceIndex).ip_address_network_portion, router.interface(interfaceIndex).subnet_mask)
+                        Dim routeIndex As Integer = GetIndexOfEigrpTopologyRoute(router, asIndex, router.interface(interfaceIndex).ip_address_network_portion, router.interface(interfaceIndex).subnet_mask)
                         If routeIndex <> -1 Then
                             OnEigrpRouteLost(router, asIndex, routeIndex)
                             router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).UpdateLink("0.0.0.0", router.interface(interfaceIndex).interface_name_pretty, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, _
@@ -201,8 +201,8 @@ Namespace EigrpRouting
                         If sendUpdate Then
                             ' QUERY is sent before UPDATE so neighbors learn of the lost routes
                             ' before receiving the new table.
-                            BroadcastEigrpPacketAS3(router, asIndex, "QUERY", True, "")
-                            BroadcastEigrpPacketAS3(router, asIndex, "UPDATE", True, "")
+                            BroadcastEigrpPacketAS(router, asIndex, "QUERY", True, "")
+                            BroadcastEigrpPacketAS(router, asIndex, "UPDATE", True, "")
                         End If
                     End If
                 End If
@@ -272,8 +272,8 @@ Namespace EigrpRouting
                         End If
 
                         If sendUpdate Then
-                            BroadcastEigrpPacketAS3(router, asIndex, "QUERY", True, "")
-                            BroadcastEigrpPacketAS3(router, asIndex, "UPDATE", True, "")
+                            BroadcastEigrpPacketAS(router, asIndex, "QUERY", True, "")
+                            BroadcastEigrpPacketAS(router, asIndex, "UPDATE", True, "")
                         End If
                     End If
                 End If
@@ -323,7 +323,7 @@ Namespace EigrpRouting
                                                 ' two bandwidth costs is kept.
                                                 Delay += .ReportedDelay
                                                 bw = System.Math.Max(.ReportedBandwidth, bw)
-                                                Dim metric As Integer = CalculateEigrpMetric2(k1, k2, k3, k4, k5, bw, 1, Delay, MaxReliability)
+                                                Dim metric As Integer = CalculateEigrpMetric(k1, k2, k3, k4, k5, bw, 1, Delay, MaxReliability)
                                                 router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).UpdateLink(.NextHopAddress, .ViaInterface, .HopCount, Delay, bw, .ReportedDelay, .ReportedBandwidth, _
                                                                 .AdvertisedDistance, metric, .LearnedFromAddress, 0)
                                                 whether_to_send_update = True
@@ -335,7 +335,7 @@ Namespace EigrpRouting
                         End If
                     End If
                     If whether_to_send_update Then
-                        BroadcastEigrpPacketAS3(router, asIndex, "UPDATE", True, "")
+                        BroadcastEigrpPacketAS(router, asIndex, "UPDATE", True, "")
                     End If
                 End If
             Catch ex As Exception
@@ -404,7 +404,7 @@ Namespace EigrpRouting
                                         ' interface's current network, which is already the new
                                         ' one. The route for the old network and mask has to be
                                         ' withdrawn here separately.
-                                        Dim routeIndex As Integer = GetIndexOfEigrpTopologyRoute2(router, asIndex, oldNetwork, oldMask)
+                                        Dim routeIndex As Integer = GetIndexOfEigrpTopologyRoute(router, asIndex, oldNetwork, oldMask)
                                         If routeIndex <> -1 Then
                                             router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(routeIndex).UpdateLink("0.0.0.0", router.interface(interfaceIndex).interface_name_pretty, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, _
                                                                                                0, nsEngine.Common.LONGMAX, nsEngine.Common.LONGMAX, "Connected", 0)
@@ -416,7 +416,7 @@ Namespace EigrpRouting
                                         ' the interface stays in the AS. Otherwise InterfaceDownAS
                                         ' above already broadcast.
                                         If isInAS Then
-                                            BroadcastEigrpPacketAS3(router, asIndex, "QUERY", True, "")
+                                            BroadcastEigrpPacketAS(router, asIndex, "QUERY", True, "")
                                         End If
                                     End If
                                 End If
