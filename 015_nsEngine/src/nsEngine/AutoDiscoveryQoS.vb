@@ -100,7 +100,7 @@ Partial Friend Class AutoDiscoveryQoS
 	''' module.  
 	''' </summary>
 	Friend Shared Function GetDiscoveryTrafficToTrack() As IList(Of String)
-		' Each category array is read from index 1, so element 0 is never added. If a cast fails,
+		' Each category array is read from index 1, so element 0 is never added. If anything fails,
 		' the error is logged and the protocols gathered so far are still returned.
 		Dim pList As New List(Of String)
 		Try
@@ -108,43 +108,43 @@ Partial Friend Class AutoDiscoveryQoS
 			Dim I As Integer
 			
 			'get our list of traffic protocols
-			mStr = CType(TrafficFunctions.RoutingProtocols, String())
+			mStr = TrafficFunctions.RoutingProtocols
 			For I = 1 To UBound(mStr)
 				pList.Add(mStr(I))
 			Next I
-			mStr = CType(TrafficFunctions.VoiceProtocols, String())
+			mStr = TrafficFunctions.VoiceProtocols
 			For I = 1 To UBound(mStr)
 				pList.Add(mStr(I))
 			Next I
-			mStr = CType(TrafficFunctions.InteractiveVideoProtocols, String())
+			mStr = TrafficFunctions.InteractiveVideoProtocols
 			For I = 1 To UBound(mStr)
 				pList.Add(mStr(I))
 			Next I
-			mStr = CType(TrafficFunctions.StreamingVideoProtocols, String())
+			mStr = TrafficFunctions.StreamingVideoProtocols
 			For I = 1 To UBound(mStr)
 				pList.Add(mStr(I))
 			Next I
-			mStr = CType(TrafficFunctions.SignalingProtocols, String())
+			mStr = TrafficFunctions.SignalingProtocols
 			For I = 1 To UBound(mStr)
 				pList.Add(mStr(I))
 			Next I
-			mStr = CType(TrafficFunctions.TransactionalProtocols, String())
+			mStr = TrafficFunctions.TransactionalProtocols
 			For I = 1 To UBound(mStr)
 				pList.Add(mStr(I))
 			Next I
-			mStr = CType(TrafficFunctions.ManagementProtocols, String())
+			mStr = TrafficFunctions.ManagementProtocols
 			For I = 1 To UBound(mStr)
 				pList.Add(mStr(I))
 			Next I
-			mStr = CType(TrafficFunctions.BulkProtocols, String())
+			mStr = TrafficFunctions.BulkProtocols
 			For I = 1 To UBound(mStr)
 				pList.Add(mStr(I))
 			Next I
-			mStr = CType(TrafficFunctions.ScavengerProtocols, String())
+			mStr = TrafficFunctions.ScavengerProtocols
 			For I = 1 To UBound(mStr)
 				pList.Add(mStr(I))
 			Next I
-			mStr = CType(TrafficFunctions.BestEffortProtocols, String())
+			mStr = TrafficFunctions.BestEffortProtocols
 			For I = 1 To UBound(mStr)
 				pList.Add(mStr(I))
 			Next I

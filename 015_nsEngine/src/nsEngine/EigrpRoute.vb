@@ -2067,7 +2067,7 @@ MyFooter:
 
                 ' Example header: "A <network>/<prefix>, 1 successors, FD is Inaccessible". The
                 ' successor count comes from the lists kept from before the route went active.
-                lResult = pIndentation & mCode & " " & mNetwork & "/" & CInt(Return_Subnet_Slash(mSubnet)) & ", " & mSuccessorsIndexes.Count & " successors, FD is Inaccessible" & vbCrLf
+                lResult = pIndentation & mCode & " " & mNetwork & "/" & Return_Subnet_Slash(mSubnet) & ", " & mSuccessorsIndexes.Count & " successors, FD is Inaccessible" & vbCrLf
                 ' The second line shows outstanding replies, time active and where the query
                 ' began, for example "2 replies, active <time>, query-origin: Local origin".
                 lResult = lResult & pIndentation & "    " & RepliesLeftCount & " replies, active " & Format_Time(ActiveTime, SelectionOption.tgSEC) & ", query-origin: "
@@ -2118,7 +2118,7 @@ MyFooter:
 
                 ' Example: "P <network>/<prefix>, 2 successors, FD is 30720", or "FD is
                 ' Unreachable" at the unreachable value.
-                lResult = pIndentation & mCode & " " & mNetwork & "/" & CInt(Return_Subnet_Slash(mSubnet)) & ", " & mSuccessorsIndexes.Count & " successors, FD is "
+                lResult = pIndentation & mCode & " " & mNetwork & "/" & Return_Subnet_Slash(mSubnet) & ", " & mSuccessorsIndexes.Count & " successors, FD is "
 
                 If mFeasibleDistance = 2147483468 Then
 
@@ -2180,7 +2180,7 @@ MyFooter:
 
             If mCode = "A" Then
 
-                lResult = pIndentation & mCode & " " & mNetwork & "/" & CInt(Return_Subnet_Slash(mSubnet)) & ", " & mSuccessorsIndexes.Count & " successors, FD is Inaccessible" & vbCrLf
+                lResult = pIndentation & mCode & " " & mNetwork & "/" & Return_Subnet_Slash(mSubnet) & ", " & mSuccessorsIndexes.Count & " successors, FD is Inaccessible" & vbCrLf
                 lResult = lResult & pIndentation & "    " & RepliesLeftCount & " replies, active " & Format_Time(ActiveTime, SelectionOption.tgSEC) & ", query-origin: "
 
                 If mQueryOriginatedByMe Then
@@ -2225,7 +2225,7 @@ MyFooter:
 
             Else
 
-                lResult = pIndentation & mCode & " " & mNetwork & "/" & CInt(Return_Subnet_Slash(mSubnet)) & ", " & mSuccessorsIndexes.Count & " successors, FD is "
+                lResult = pIndentation & mCode & " " & mNetwork & "/" & Return_Subnet_Slash(mSubnet) & ", " & mSuccessorsIndexes.Count & " successors, FD is "
 
                 If mFeasibleDistance = 2147483468 Then
 

@@ -1851,10 +1851,10 @@ L0:
                 intName = LCase(Left(.interface_name_pretty, 4))
             End If
             Select Case intName
-                Case CStr("fast")
+                Case "fast"
                     '1000 and ping only
                     baseT = InterfaceBaseTypeEnum.TEN_ONEHUNDRED_TX
-                Case CStr("giga")
+                Case "giga"
                     '1000 and ping only
                     baseT = InterfaceBaseTypeEnum.TEN_ONEHUNDRED_GIG_TX
                 Case Else

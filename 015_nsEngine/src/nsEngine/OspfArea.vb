@@ -1719,7 +1719,7 @@ Namespace nsEngine
                         For lNbrIndex As Int32 = 0 To lCurrentRouter.NeighborCount - 1
                             Dim lNbr As OspfNeighbor
                             lNbr = CType(lCurrentRouter.Neighbors.Item(lNbrIndex), OspfNeighbor)
-                            If lNbr.NeighborIPAddress.ToString_Renamed() = nextHopAddress.ToString_Renamed() Then Return CStr(lCurrentRouter.Name)
+                            If lNbr.NeighborIPAddress.ToString_Renamed() = nextHopAddress.ToString_Renamed() Then Return lCurrentRouter.Name
                         Next
                     Next
                     Return String.Empty
@@ -1727,7 +1727,7 @@ Namespace nsEngine
                 For liIFace = 0 To mInterfaces.Count - 1
                     lCurrentRouter = CType(mInterfaces.Item(liIFace), IOspfInterface)
                     Dim lNeighborAddress As IIPSubnet = OspfUtilities.FactoryGetIPSubnet(lCurrentRouter.Address.ToString_Renamed(), lCurrentRouter.Mask.Slash)
-                    If lNeighborAddress.CoversAddress(nextHopAddress) Then Return CStr(lCurrentRouter.Name)
+                    If lNeighborAddress.CoversAddress(nextHopAddress) Then Return lCurrentRouter.Name
                 Next
             Catch ex As Exception
                 LogError(ex.ToString(), "OspfArea::GetOutInterfaceName()")

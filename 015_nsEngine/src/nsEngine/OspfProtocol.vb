@@ -979,7 +979,7 @@ Friend Class OspfProtocol
             iName = GetRunningConfigForProcess(oProcess.ProcessID, pIndention)
             ' Each process block is closed with "!". Blocks are separated by a line break, with
             ' none after the last.
-            If CStr(iName) <> "" Then
+            If iName <> "" Then
                 GetRunningConfig = GetRunningConfig & iName & "!"
             End If
             If i <> mProcesses.Count - 1 Then

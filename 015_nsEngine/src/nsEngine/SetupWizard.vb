@@ -283,7 +283,7 @@ Public Class SetupWizard
                   (String.Format("    Class {0} network is {1}, {2} subnet bits; mask is /{3}", _
                   ip_routines.Return_Class(.IP.ToString_Renamed), _
                   ip_routines.get_classful_network(.IP.ToString_Renamed), _
-                  (CInt(.Mask.Slash) - CInt(ip_routines.Return_Subnet_Slash(ip_routines.get_classful_mask(.IP.ToString_Renamed)))).ToString, .Mask.Slash.ToString)))
+                  (.Mask.Slash - ip_routines.Return_Subnet_Slash(ip_routines.get_classful_mask(.IP.ToString_Renamed))).ToString, .Mask.Slash.ToString)))
         End With
     End Sub
 
@@ -476,8 +476,8 @@ Public Class SetupWizard
                             If TypeOf mInterfaces.Item(mCurrentInterfaceIndex).IP Is IPv6Address AndAlso IsNumeric(pInput) AndAlso IPv6Mask.IsValidMask(CInt(pInput)) Then
                                 mInterfaces.Item(mCurrentInterfaceIndex).Mask = New IPv6Mask(CInt(pInput))
                                 OutputInterfaceIPInfo(mInterfaces.Item(mCurrentInterfaceIndex))
-                            ElseIf IPv4Mask.IsValidMask(CInt(ip_routines.Return_Subnet_Slash(pInput))) Then
-                                mInterfaces.Item(mCurrentInterfaceIndex).Mask = New IPv4Mask(CInt(ip_routines.Return_Subnet_Slash(pInput)))
+                            ElseIf IPv4Mask.IsValidMask(ip_routines.Return_Subnet_Slash(pInput)) Then
+                                mInterfaces.Item(mCurrentInterfaceIndex).Mask = New IPv4Mask(ip_routines.Return_Subnet_Slash(pInput))
                                 OutputInterfaceIPInfo(mInterfaces.Item(mCurrentInterfaceIndex))
                             Else
                                 message = "% Bad subnet mask"

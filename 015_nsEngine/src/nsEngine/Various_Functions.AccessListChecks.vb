@@ -231,7 +231,7 @@ Partial Module Various_Functions
           lbt = CShort(Left(strArray(k), p - 1))
           ubt = CShort(Right(strArray(k), Len(strArray(k)) - p))
 
-          temp2VLANNumber = CShort(tempVLANNumber)
+          temp2VLANNumber = tempVLANNumber
           ' This is the same as lbt <= vlan <= ubt. For "10-20" and VLAN 15: 20-15=5 <= 20-10=10,
           ' and 15 <= 20, so it matches.
           If (ubt - temp2VLANNumber) <= (ubt - lbt) AndAlso temp2VLANNumber <= ubt Then

@@ -48,7 +48,7 @@ Partial Module Various_Functions
         For i = 1 To 2
             ' Text comparison makes this a case-insensitive substring test anywhere in the line,
             ' so "router bgp 100" and "IP DHCP pool x" are both denied.
-            If InStr(1, CStr(temp_cmd), Dissallowed(i), VB.CompareMethod.Text) Then
+            If InStr(1, temp_cmd, Dissallowed(i), VB.CompareMethod.Text) Then
                 not_Allowed = True
             End If
         Next

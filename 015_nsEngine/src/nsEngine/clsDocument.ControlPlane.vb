@@ -582,7 +582,7 @@ Partial Public Class clsDocument
     Public Function GetReachableNetworks() As IEnumerable(Of IPv4Subnet)
         Dim value As New List(Of IPv4Subnet)
         For counter As Integer = 1 To Router.ip_routes_number_of
-            value.Add(New IPv4Subnet(Router.ip_routes(counter).route, CInt(ip_routines.Return_Subnet_Slash(Router.ip_routes(counter).Mask))))
+            value.Add(New IPv4Subnet(Router.ip_routes(counter).route, ip_routines.Return_Subnet_Slash(Router.ip_routes(counter).Mask)))
         Next
         Return value
 

@@ -710,7 +710,7 @@ Partial Public Class clsDocument
                     ' temp_router and temp_rlocal are loaded before exec_cmd and written back into
                     ' Router and rlocal after it. In mode 15, ExecuteBgpCommand gets Router
                     ' directly and there is no write-back.
-                    If (CBool(cparse.Should_Execute) Or cparse.Is_Line_Commmand) And Not cparse.Ambiguous Then
+                    If (cparse.Should_Execute Or cparse.Is_Line_Commmand) And Not cparse.Ambiguous Then
                         Carrot_Count = cparse.Carrot_Count
                         curr.whole_line = Text1
                         temp_router = Router
@@ -758,7 +758,7 @@ Partial Public Class clsDocument
                                 Router.curr_prompt = prompts(4)
                                 SearchAgainInGlobal = SearchAgainInGlobal + 1
                                 Call Prepare_to_Parse(Text1, False)
-                                If (CBool(cparse.Should_Execute) Or cparse.Is_Line_Commmand) And Not cparse.Ambiguous Then
+                                If (cparse.Should_Execute Or cparse.Is_Line_Commmand) And Not cparse.Ambiguous Then
                                     temp_router = Router
                                     curr.DeviceType = Router.Device_Type
                                     parse_end_time = Various_Functions.UnixTimeStampMilliSecond()

@@ -10,7 +10,7 @@ Partial Public Class clsDocument
         Dim i, g As Short
 
         Timeout_HSRP_Neighbors()
-        For i = 1 To CShort(Router.number_of_interfaces + Router.number_of_Created_Interfaces)
+        For i = 1 To Router.number_of_interfaces + Router.number_of_Created_Interfaces
             If Router.interface(i).hsrp_vrrp_groups_joined_num > 0 Then
                 g = 1
                 Send_Hsrp_Vrrp_hello(i, g)

@@ -106,12 +106,12 @@ Partial Module newswitch
             instance = CInt(pInstance)
         Else
             For z As Integer = 0 To temp_router.STP_Instance_Num_of
-                If temp_router.Switch.STP_MST_Inst IsNot Nothing AndAlso z <= UBound(temp_router.Switch.STP_MST_Inst) AndAlso isVlanInList(CStr(pVlans), temp_router.Switch.STP_MST_Inst(z).vlans) Then
+                If temp_router.Switch.STP_MST_Inst IsNot Nothing AndAlso z <= UBound(temp_router.Switch.STP_MST_Inst) AndAlso isVlanInList(pVlans, temp_router.Switch.STP_MST_Inst(z).vlans) Then
                     instance = z
                     Exit For
                 End If
             Next
-            If instance < 0 AndAlso CStr(pVlans) = "1" Then instance = 0
+            If instance < 0 AndAlso pVlans = "1" Then instance = 0
         End If
         If instance < 0 OrElse instance > temp_router.STP_Instance_Num_of Then Return vbCrLf & "Spanning tree instance(s) for vlan " & pVlans & " does not exist." & vbCrLf
 
