@@ -1273,8 +1273,7 @@ Friend Class EigrpRoute
             End If
         Catch ex As Exception
 
-            Dim msg As String = ex.ToString
-            LogError(msg, "EigrpRoute::UpdateLink2")
+            LogError(ex.ToString, "EigrpRoute::UpdateLink2")
         End Try
 
     End Sub

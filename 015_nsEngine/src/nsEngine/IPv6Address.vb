@@ -178,8 +178,7 @@ Public Class IPv6Address
         For i As Integer = 0 To 7
             strv6bin(i) = CommonString.FormatString(Convert.ToString(Convert.ToInt64(v6dec(i), 16), 2), 16, "Right", "0")
         Next
-        Dim binary_ipv6 As String = String.Join(String.Empty, strv6bin)
-        Return binary_ipv6
+        Return String.Join(String.Empty, strv6bin)
     End Function
 
     ''' <summary>

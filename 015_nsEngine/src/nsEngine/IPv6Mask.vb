@@ -109,9 +109,8 @@ Namespace nsEngine
     Public Function GetMaskedAddress(ByRef pAddressToMask As IPv6Address) As IPv6Address
 
         Dim maskedAddress As String = Me.Return_IPv6_Subnet(pAddressToMask, CStr(Me.mMaskSlash))
-        Dim sbnetAddress As New IPv6Address(maskedAddress)
 
-        Return sbnetAddress
+        Return New IPv6Address(maskedAddress)
 
     End Function
 

@@ -104,10 +104,8 @@ Partial Friend Class OspfNetworkLsa
                 vArray(vIndex) = CType(mLinks.Item(vIndex + 1), IDijkstraEdge)
             Next
 
-            Dim vReturn() As IDijkstraEdge
             ' Only the array is copied; the edge objects in it are the same ones held in mLinks.
-            vReturn = CType(vArray.Clone, IDijkstraEdge())
-            Return vReturn
+            Return CType(vArray.Clone, IDijkstraEdge())
         End Get
     End Property
 

@@ -157,9 +157,7 @@ Public Class OspfSummaryNetLsa
     End Function
 
     Private Function IOspfLsa_Clone() As IOspfLsa Implements IOspfLsa.Clone
-        Dim c As IOspfLsa
-        c = Clone()
-        IOspfLsa_Clone = c
+        IOspfLsa_Clone = Clone()
     End Function
 
     ''' <summary>

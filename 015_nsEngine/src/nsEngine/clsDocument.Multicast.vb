@@ -410,18 +410,14 @@ Partial Public Class clsDocument
 
 #Region "SDM Functions"
     Public Function SerializeRouterForSDM() As String
-        Dim serilizedRouter As String
-        serilizedRouter = SDM.SerializeRouterForSDM_v2(r)
-        Return serilizedRouter
+        Return SDM.SerializeRouterForSDM_v2(r)
     End Function
 
     Public Function GetRunningConfigForSDM() As String
-        Dim serializeddRunningConfig As String
         Dim selneroSerializer As New Serializer
         ' Build_Running_Config takes no router argument, so this device is made active first.
         Make_Active_Router()
-        serializeddRunningConfig = selneroSerializer.SerializeObject(cmds_show.Build_Running_Config())
-        Return serializeddRunningConfig
+        Return selneroSerializer.SerializeObject(cmds_show.Build_Running_Config())
     End Function
 
     Public Function TroubleshootVPNForSDM(ByVal pMessage As String, ByRef pArgument As String) As String
@@ -465,9 +461,7 @@ Partial Public Class clsDocument
                 vpnTestResponse.AddReason("All the crypto applied interface(s) are down or no" + ControlChars.CrLf + "crypto applied interface is present.", "Make the connection up and then proceed" + ControlChars.CrLf + "with VPN troubleshooting.")
             End If
             Dim selneroSerializer As New Serializer
-            Dim serializeVPNTestResponse As String
-            serializeVPNTestResponse = selneroSerializer.SerializeObject(vpnTestResponse)
-            Return serializeVPNTestResponse
+            Return selneroSerializer.SerializeObject(vpnTestResponse)
         Else
             Common.NetSimLogError("TroubleshootVPNForSDM(...)", "An invalid interface name was received from SDM.")
             Return String.Empty

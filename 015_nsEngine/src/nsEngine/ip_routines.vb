@@ -459,7 +459,6 @@ Partial Module ip_routines
 
     Public Function Return_Subnet_Mask(ByRef ipaddress As String) As String
         Dim The_Class As String
-        Dim Result As String
         Dim Network_Number As String
         Dim temp_val As String = ""
         ' Addresses in classes D and E give "".
@@ -468,8 +467,7 @@ Partial Module ip_routines
         If The_Class = "A" Then temp_val = "255.0.0.0"
         If The_Class = "B" Then temp_val = "255.255.0.0"
         If The_Class = "C" Then temp_val = "255.255.255.0"
-        Result = temp_val
-        Return Result
+        Return temp_val
 
     End Function
     Public Function Is_Valid_IPV6_Address(ByRef v6address As String) As Boolean
@@ -477,8 +475,7 @@ Partial Module ip_routines
     End Function
 
     Public Function Return_Full_ipv6_Address(ByRef Address As String) As String
-        Dim local_address As IPv6Address = New IPv6Address(Address)
-        Return_Full_ipv6_Address = local_address.ToString_Renamed(True)
+        Return_Full_ipv6_Address = New IPv6Address(Address).ToString_Renamed(True)
     End Function
 
     Public Function Return_IPv6_Subnet(ByRef ipadd As String, ByRef submask As String) As String
@@ -488,8 +485,7 @@ Partial Module ip_routines
     End Function
 
     Public Function Create_Short_IPv6_Address(ByRef ip As String) As String
-        Dim local_address As IPv6Address = New IPv6Address(ip)
-        Create_Short_IPv6_Address = local_address.ToString_Renamed()
+        Create_Short_IPv6_Address = New IPv6Address(ip).ToString_Renamed()
     End Function
 
     Public Function Create_ipv4_addtype_from_ipV6_add(ByRef ip As String) As String

@@ -80,8 +80,7 @@ Namespace nsEngine
         Sub LoadFromFile(ByVal fileName As String)
             Try
                 Dim r As New System.IO.StreamReader(fileName)
-                Dim rText As String = r.ReadToEnd
-                LoadFromString(rText)
+                LoadFromString(r.ReadToEnd)
                 r.Close()
             Catch ex As Exception
                 ' Any failure, including read errors, is raised as FileNotFoundException without
@@ -317,14 +316,12 @@ Namespace nsEngine
                 Update()
             End If
 
-            Dim l As String
             For Each section As String In Selections
                 k.AppendLine(section)
             Next
 
 
-            l = k.ToString
-            Return l
+            Return k.ToString
         End Function
         ''' <summary>
         ''' Updates and orders the Selections array used to export INI Data to files stream

@@ -655,9 +655,7 @@ Partial Module show_ipv6_module
                     Try
                         ' The expiry date is the current time plus the seconds left until cri. If
                         ' this fails, d stays Nothing and prints as empty text.
-                        Dim dt = Now
-                        Dim d2 = dt.AddSeconds(CLng(dhcpv6.cri) - Krang_Time)
-                        d = d2.ToString("MMM d yyyy hh:mm tt")
+                        d = Now.AddSeconds(CLng(dhcpv6.cri) - Krang_Time).ToString("MMM d yyyy hh:mm tt")
                     Catch
                     End Try
 
