@@ -176,22 +176,22 @@ Partial Module IP_Functions
         change_name = False
 
         ' Maps the router mode to the receiving protocol's letter.
-        If temp_router.mode = 8 Then
+        If temp_router.mode = RipMode Then
             protocol = "R"
             ' nn is the metric seeded when a source protocol is added: 16 for RIP, 20 for OSPF, 1
             ' for BGP, and 0 for the other receiving protocols.
             nn = 16
-        ElseIf temp_router.mode = 9 Then
+        ElseIf temp_router.mode = IgrpMode Then
             protocol = "I"
-        ElseIf temp_router.mode = 10 Or temp_router.mode = 66 Then
+        ElseIf temp_router.mode = EigrpMode Or temp_router.mode = EigrpAddressFamilyTopologyMode Then
             protocol = "D"
-        ElseIf temp_router.mode = 11 Then
+        ElseIf temp_router.mode = OspfMode Then
             protocol = "O"
             nn = 20
-        ElseIf temp_router.mode = 15 Then
+        ElseIf temp_router.mode = BgpMode Then
             protocol = "B"
             nn = 1
-        ElseIf temp_router.mode = 16 Then
+        ElseIf temp_router.mode = IsisMode Then
             protocol = "i"
         End If
 

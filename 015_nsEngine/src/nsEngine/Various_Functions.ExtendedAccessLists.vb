@@ -100,11 +100,11 @@ Namespace nsEngine
 
             ' "exit" returns to mode 4 and "end" to mode 3, each with its own prompt.
             If curr.foundcmds(1) = "exit" Then
-                temp_router.mode = 4
+                temp_router.mode = GlobMode
                 temp_router.curr_prompt = prompts(4)
                 Exit Sub
             ElseIf curr.foundcmds(1) = "end" Then
-                temp_router.mode = 3
+                temp_router.mode = PrivMode
                 temp_router.curr_prompt = prompts(3)
                 Exit Sub
             Else
@@ -433,11 +433,11 @@ Namespace nsEngine
             Next
 
             If curr.foundcmds(1) = "exit" Then
-                temp_router.mode = 4
+                temp_router.mode = GlobMode
                 temp_router.curr_prompt = prompts(4)
                 Exit Sub
             ElseIf curr.foundcmds(1) = "end" Then
-                temp_router.mode = 3
+                temp_router.mode = PrivMode
                 temp_router.curr_prompt = prompts(3)
                 Exit Sub
             Else

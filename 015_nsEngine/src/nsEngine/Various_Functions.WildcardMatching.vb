@@ -22,7 +22,7 @@ Partial Module Various_Functions
         Dim wcard As String
         Dim inc As Integer
 
-        If InStr(1, allcommands(parsing_cmd), ".") <> 0 AndAlso temp_router.mode <> 72 Then
+        If InStr(1, allcommands(parsing_cmd), ".") <> 0 AndAlso temp_router.mode <> IPv6AclMode Then
             If Is_Ip_Valid(allcommands(parsing_cmd)) = False Then
                 error_returned = True
             ElseIf Is_Wildcard_Valid((allcommands(parsing_cmd + 1))) = False Then
@@ -39,7 +39,7 @@ Partial Module Various_Functions
                 parsing_cmd = parsing_cmd + 2S
             End If
 
-        ElseIf allcommands(parsing_cmd).Contains(":") AndAlso temp_router.mode = 72 Then
+        ElseIf allcommands(parsing_cmd).Contains(":") AndAlso temp_router.mode = IPv6AclMode Then
             ' A token without a "/" is rejected before splittedAddress(1) is read.
             Dim splittedAddress() As String = allcommands(parsing_cmd).Split("/")
 
@@ -61,7 +61,7 @@ Partial Module Various_Functions
 
         ElseIf allcommands(parsing_cmd) = "any" Then
             'a wcard of 255.255.255.255 insures all of the ip is covered
-            If temp_router.mode = 72 Then
+            If temp_router.mode = IPv6AclMode Then
                 ' Prefix length 0 with "::" covers every IPv6 address.
                 ip_Renamed = "::"
                 wcard = "0"
@@ -72,7 +72,7 @@ Partial Module Various_Functions
                 parsing_cmd = parsing_cmd + 1S
             End If
 
-        ElseIf allcommands(parsing_cmd) = "host" AndAlso temp_router.mode <> 72 Then
+        ElseIf allcommands(parsing_cmd) = "host" AndAlso temp_router.mode <> IPv6AclMode Then
             If Is_Ip_Valid(allcommands(parsing_cmd + 1)) = False Then
                 For inc = 0 To temp_router.host_table.Count - 1
                     ' The GoTo leaves the loop with inc still on the matching entry, which
@@ -108,7 +108,7 @@ lblNOTfoundit:
                 parsing_cmd = parsing_cmd + 2S
             End If
 
-        ElseIf allcommands(parsing_cmd) = "host" AndAlso temp_router.mode = 72 Then
+        ElseIf allcommands(parsing_cmd) = "host" AndAlso temp_router.mode = IPv6AclMode Then
             'Verify an IPv6 address has been passed in
             If IPv6Address.IsValidAddress(allcommands(parsing_cmd + 1)) = False Then
                 error_returned = True

@@ -624,7 +624,7 @@ Namespace nsEngine
                     newProcess.AddFamily(Router, Router.rtr.eigrp_current_AS)
                     Router.rtr.eigrp_named_configurations.Add(newProcess)
                     Router.rtr.eigrp_current_AS.ApplyConfig(Router, ConfigResult.Disable)
-                    Router.mode = 4
+                    Router.mode = GlobMode
                     Router.curr_prompt = prompts(4)
                     ' An Unknown AddressFamilyType is logged with the plain "router eigrp"
                     ' wording; any other value is logged as an ipv6 conversion.

@@ -50,7 +50,7 @@ Partial Public Class clsDocument
 
             If Router.hostname = "" Then Router.hostname = "Router"
 
-            Router.mode = 3
+            Router.mode = PrivMode
             Router.curr_prompt = prompts(3)
             ' The session must be ended on the destination before Telnet_Destination is cleared,
             ' because that index picks the form.
@@ -300,7 +300,7 @@ Partial Public Class clsDocument
                 Router.history.temp_pointer = Router.history.temp_pointer - 1
                 If Router.history.temp_pointer < -1 Then Router.history.temp_pointer = -1
 
-                If Router.mode > 3 Then
+                If Router.mode > PrivMode Then
                     ' Config modes (above 3) use the config history and exec modes use the exec
                     ' history. With exec_pointer 5, temp_pointer 1 gives entry 5 (the newest) and
                     ' 2 gives entry 4.
@@ -317,7 +317,7 @@ Partial Public Class clsDocument
                 Router.history.temp_pointer = Router.history.temp_pointer + 1
 
                 If Router.history.temp_pointer > 9 Then Router.history.temp_pointer = 9
-                If Router.mode > 3 Then
+                If Router.mode > PrivMode Then
                     If Router.history.temp_pointer > Router.history.config_pointer Then Router.history.temp_pointer = Router.history.config_pointer
                     i = System.Math.Abs(Router.history.config_pointer - Router.history.temp_pointer) + 1
                     Text1 = Router.history.config_mode(i)
@@ -331,18 +331,18 @@ Partial Public Class clsDocument
             Case 26 'control_Z
                 ' On a 5000 series device, Ctrl-Z drops to mode 27 regardless of the current mode.
                 If Router.Series = "5000" Then
-                    Router.mode = 27
+                    Router.mode = SUserMode
                     Router.curr_prompt = prompts(27)
-                ElseIf Router.mode = 33 Then
+                ElseIf Router.mode = VlanMode Then
                     output_text(vbCrLf & "APPLY completed." & vbCrLf & "Exiting....")
-                    Router.mode = 3
+                    Router.mode = PrivMode
                     Router.curr_prompt = prompts(3)
-                ElseIf Router.mode > 3 Then
-                    Router.mode = 3
+                ElseIf Router.mode > PrivMode Then
+                    Router.mode = PrivMode
                     Router.curr_prompt = prompts(3)
                     output_text(vbCrLf & txtin.Text & "^Z")
                     Logger.AddToLogBuffer("%SYS-5-CONFIG_I: Configured from console by console")
-                    Router.mode = 3
+                    Router.mode = PrivMode
                     Router.curr_prompt = prompts(3)
                     curr.old_text(0) = curr.old_text(0) & temps & Text1 & vbCrLf
                     curr.curr_line(0) = ""
@@ -351,18 +351,18 @@ Partial Public Class clsDocument
 
             Case 3 'ctrl c  
                 If Router.Series = "5000" Then
-                    Router.mode = 27
+                    Router.mode = SUserMode
                     Router.curr_prompt = prompts(27)
                 ElseIf Router.Function = "SETUP-WIZARD" Then
                     output_text(vbCrLf & ConfigurationWizard.CurrentPrompt & Text1)
                     Router.Function = ""
                     temp_router.Function = ""
-                ElseIf Router.mode > 3 Then
-                    Router.mode = 3
+                ElseIf Router.mode > PrivMode Then
+                    Router.mode = PrivMode
                     Router.curr_prompt = prompts(3)
                     output_text(vbCrLf & txtin.Text & "^Z")
                     Logger.AddToLogBuffer("%SYS-5-CONFIG_I: Configured from console by console")
-                    Router.mode = 3
+                    Router.mode = PrivMode
                     Router.curr_prompt = prompts(3)
                     curr.old_text(0) = curr.old_text(0) & temps & Text1 & vbCrLf
                     curr.curr_line(0) = ""
@@ -470,7 +470,7 @@ Partial Public Class clsDocument
 
                 If VB.Trim(Text1) <> "" Then
                     If Loading_config = False Then
-                        If Router.mode < 4 Then
+                        If Router.mode < GlobMode Then
                             ' An entry equal to the last one is not stored again. Lines typed at
                             ' the telnet password prompt never go into exec history.
                             If Router.history.exec_pointer > 0 Then
@@ -559,7 +559,7 @@ Partial Public Class clsDocument
                             txtin.Text = Router.telnet.hostname & "#"
                             Router.hostname_good = Router.hostname
                             Router.hostname = Router.telnet.hostname
-                            Router.mode = 3
+                            Router.mode = PrivMode
                             Router.curr_prompt = prompts(3)
                             frmrouter(MyRouterNum).Start_Telnet_Session(Router.my_router_number, Router.mode)
                             'updates the Telnet Destination 
@@ -631,13 +631,13 @@ Partial Public Class clsDocument
                             Router.hostname_good = Router.hostname
                             Router.hostname = Router.telnet.hostname
                             'new stuff for privilege levels
-                            Router.mode = 3
+                            Router.mode = PrivMode
                             Router.curr_prompt = prompts(3)
                         Else
                             txtin.Text = Router.telnet.hostname & ">"
                             Router.hostname_good = Router.hostname
                             Router.hostname = Router.telnet.hostname
-                            Router.mode = 2
+                            Router.mode = UserMode
                             Router.curr_prompt = prompts(2)
                         End If
 
@@ -704,7 +704,7 @@ Partial Public Class clsDocument
                     If curr.cmds(1) = "do" Then
                         curr.TempMode = Router.mode
                         curr.IsDoCommand = True
-                        Router.mode = 3
+                        Router.mode = PrivMode
                         Call Prepare_to_Parse(VB.Right(Text1, Len(Text1) - 3), False)
                     End If
                     ' temp_router and temp_rlocal are loaded before exec_cmd and written back into
@@ -717,7 +717,7 @@ Partial Public Class clsDocument
                         temp_rlocal = rlocal
                         curr.DeviceType = Router.Device_Type
                         parse_end_time = Various_Functions.UnixTimeStampMilliSecond()
-                        If Router.mode = 15 Then
+                        If Router.mode = BgpMode Then
                             execute_cmd.ExecuteBgpCommand(Router, curr)
                         Else
                             execute_cmd.exec_cmd()
@@ -753,8 +753,8 @@ Partial Public Class clsDocument
                             ' global config (mode 4). On success the device stays in global
                             ' config; otherwise the old mode and prompt come back. The TELNET
                             ' function is exempt from the retry.
-                            If Router.mode > 4 And Router.Function <> "TELNET" Then
-                                Router.mode = 4
+                            If Router.mode > GlobMode And Router.Function <> "TELNET" Then
+                                Router.mode = GlobMode
                                 Router.curr_prompt = prompts(4)
                                 SearchAgainInGlobal = SearchAgainInGlobal + 1
                                 Call Prepare_to_Parse(Text1, False)
@@ -762,7 +762,7 @@ Partial Public Class clsDocument
                                     temp_router = Router
                                     curr.DeviceType = Router.Device_Type
                                     parse_end_time = Various_Functions.UnixTimeStampMilliSecond()
-                                    If Router.mode = 15 Then
+                                    If Router.mode = BgpMode Then
                                         execute_cmd.ExecuteBgpCommand(Router, curr)
                                     Else
                                         execute_cmd.exec_cmd()

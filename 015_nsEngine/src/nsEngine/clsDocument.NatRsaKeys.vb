@@ -538,7 +538,7 @@ Partial Public Class clsDocument
             Router.mode = mode
             Router.curr_prompt = prompts(mode)
         Else
-            Router.mode = 2
+            Router.mode = UserMode
             Router.curr_prompt = prompts(2)
         End If
         Router.getpass = 0
@@ -576,7 +576,7 @@ Partial Public Class clsDocument
         Router.hostname = Router.hostname_good
         ' An empty saved hostname falls back to "Router".
         If Router.hostname = "" Then Router.hostname = "Router"
-        Router.mode = 3
+        Router.mode = PrivMode
         ' PC devices get prompt 2. Every other device gets prompt 3, even though the mode is
         ' always set to 3.
         If Router.Device_Type <> "pc" Then

@@ -68,7 +68,7 @@ Partial Public Class clsDocument
         ' In router mode 4 an access-list number is swapped for its range token so the parser
         ' matches the grammar. The real number is kept in PendingArgument and put back after
         ' parsing.
-        If Router.Device_Type = "router" And Router.mode = 4 Then
+        If Router.Device_Type = "router" And Router.mode = GlobMode Then
             If LCase(Left(curr.cmds(1), 2)) = "ac" Then
                 If curr.cmds(2) <> "" Then
                     Start_Pos = InStr(1, Text1, curr.cmds(2))

@@ -245,9 +245,9 @@ Namespace nsEngine
                     ' The ARP table also holds this switch's address table, so clearing it removes
                     ' all learned and permanent addresses.
                     rlocal.number_arp_entries = 0
-                    temp_router.mode = 2
+                    temp_router.mode = UserMode
                     temp_router.curr_prompt = prompts(2)
-                    Router.mode = 2
+                    Router.mode = UserMode
                     Router.curr_prompt = ">"
                     UpdateInText(">", False)
                 ElseIf UCase(Left(curr.cmds(1), 1)) = "N" Then

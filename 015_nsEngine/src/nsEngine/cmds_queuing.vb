@@ -15,7 +15,7 @@ Module cmds_queuing
         ' sub, continues at the next statement without any message.
         On Error Resume Next
         Select Case temp_router.mode
-            Case 4 'class-map
+            Case GlobMode 'class-map
                 'remove class map config here.
                 Dim classMapName As String
                 ' A third word means the second word is match-any or match-all and the name
@@ -46,14 +46,14 @@ Module cmds_queuing
                     End If
                     'change prompt to include class map.
                     If classMapName <> "class-default" Then
-                        temp_router.mode = 20
+                        temp_router.mode = CmapMode
                         ' Match lines typed in mode 20 go to the map whose index Edit_Class_Map left
                         ' in curr_cmap_index.
                         temp_router.curr_prompt = prompts(20)
                     End If
                 End If
 
-            Case 20 'class-map config
+            Case CmapMode 'class-map config
                 If curr.a_NO_command Then
                     Select Case curr.foundcmds(1)
                         Case "match"
@@ -443,7 +443,7 @@ did_not_find_One:
         Config_Pmap_Class_Action_2(theRouter, pmapIndex, classMapName)
 
         If GetClassMapIndex(classMapName, theRouter.Queuing.class_maps, theRouter.Queuing.num_of_cmaps) > 0 Then
-            theRouter.mode = 44 ' change the mode
+            theRouter.mode = PmapModeC ' change the mode
             theRouter.curr_prompt = prompts(44)
         End If
     End Sub

@@ -20,10 +20,10 @@ Module main_bas
 
         Router.Initialize()
 
-        Router.mode = 2
+        Router.mode = UserMode
         Router.hostname = "Router"
 
-        Router.mode = 2
+        Router.mode = UserMode
         Router.curr_prompt = ">"
 
         ' ReDim takes the upper bound, so these give 81 route slots (0 to 80) and 21 MAC slots (0

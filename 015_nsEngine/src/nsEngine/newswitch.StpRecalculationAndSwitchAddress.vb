@@ -536,7 +536,7 @@ PIECE_OF_JUNK:
         Dim msg As String
         ' Only layer-3 switch models in a mode above 4 take this path; every other case goes
         ' through Is_Command_Allowed below.
-        If (pRouter.Device_Type = "Switch3550" Or temp_router.Model.Contains("3750")) And pRouter.mode > 4 Then
+        If (pRouter.Device_Type = "Switch3550" Or temp_router.Model.Contains("3750")) And pRouter.mode > GlobMode Then
             ' A port still in switchport mode that is not a Vlan interface is refused an address.
             If pRouter.interface(int_num).Switchport_Disabled = False And
                 Left(pRouter.interface(int_num).interface_name_pretty, 4) <> "Vlan" Then

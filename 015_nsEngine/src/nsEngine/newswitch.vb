@@ -60,7 +60,7 @@ Partial Module newswitch
                 End If
 
                 ' Back to global configuration mode, dropping the pending region edits.
-                temp_router.mode = 4          'EXIT MODE
+                temp_router.mode = GlobMode          'EXIT MODE
                 temp_router.curr_prompt = prompts(4)
 
 
@@ -303,7 +303,7 @@ Partial Module newswitch
 
 
             Case "deny"
-                If temp_router.mode = 57 Then
+                If temp_router.mode = MACACLmode Then
                     ' Outside these modes, permit and deny lines are accepted without being
                     ' parsed. The list stays unchanged and no message is shown.
                     If DemoMode = False Or (Book_Mode = True And Not Book_Publisher = 2) Then
@@ -345,7 +345,7 @@ Partial Module newswitch
                     ' routed port returns False so this function does not handle it. Other models
                     ' go straight to Setup_Switch_IP_Address. The "Vlan" prefix test is
                     ' case-sensitive.
-                    If (temp_router.Device_Type = "Switch3550" Or temp_router.Model.Contains("3750")) And temp_router.mode > 4 Then
+                    If (temp_router.Device_Type = "Switch3550" Or temp_router.Model.Contains("3750")) And temp_router.mode > GlobMode Then
 
                         If temp_router.interface(temp_router.current_interface_number).Switchport_Disabled = False And Not Left(temp_router.interface(temp_router.current_interface_number).interface_name_pretty, 4) = "Vlan" Then
 
@@ -401,7 +401,7 @@ Partial Module newswitch
 
 
             Case "instance"
-                If temp_router.mode = 58 Then
+                If temp_router.mode = MSTMode Then
                     If curr.a_NO_command = True Then
 
                         ' Removal needs a numeric instance id.
@@ -467,7 +467,7 @@ Partial Module newswitch
                         End If
 
                         temp_router.curr_prompt = prompts(57)
-                        temp_router.mode = 57
+                        temp_router.mode = MACACLmode
                     End If
                 End If
 
@@ -502,7 +502,7 @@ Partial Module newswitch
             Case "name"
 
 
-                If temp_router.mode = 56 Then   'VLAN data base mode
+                If temp_router.mode = VlanConfigMode Then   'VLAN data base mode
                     'GO FIND THE VLAN NUMBER
 
                     For r = 1 To temp_router.Switch.Vlan_number_of
@@ -531,7 +531,7 @@ Partial Module newswitch
                         End If
                     Next
 
-                ElseIf temp_router.mode = 58 Then
+                ElseIf temp_router.mode = MSTMode Then
                     If curr.a_NO_command = True Then
                         ' The MST region name is cleared and nothing more is done.
                         temp_router.Switch.STP_MST_Inst_name = ""
@@ -544,7 +544,7 @@ Partial Module newswitch
 
             Case "permit"
                 'LAYER 2 MAC ADDRESS ACCESS LIST
-                If temp_router.mode = 57 Then
+                If temp_router.mode = MACACLmode Then
                     If DemoMode = False Or (Book_Mode = True And Not Book_Publisher = 2) Then
 
                         Parse_MAC_Extended_Access_List(curr)
@@ -569,7 +569,7 @@ Partial Module newswitch
 
             Case "revision"
 
-                If temp_router.mode = 58 Then       'MST Mode
+                If temp_router.mode = MSTMode Then       'MST Mode
 
                     If curr.a_NO_command = True Then
                         temp_router.Switch.STP_MST_revision = ""
@@ -748,7 +748,7 @@ Partial Module newswitch
 
             Case "shutdown"
 
-                If temp_router.mode = 56 Then   'VLAN data base mode
+                If temp_router.mode = VlanConfigMode Then   'VLAN data base mode
 
                     ' VLAN 1 is refused up front, and VLANs outside 2 to 1001 get the same message
                     ' below. In any mode other than 56, shutdown returns False.
@@ -797,7 +797,7 @@ Partial Module newswitch
                     ' In global mode only one of the three features is recorded in
                     ' Spanning_Tree_Mode, the last one given. Any no form clears it, whatever the
                     ' keyword.
-                    If temp_router.mode = 4 Then
+                    If temp_router.mode = GlobMode Then
                         'globalcommand, must set global variables so if interfaces are not identically defined when it matters, the
                         'defaults will be right
                         If curr.a_NO_command = True Then
@@ -920,7 +920,7 @@ Partial Module newswitch
 
 
                         temp_router.curr_prompt = prompts(58)
-                        temp_router.mode = 58          'MST Config Mode
+                        temp_router.mode = MSTMode          'MST Config Mode
                         Exec_2950_Cmd = True
                         Exit Select
 
@@ -1266,7 +1266,7 @@ Partial Module newswitch
                     End If
 
                     If instance_found Then
-                        If temp_router.mode = 4 Then
+                        If temp_router.mode = GlobMode Then
                             'There are two global commands basically, 
                             'switching commands:   ROOT... and PRIORITY
                             'The global command is VLAN based, therefore work with 0000 format instance
@@ -1945,7 +1945,7 @@ x_over:
                 If curr.a_NO_command = False Then
 
                     If curr.foundcmds(2) = "database" Then
-                        temp_router.mode = 33
+                        temp_router.mode = VlanMode
                         temp_router.curr_prompt = prompts(33)
 
                     ElseIf IsNumeric(curr.cmds(2)) = True Then
@@ -1959,8 +1959,8 @@ x_over:
                             Create_Vlan(curr.cmds(2), curr.cmds_with_case(4), False)
                             ' Only from global configuration does a single VLAN open mode 56 and
                             ' become current_vlan, the VLAN that name and shutdown act on.
-                            If temp_router.mode = 4 Then
-                                temp_router.mode = 56       'VLAN data base mode
+                            If temp_router.mode = GlobMode Then
+                                temp_router.mode = VlanConfigMode       'VLAN data base mode
                                 temp_router.curr_prompt = prompts(56)
                                 temp_router.Switch.current_vlan = (curr.cmds(2))
                             End If

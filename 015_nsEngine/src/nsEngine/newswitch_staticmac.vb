@@ -125,7 +125,7 @@ Partial Module newswitch
                 ' Mode 46 is the access-map submode. Later match and action commands edit the
                 ' entry at access_map_current_index.
                 temp_router.access_map_current_index = match_number
-                temp_router.mode = 46
+                temp_router.mode = AccessMapMode
                 temp_router.curr_prompt = prompts(46)
             End If
         End Sub
