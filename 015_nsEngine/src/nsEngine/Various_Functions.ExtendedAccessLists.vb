@@ -101,11 +101,11 @@ Namespace nsEngine
             ' "exit" returns to mode 4 and "end" to mode 3, each with its own prompt.
             If curr.foundcmds(1) = "exit" Then
                 temp_router.mode = GlobMode
-                temp_router.curr_prompt = prompts(4)
+                temp_router.curr_prompt = prompts(GlobMode)
                 Exit Sub
             ElseIf curr.foundcmds(1) = "end" Then
                 temp_router.mode = PrivMode
-                temp_router.curr_prompt = prompts(3)
+                temp_router.curr_prompt = prompts(PrivMode)
                 Exit Sub
             Else
                 Dim CWA_Index As Integer
@@ -434,11 +434,11 @@ Namespace nsEngine
 
             If curr.foundcmds(1) = "exit" Then
                 temp_router.mode = GlobMode
-                temp_router.curr_prompt = prompts(4)
+                temp_router.curr_prompt = prompts(GlobMode)
                 Exit Sub
             ElseIf curr.foundcmds(1) = "end" Then
                 temp_router.mode = PrivMode
-                temp_router.curr_prompt = prompts(3)
+                temp_router.curr_prompt = prompts(PrivMode)
                 Exit Sub
             Else
                 If curr.a_NO_command Then

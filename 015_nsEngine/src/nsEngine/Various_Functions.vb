@@ -307,11 +307,11 @@ Partial Module Various_Functions
         ' "exit" returns to mode 4 and "end" to mode 3.
         If curr.foundcmds(1) = "exit" Then
             temp_router.mode = GlobMode
-            temp_router.curr_prompt = prompts(4)
+            temp_router.curr_prompt = prompts(GlobMode)
             Exit Sub
         ElseIf curr.foundcmds(1) = "end" Then
             temp_router.mode = PrivMode
-            temp_router.curr_prompt = prompts(3)
+            temp_router.curr_prompt = prompts(PrivMode)
             Exit Sub
         End If
 

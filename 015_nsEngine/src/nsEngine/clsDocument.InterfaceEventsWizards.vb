@@ -66,7 +66,7 @@ Namespace nsEngine
             For i As Integer = 1 To Router.ip_routes_possible_number_of
                 If Router.ip_routes_possible(i).Protocol = "S" AndAlso _
                     Router.ip_routes_possible(i).outgoing_interface = name Then
-                    Router.ip_routes_possible(i).age_timer = 100
+                    Router.ip_routes_possible(i).age_timer = RouteTable.WithdrawnAge
                 End If
             Next
         End Sub
@@ -625,7 +625,7 @@ Namespace nsEngine
                     Router.rtr.eigrp_named_configurations.Add(newProcess)
                     Router.rtr.eigrp_current_AS.ApplyConfig(Router, ConfigResult.Disable)
                     Router.mode = GlobMode
-                    Router.curr_prompt = prompts(4)
+                    Router.curr_prompt = prompts(GlobMode)
                     ' An Unknown AddressFamilyType is logged with the plain "router eigrp"
                     ' wording; any other value is logged as an ipv6 conversion.
                     If Router.rtr.eigrp_current_AS.AddressFamilyType = Common.ChecksumMode.Unknown Then

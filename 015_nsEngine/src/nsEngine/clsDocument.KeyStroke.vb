@@ -51,7 +51,7 @@ Partial Public Class clsDocument
             If Router.hostname = "" Then Router.hostname = "Router"
 
             Router.mode = PrivMode
-            Router.curr_prompt = prompts(3)
+            Router.curr_prompt = prompts(PrivMode)
             ' The session must be ended on the destination before Telnet_Destination is cleared,
             ' because that index picks the form.
             frmrouter(Router.Telnet_Destination).End_Telnet_Session(0)
@@ -332,18 +332,18 @@ Partial Public Class clsDocument
                 ' On a 5000 series device, Ctrl-Z drops to mode 27 regardless of the current mode.
                 If Router.Series = "5000" Then
                     Router.mode = SUserMode
-                    Router.curr_prompt = prompts(27)
+                    Router.curr_prompt = prompts(SUserMode)
                 ElseIf Router.mode = VlanMode Then
                     output_text(vbCrLf & "APPLY completed." & vbCrLf & "Exiting....")
                     Router.mode = PrivMode
-                    Router.curr_prompt = prompts(3)
+                    Router.curr_prompt = prompts(PrivMode)
                 ElseIf Router.mode > PrivMode Then
                     Router.mode = PrivMode
-                    Router.curr_prompt = prompts(3)
+                    Router.curr_prompt = prompts(PrivMode)
                     output_text(vbCrLf & txtin.Text & "^Z")
                     Logger.AddToLogBuffer("%SYS-5-CONFIG_I: Configured from console by console")
                     Router.mode = PrivMode
-                    Router.curr_prompt = prompts(3)
+                    Router.curr_prompt = prompts(PrivMode)
                     curr.old_text(0) = curr.old_text(0) & temps & Text1 & vbCrLf
                     curr.curr_line(0) = ""
                     Text1 = ""
@@ -352,18 +352,18 @@ Partial Public Class clsDocument
             Case 3 'ctrl c  
                 If Router.Series = "5000" Then
                     Router.mode = SUserMode
-                    Router.curr_prompt = prompts(27)
+                    Router.curr_prompt = prompts(SUserMode)
                 ElseIf Router.Function = "SETUP-WIZARD" Then
                     output_text(vbCrLf & ConfigurationWizard.CurrentPrompt & Text1)
                     Router.Function = ""
                     temp_router.Function = ""
                 ElseIf Router.mode > PrivMode Then
                     Router.mode = PrivMode
-                    Router.curr_prompt = prompts(3)
+                    Router.curr_prompt = prompts(PrivMode)
                     output_text(vbCrLf & txtin.Text & "^Z")
                     Logger.AddToLogBuffer("%SYS-5-CONFIG_I: Configured from console by console")
                     Router.mode = PrivMode
-                    Router.curr_prompt = prompts(3)
+                    Router.curr_prompt = prompts(PrivMode)
                     curr.old_text(0) = curr.old_text(0) & temps & Text1 & vbCrLf
                     curr.curr_line(0) = ""
                     Text1 = ""
@@ -560,7 +560,7 @@ Partial Public Class clsDocument
                             Router.hostname_good = Router.hostname
                             Router.hostname = Router.telnet.hostname
                             Router.mode = PrivMode
-                            Router.curr_prompt = prompts(3)
+                            Router.curr_prompt = prompts(PrivMode)
                             frmrouter(MyRouterNum).Start_Telnet_Session(Router.my_router_number, Router.mode)
                             'updates the Telnet Destination 
                             Router.Telnet_Destination = MyRouterNum
@@ -632,13 +632,13 @@ Partial Public Class clsDocument
                             Router.hostname = Router.telnet.hostname
                             'new stuff for privilege levels
                             Router.mode = PrivMode
-                            Router.curr_prompt = prompts(3)
+                            Router.curr_prompt = prompts(PrivMode)
                         Else
                             txtin.Text = Router.telnet.hostname & ">"
                             Router.hostname_good = Router.hostname
                             Router.hostname = Router.telnet.hostname
                             Router.mode = UserMode
-                            Router.curr_prompt = prompts(2)
+                            Router.curr_prompt = prompts(UserMode)
                         End If
 
                         frmrouter(MyRouterNum).Start_Telnet_Session(Router.my_router_number, Router.mode)
@@ -755,7 +755,7 @@ Partial Public Class clsDocument
                             ' function is exempt from the retry.
                             If Router.mode > GlobMode And Router.Function <> "TELNET" Then
                                 Router.mode = GlobMode
-                                Router.curr_prompt = prompts(4)
+                                Router.curr_prompt = prompts(GlobMode)
                                 SearchAgainInGlobal = SearchAgainInGlobal + 1
                                 Call Prepare_to_Parse(Text1, False)
                                 If (cparse.Should_Execute Or cparse.Is_Line_Commmand) And Not cparse.Ambiguous Then

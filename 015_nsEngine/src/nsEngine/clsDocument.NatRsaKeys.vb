@@ -539,7 +539,7 @@ Partial Public Class clsDocument
             Router.curr_prompt = prompts(mode)
         Else
             Router.mode = UserMode
-            Router.curr_prompt = prompts(2)
+            Router.curr_prompt = prompts(UserMode)
         End If
         Router.getpass = 0
         Router.Function = ""
@@ -580,9 +580,9 @@ Partial Public Class clsDocument
         ' PC devices get prompt 2. Every other device gets prompt 3, even though the mode is
         ' always set to 3.
         If Router.Device_Type <> "pc" Then
-            Router.curr_prompt = prompts(3)
+            Router.curr_prompt = prompts(PrivMode)
         Else
-            Router.curr_prompt = prompts(2)
+            Router.curr_prompt = prompts(UserMode)
         End If
         Router.Telnet_Source = 0
         Router.Telnet_Destination = 0

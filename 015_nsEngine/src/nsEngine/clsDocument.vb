@@ -246,7 +246,7 @@ Namespace nsEngine
                     ' all learned and permanent addresses.
                     rlocal.number_arp_entries = 0
                     temp_router.mode = UserMode
-                    temp_router.curr_prompt = prompts(2)
+                    temp_router.curr_prompt = prompts(UserMode)
                     Router.mode = UserMode
                     Router.curr_prompt = ">"
                     UpdateInText(">", False)

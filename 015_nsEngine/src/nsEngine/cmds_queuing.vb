@@ -49,7 +49,7 @@ Module cmds_queuing
                         temp_router.mode = CmapMode
                         ' Match lines typed in mode 20 go to the map whose index Edit_Class_Map left
                         ' in curr_cmap_index.
-                        temp_router.curr_prompt = prompts(20)
+                        temp_router.curr_prompt = prompts(CmapMode)
                     End If
                 End If
 
@@ -444,7 +444,7 @@ did_not_find_One:
 
         If GetClassMapIndex(classMapName, theRouter.Queuing.class_maps, theRouter.Queuing.num_of_cmaps) > 0 Then
             theRouter.mode = PmapModeC ' change the mode
-            theRouter.curr_prompt = prompts(44)
+            theRouter.curr_prompt = prompts(PmapModeC)
         End If
     End Sub
 

@@ -61,7 +61,7 @@ Partial Module newswitch
 
                 ' Back to global configuration mode, dropping the pending region edits.
                 temp_router.mode = GlobMode          'EXIT MODE
-                temp_router.curr_prompt = prompts(4)
+                temp_router.curr_prompt = prompts(GlobMode)
 
 
             Case "apply"
@@ -466,7 +466,7 @@ Partial Module newswitch
                             temp_router.Switch.mac_access_lists.Item(temp_router.Switch.Current_Mac_AcL_Number).AclName = curr.cmds(4)
                         End If
 
-                        temp_router.curr_prompt = prompts(57)
+                        temp_router.curr_prompt = prompts(MACACLmode)
                         temp_router.mode = MACACLmode
                     End If
                 End If
@@ -919,7 +919,7 @@ Partial Module newswitch
                         temp_router.STP_Instance_Num_of_Previously = temp_router.STP_Instance_Num_of
 
 
-                        temp_router.curr_prompt = prompts(58)
+                        temp_router.curr_prompt = prompts(MSTMode)
                         temp_router.mode = MSTMode          'MST Config Mode
                         Exec_2950_Cmd = True
                         Exit Select
@@ -1946,7 +1946,7 @@ x_over:
 
                     If curr.foundcmds(2) = "database" Then
                         temp_router.mode = VlanMode
-                        temp_router.curr_prompt = prompts(33)
+                        temp_router.curr_prompt = prompts(VlanMode)
 
                     ElseIf IsNumeric(curr.cmds(2)) = True Then
                         ' A dash or comma anywhere in the full command line sends it to
@@ -1961,7 +1961,7 @@ x_over:
                             ' become current_vlan, the VLAN that name and shutdown act on.
                             If temp_router.mode = GlobMode Then
                                 temp_router.mode = VlanConfigMode       'VLAN data base mode
-                                temp_router.curr_prompt = prompts(56)
+                                temp_router.curr_prompt = prompts(VlanConfigMode)
                                 temp_router.Switch.current_vlan = (curr.cmds(2))
                             End If
                         End If

@@ -126,7 +126,7 @@ Partial Module newswitch
                 ' entry at access_map_current_index.
                 temp_router.access_map_current_index = match_number
                 temp_router.mode = AccessMapMode
-                temp_router.curr_prompt = prompts(46)
+                temp_router.curr_prompt = prompts(AccessMapMode)
             End If
         End Sub
 
