@@ -111,7 +111,7 @@ Public Class Activation
     End Function
 
     ''' <summary>Tests a proxy typed by the user (address with port, credentials).</summary>
-    Public Function __na2da22755e2cf4651ff08f58(ByVal address As String, ByVal userName As String, ByVal password As String, ByVal domain As String) As Boolean
+    Public Function TestProxy(ByVal address As String, ByVal userName As String, ByVal password As String, ByVal domain As String) As Boolean
         Try
             Return NetworkOperation.testProxySettings(NetworkOperation.loadProxySettings(address, userName, password, domain))
         Catch ex As Exception

@@ -721,7 +721,7 @@ Partial Public Class Preferences
         End If
 
         Dim act As New CytaFen.Activation
-        Return act.__na2da22755e2cf4651ff08f58(address, username, password, domain)
+        Return act.TestProxy(address, username, password, domain)
     End Function
 
 
