@@ -8,12 +8,12 @@ Public Class TimerTests
         Dim timer As ITimer = New IntervalTimer(1)
         Dim expired As Integer
         Dim done As New ManualResetEventSlim()
-        AddHandler timer.dsx, Sub(s, e)
+        AddHandler timer.Expired, Sub(s, e)
                                   Interlocked.Increment(expired)
                                   done.Set()
                               End Sub
-        Assert.Equal(TimeSpan.FromSeconds(1), timer.dsw)
-        timer.__n0b712ccaa2b545b8d92e3c81()
+        Assert.Equal(TimeSpan.FromSeconds(1), timer.Interval)
+        timer.Start()
         Assert.Equal(0, expired)
         Assert.True(done.Wait(5000))
         Thread.Sleep(1500)
@@ -25,12 +25,12 @@ Public Class TimerTests
         Dim manual As ITimer = New ManualTimer()
         Dim never As ITimer = New NeverTimer()
         Dim count As Integer
-        AddHandler manual.dsx, Sub(s, e) count += 1
-        AddHandler never.dsx, Sub(s, e) count += 100
-        manual.__n0b712ccaa2b545b8d92e3c81()
-        never.__n0b712ccaa2b545b8d92e3c81()
+        AddHandler manual.Expired, Sub(s, e) count += 1
+        AddHandler never.Expired, Sub(s, e) count += 100
+        manual.Start()
+        never.Start()
         Assert.Equal(1, count)
-        Assert.Equal(TimeSpan.MaxValue, never.dsw)
+        Assert.Equal(TimeSpan.MaxValue, never.Interval)
     End Sub
 
     <Fact>

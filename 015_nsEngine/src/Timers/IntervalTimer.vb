@@ -7,7 +7,7 @@ Namespace Timers
     Friend NotInheritable Class IntervalTimer
         Implements Global.ITimer
 
-        Public Event Expired As EventHandler(Of TimerEventArgs) Implements Global.ITimer.dsx
+        Public Event Expired As EventHandler(Of TimerEventArgs) Implements Global.ITimer.Expired
 
         ''' <summary>
         ''' The count is in whole seconds.
@@ -15,7 +15,7 @@ Namespace Timers
         Private ReadOnly _seconds As Integer
         Private _timer As System.Timers.Timer
 
-        Public ReadOnly Property Interval As TimeSpan Implements Global.ITimer.dsw
+        Public ReadOnly Property Interval As TimeSpan Implements Global.ITimer.Interval
             Get
                 Return TimeSpan.FromSeconds(_seconds)
             End Get
@@ -25,7 +25,7 @@ Namespace Timers
             _seconds = seconds
         End Sub
 
-        Public Sub Start() Implements Global.ITimer.__n0b712ccaa2b545b8d92e3c81
+        Public Sub Start() Implements Global.ITimer.Start
             StartTimer()
         End Sub
 

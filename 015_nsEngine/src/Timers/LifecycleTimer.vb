@@ -10,7 +10,7 @@ Namespace Timers
 
 #Region " Declarations "
 
-        Public Event AgerExpired As EventHandler(Of TimerEventArgs) Implements ITimer.dsx
+        Public Event AgerExpired As EventHandler(Of TimerEventArgs) Implements ITimer.Expired
 
         Public Event ExpirerExpired As EventHandler(Of TimerEventArgs)
 
@@ -84,21 +84,21 @@ Namespace Timers
         ''' <summary>
         ''' This reports only the aging timer's interval, not the length of the whole chain.
         ''' </summary>
-        Public ReadOnly Property Interval As TimeSpan Implements IExpiringTimer.Interval, ITimer.dsw
+        Public ReadOnly Property Interval As TimeSpan Implements IExpiringTimer.Interval, ITimer.Interval
             Get
-                Return aging.dsw
+                Return aging.Interval
             End Get
         End Property
 
         Public ReadOnly Property ExpirerInterval() As TimeSpan
             Get
-                Return expirer.dsw
+                Return expirer.Interval
             End Get
         End Property
 
         Public ReadOnly Property StarterInterval() As TimeSpan
             Get
-                Return starter.dsw
+                Return starter.Interval
             End Get
         End Property
 
@@ -136,9 +136,9 @@ Namespace Timers
             Me._RecurringState = recurringState
 
             ' Setup timers.
-            AddHandler Me.starter.dsx, AddressOf OnStarterExpired
-            AddHandler Me.expirer.dsx, AddressOf OnExpirerExpired
-            AddHandler aging.dsx, AddressOf OnAgerExpired
+            AddHandler Me.starter.Expired, AddressOf OnStarterExpired
+            AddHandler Me.expirer.Expired, AddressOf OnExpirerExpired
+            AddHandler aging.Expired, AddressOf OnAgerExpired
 
 
         End Sub
@@ -146,38 +146,38 @@ Namespace Timers
 #End Region
 
 #Region " Methods "
-        Public Sub Start() Implements ITimer.__n0b712ccaa2b545b8d92e3c81
+        Public Sub Start() Implements ITimer.Start
             ' Only the starter is started here. Each stage's handler is removed on its first
             ' expiry, so a second Start does not advance the chain.
-            starter.__n0b712ccaa2b545b8d92e3c81()
+            starter.Start()
         End Sub
 
         Private Sub OnStarterExpired(ByVal sender As Object, ByVal e As TimerEventArgs)
 
             ' Remove outgoing event.
-            RemoveHandler starter.dsx, AddressOf OnStarterExpired
+            RemoveHandler starter.Expired, AddressOf OnStarterExpired
 
             ' Raise secondary event.
             RaiseEvent StarterExpired(Me, e)
 
             'activate next timer
-            expirer.__n0b712ccaa2b545b8d92e3c81()
+            expirer.Start()
         End Sub
 
         Private Sub OnExpirerExpired(ByVal sender As Object, ByVal e As TimerEventArgs)
 
             ' Remove outgoing event.
-            RemoveHandler expirer.dsx, AddressOf OnExpirerExpired
+            RemoveHandler expirer.Expired, AddressOf OnExpirerExpired
 
             RaiseEvent ExpirerExpired(Me, e)
 
-            aging.__n0b712ccaa2b545b8d92e3c81()
+            aging.Start()
         End Sub
 
         Private Sub OnAgerExpired(ByVal sender As Object, ByVal e As TimerEventArgs)
 
             ' Remove outgoing event.
-            RemoveHandler aging.dsx, AddressOf OnAgerExpired
+            RemoveHandler aging.Expired, AddressOf OnAgerExpired
 
             ' In the recurring state the ager's expiry is swallowed: the handler is detached and
             ' no event is raised.

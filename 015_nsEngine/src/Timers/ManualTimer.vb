@@ -8,7 +8,7 @@ Namespace Timers
         Implements Global.ITimer
 #Region " Declarations "
 
-        Public Event Expired As EventHandler(Of TimerEventArgs) Implements Global.ITimer.dsx
+        Public Event Expired As EventHandler(Of TimerEventArgs) Implements Global.ITimer.Expired
 
 
 #End Region
@@ -18,7 +18,7 @@ Namespace Timers
         ''' <summary>
         ''' A zero interval matches expiry at the moment of starting.
         ''' </summary>
-        Public ReadOnly Property Interval As TimeSpan Implements Global.ITimer.dsw
+        Public ReadOnly Property Interval As TimeSpan Implements Global.ITimer.Interval
             Get
                 Return TimeSpan.Zero
             End Get
@@ -28,7 +28,7 @@ Namespace Timers
 
 #Region " Methods "
 
-        Public Sub Start() Implements Global.ITimer.__n0b712ccaa2b545b8d92e3c81
+        Public Sub Start() Implements Global.ITimer.Start
             ' Expired is raised synchronously, so handlers run before Start returns. Each call
             ' raises it again.
             RaiseEvent Expired(Me, New TimerEventArgs)

@@ -9,13 +9,13 @@ Namespace Timers
 
 #Region " Declarations "
 
-        Public Event Expired As EventHandler(Of TimerEventArgs) Implements Global.ITimer.dsx
+        Public Event Expired As EventHandler(Of TimerEventArgs) Implements Global.ITimer.Expired
 
 #End Region
 
 #Region " Properties "
 
-        Public ReadOnly Property Interval As TimeSpan Implements Global.ITimer.dsw
+        Public ReadOnly Property Interval As TimeSpan Implements Global.ITimer.Interval
             Get
                 ' MaxValue stands for never. Adding a positive TimeSpan to it throws
                 ' OverflowException.
@@ -31,7 +31,7 @@ Namespace Timers
         ''' This does nothing, so Expired is never raised. A lifecycle chain waiting on this timer
         ''' stops here.
         ''' </summary>
-        Public Sub Start() Implements Global.ITimer.__n0b712ccaa2b545b8d92e3c81
+        Public Sub Start() Implements Global.ITimer.Start
 
 
         End Sub

@@ -69,11 +69,11 @@ Namespace Timers
                 ' Every interval here is under a day. For example, expiry 12h with ageout 6h
                 ' throws, while 12h with 13h passes. AndAlso stops before the sum when either
                 ' interval is a never timer's MaxValue, so the addition cannot overflow.
-                If TimeSpan.FromDays(1.0) > _expiry.dsw AndAlso TimeSpan.FromDays(1.0) > _ageout.dsw AndAlso TimeSpan.FromDays(1.0) >= _expiry.dsw + _ageout.dsw Then
+                If TimeSpan.FromDays(1.0) > _expiry.Interval AndAlso TimeSpan.FromDays(1.0) > _ageout.Interval AndAlso TimeSpan.FromDays(1.0) >= _expiry.Interval + _ageout.Interval Then
                     Throw New EngineException("In recurring mode sum of life and ageout cannot be less than or equal to a day")
                 End If
                 ' In recurring mode this rejects SetExpiryNever and any expiry of a day or more.
-                If _expiry.dsw >= TimeSpan.FromDays(1.0) Then
+                If _expiry.Interval >= TimeSpan.FromDays(1.0) Then
                     Throw New EngineException("In recurring mode life cannot be equal or more than a day")
                 End If
             End If

@@ -1,17 +1,16 @@
 ''' <summary>
-''' A timer that raises dsx (expired) once its interval dsw has run after
-''' __n0b712ccaa2b545b8d92e3c81 (start).
+''' A timer that raises Expired once its Interval has run after Start.
 ''' </summary>
 Friend Interface ITimer
-    Event dsx As EventHandler(Of Timers.TimerEventArgs)
-    ReadOnly Property dsw As TimeSpan
-    Sub __n0b712ccaa2b545b8d92e3c81()
+    Event Expired As EventHandler(Of Timers.TimerEventArgs)
+    ReadOnly Property Interval As TimeSpan
+    Sub Start()
 End Interface
 
 Namespace Timers
     Friend Interface IExpiringTimer
         Inherits ITimer
-        ReadOnly Property Interval As TimeSpan
+        Shadows ReadOnly Property Interval As TimeSpan
     End Interface
 
     ''' <summary>
