@@ -29,7 +29,7 @@ Public Class NhrpTunnelTests
         Assert.Contains(Nhrp.PeerFlag.Dynamic, DirectCast(entry, Nhrp.IEntryTimer).Attributes)
 
         ' The tunnel going down deactivates the entry.
-        DirectCast(entry, Nhrp.IEntryState).__n2e5c389d5293c55d7c6c2b38()
+        DirectCast(entry, Nhrp.IEntryState).Deactivate()
         Assert.Equal(Nhrp.EntryState.Down, DirectCast(entry, Nhrp.IEntryState).State)
     End Sub
 

@@ -9,7 +9,7 @@ Namespace Api
     ''' <summary>
     ''' A component that sends packets of type T towards an address (a tunnel to a peer).
     ''' </summary>
-    Public Interface jc(Of T)
+    Public Interface PeerHandle(Of T)
         Sub ForwardOutbound(ByVal packet As T, ByVal address As nsEngine.IPv4Address)
     End Interface
 End Namespace

@@ -1,9 +1,9 @@
 Namespace Api
 Partial Public MustInherit Class NotifierBase
     ''' <summary>
-    ''' The name a tunnel's peer handlers use to hand an unwrapped packet to the tunnel's input.
+    ''' Hands a packet that a tunnel's peer handler has unwrapped to the tunnel's input.
     ''' </summary>
-    Public Sub __n4e7522aeff82775b2e7dc3b0(ByVal reg As InterfaceBinderBase)
+    Public Sub EnqueueUnwrapped(ByVal reg As InterfaceBinderBase)
         Enqueue(reg)
     End Sub
 End Class

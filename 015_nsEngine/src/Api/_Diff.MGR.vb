@@ -376,7 +376,7 @@ Namespace Nhrp
             Return Me._MulticastAddress
         End Function
 
-        Public ReadOnly Property dge() As IPv4Address Implements IRouteInfo.dge
+        Public ReadOnly Property NBMAAddress() As IPv4Address Implements IRouteInfo.NBMAAddress
             Get
                 Return Me._MulticastAddress
             End Get

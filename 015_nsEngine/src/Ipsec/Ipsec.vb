@@ -17,7 +17,7 @@ Namespace Ipsec
 
     Public Interface IPeerEventSink
         Sub OnPeerAdded(ByVal binder As Api.InterfaceBinderBase, ByVal address As nsEngine.IPv4Address)
-        Sub __nb826dec61a56d4a4c00b2039(ByVal binder As Api.InterfaceBinderBase)
+        Sub ProcessReceivedPacket(ByVal binder As Api.InterfaceBinderBase)
     End Interface
 
     Public Interface IPeerInfo

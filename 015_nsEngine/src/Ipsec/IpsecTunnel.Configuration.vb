@@ -4,7 +4,7 @@ Partial Public Class IpsecTunnel
     Implements IPeerDetails
     Implements IPeerRoutes
     Implements IPeerSettings
-    Implements nsEngine.SDM.tc
+    Implements nsEngine.SDM.IVpnTunnel
 
 #Region "Data Members"
     Private _Chassis As NhrpProtocol.NhrpClient
@@ -24,9 +24,9 @@ Partial Public Class IpsecTunnel
     Private _lastNotIpsecMessage As DateTime
     Private _lastBadMessage As DateTime
 
-    Private Event SessionPacket As EventHandler(Of NhrpProtocol.PacketEventArgs) Implements NhrpProtocol.NhrpInterface.dkz, NhrpProtocol.NhrpInterface.PacketReceived
-    Private Event InterfaceAvailabilityLost As EventHandler(Of Api.AvailabilityEventArgs) Implements NhrpProtocol.NhrpInterface.dky, NhrpProtocol.NhrpInterface.InterfaceDown
-    Private Event InterfaceAvailabilityGained As EventHandler(Of Api.AvailabilityEventArgs) Implements NhrpProtocol.NhrpInterface.dkx, NhrpProtocol.NhrpInterface.InterfaceUp
+    Private Event SessionPacket As EventHandler(Of NhrpProtocol.PacketEventArgs) Implements NhrpProtocol.NhrpInterface.PacketReceived
+    Private Event InterfaceAvailabilityLost As EventHandler(Of Api.AvailabilityEventArgs) Implements NhrpProtocol.NhrpInterface.InterfaceDown
+    Private Event InterfaceAvailabilityGained As EventHandler(Of Api.AvailabilityEventArgs) Implements NhrpProtocol.NhrpInterface.InterfaceUp
 #End Region
 #Region "Properties"
     Public ReadOnly Property SessionContext() As NhrpProtocol.NhrpClient
@@ -93,26 +93,26 @@ Partial Public Class IpsecTunnel
         End Get
     End Property
 
-    Private ReadOnly Property NhrpSourceAddress() As nsEngine.IPv4Address Implements NhrpProtocol.NhrpInterface2.dlb
+    Private ReadOnly Property NhrpSourceAddress() As nsEngine.IPv4Address Implements NhrpProtocol.NhrpInterface2.SourceNbmaAddress
         Get
             Return _sourceLocator.Address
         End Get
     End Property
 
-    Private ReadOnly Property NhrpTunnelAddress() As nsEngine.IPv4Address Implements NhrpProtocol.NhrpInterface2.dla
+    Private ReadOnly Property NhrpTunnelAddress() As nsEngine.IPv4Address Implements NhrpProtocol.NhrpInterface2.TunnelAddress
         Get
             Return _tunnelAddress
         End Get
     End Property
 
     Private ReadOnly _
-        Property NhrpName() As String Implements NhrpProtocol.NhrpInterface.dkv
+        Property NhrpName() As String Implements NhrpProtocol.NhrpInterface.InterfaceName
         Get
             Return ComponentName
         End Get
     End Property
 
-    Private ReadOnly Property GRE_TunnelState() As Api.AvailabilityState Implements NhrpProtocol.NhrpInterface.dkw, NhrpProtocol.NhrpInterface.InterfaceStatus
+    Private ReadOnly Property GRE_TunnelState() As Api.AvailabilityState Implements NhrpProtocol.NhrpInterface.InterfaceStatus
         Get
             ' Reports Unknown from construction until the first batched check has run.
             If _initializing Then
@@ -194,7 +194,7 @@ Partial Public Class IpsecTunnel
     Private ReadOnly Property PeerTag() As String Implements IPeerSettings.Tag
 
     Private ReadOnly _
-        Property PeerIPAddress() As nsEngine.IPv4Address Implements nsEngine.SDM.tc.eaj
+        Property PeerIPAddress() As nsEngine.IPv4Address Implements nsEngine.SDM.IVpnTunnel.PeerIPAddress
         Get
             If Not String.IsNullOrEmpty(Me._destination) Then
                 Return New nsEngine.IPv4Address(Me._destination)
@@ -328,7 +328,7 @@ Partial Public Class IpsecTunnel
         RaiseEvent SessionPacket(Me, New NhrpProtocol.PacketEventArgs(pInterface))
     End Sub
 
-    Public Sub ApplyAddressEvent(ByVal pAddress As Forwarding.InterfaceAddress) Implements Forwarding.hd.ApplyAddressEvent
+    Public Sub ApplyAddressEvent(ByVal pAddress As Forwarding.InterfaceAddress) Implements Forwarding.ITunnelAddressHandler.ApplyAddressEvent
         If pAddress.Negated Then
             If _tunnelAddress IsNot Nothing Then
                 _tunnelAddress = Nothing
@@ -370,17 +370,17 @@ Partial Public Class IpsecTunnel
         OnPacketEncapsulated(Me, args)
         For Each entry As Nhrp.IEntryState In CType(_tunnelEntries, IEnumerable(Of Nhrp.IEntryState))
             ' Entries are matched on the text of the inner packet's source address.
-            If entry.dgf.ToString() = CType(received.EncapsulatedPacket, Forwarding.NetworkPacket).Source.ToString() Then
-                entry.__n738da499b287bff782175ccf()
+            If entry.TunnelAddress.ToString() = CType(received.EncapsulatedPacket, Forwarding.NetworkPacket).Source.ToString() Then
+                entry.StopHoldingTimer()
             End If
         Next
     End Sub
 
     Friend Sub ResetSessionsForAddress(ByVal pAddress As nsEngine.IPv4Address)
         For Each entry As Nhrp.IEntryState In CType(_tunnelEntries, IEnumerable(Of Nhrp.IEntryState))
-            ' Matched on dge by text, unlike the inbound paths, which compare dgf.
-            If entry.dge.ToString() = pAddress.ToString() Then
-                entry.__n738da499b287bff782175ccf()
+            ' Matched on NBMAAddress by text, unlike the inbound paths, which compare TunnelAddress.
+            If entry.NBMAAddress.ToString() = pAddress.ToString() Then
+                entry.StopHoldingTimer()
             End If
         Next
     End Sub
@@ -394,8 +394,8 @@ Partial Public Class IpsecTunnel
         args.Layer4Protocol = pPacket.layer4_protocol
         OnBadMessage(Me, args)
         For Each entry As Nhrp.IEntryState In CType(_tunnelEntries, IEnumerable(Of Nhrp.IEntryState))
-            If entry.dgf.ToString() = CType(received.EncapsulatedPacket, Forwarding.NetworkPacket).Source.ToString() Then
-                entry.__n738da499b287bff782175ccf()
+            If entry.TunnelAddress.ToString() = CType(received.EncapsulatedPacket, Forwarding.NetworkPacket).Source.ToString() Then
+                entry.StopHoldingTimer()
             End If
         Next
     End Sub
@@ -404,14 +404,14 @@ Partial Public Class IpsecTunnel
         ' Listeners are told before the entries are notified.
         RaiseEvent InterfaceAvailabilityGained(sender, e)
         For Each entry As Nhrp.IEntryState In CType(_tunnelEntries, IEnumerable(Of Nhrp.IEntryState))
-            entry.__n36b8f85c60c8e47e33c1aefd()
+            entry.Activate()
         Next
     End Sub
 
     Private Sub OnComponentAvailabilityLost(ByVal sender As Object, ByVal e As Api.AvailabilityEventArgs) Handles MyBase.AvailabilityLost
         RaiseEvent InterfaceAvailabilityLost(sender, e)
         For Each entry As Nhrp.IEntryState In CType(_tunnelEntries, IEnumerable(Of Nhrp.IEntryState))
-            entry.__n2e5c389d5293c55d7c6c2b38()
+            entry.Deactivate()
         Next
     End Sub
 
@@ -427,8 +427,8 @@ Partial Public Class IpsecTunnel
         Me._Chassis.EnsureNextHop(pDest)
 
         For Each entry As Nhrp.IEntryState In CType(Me._tunnelEntries, IEnumerable(Of Nhrp.IEntryState))
-            If entry.dgf.ToString() = pDest.ToString() Then
-                entry.__n559129f0a5dd19948a613c32()
+            If entry.TunnelAddress.ToString() = pDest.ToString() Then
+                entry.StartHoldingTimer()
             End If
         Next
     End Sub

@@ -5,7 +5,7 @@ Partial Public Class IpsecTunnel
     ''' The interface entry the tunnel runs over (the one holding its source address), as the VPN
     ''' check reads it.
     ''' </summary>
-    Friend Function cih(ByVal pEntries As nsEngine.[global].int_type()) As nsEngine.[global].int_type
+    Friend Function Source_Interface_Pointer(ByVal pEntries As nsEngine.[global].int_type()) As nsEngine.[global].int_type
         Return FindMatchingEntry(pEntries)
     End Function
 
@@ -63,7 +63,7 @@ Partial Public Class IpsecTunnel
     ''' True when the configured destination is the tunnel's own source address, so a
     ''' point-to-point tunnel has no far end.
     ''' </summary>
-    Private Function cil() As Boolean
+    Private Function DestinationIsSource() As Boolean
         If _sourceLocator Is Nothing OrElse _sourceLocator.Address Is Nothing Then Return False
         Return _destination = _sourceLocator.Address.ToString()
     End Function

@@ -6,9 +6,9 @@ Namespace Ipsec
 Partial Public Class IpsecTunnel
     Inherits Api.StatefulComponent
     Implements Api.IMessageHandler(Of Api.InterfaceBinderBase)
-    Implements Api.jc(Of Api.InterfaceBinderBase)
-    Implements Forwarding.hc
-    Implements Forwarding.hd
+    Implements Api.PeerHandle(Of Api.InterfaceBinderBase)
+    Implements Forwarding.ITunnelInterface
+    Implements Forwarding.ITunnelAddressHandler
 #Region "Data Members"
     ''' <summary>
     ''' Timer that is used to batch update requests
@@ -57,7 +57,7 @@ Partial Public Class IpsecTunnel
                 OnAvailabilityLost()
             ElseIf _connectionState = ConnectionState.PointToPoint AndAlso String.IsNullOrEmpty(_destination) Then
                 OnAvailabilityLost()
-            ElseIf _connectionState = ConnectionState.PointToPoint AndAlso cil() Then
+            ElseIf _connectionState = ConnectionState.PointToPoint AndAlso DestinationIsSource() Then
                 OnAvailabilityLost()
             Else
                 OnAvailabilityGained()
@@ -73,7 +73,7 @@ Partial Public Class IpsecTunnel
         QueueUpdate()
     End Sub
 
-    Public Sub ForwardOutbound(ByVal pInterface As Api.InterfaceBinderBase, ByVal pAddress As nsEngine.IPv4Address) Implements Api.jc(Of Api.InterfaceBinderBase).ForwardOutbound
+    Public Sub ForwardOutbound(ByVal pInterface As Api.InterfaceBinderBase, ByVal pAddress As nsEngine.IPv4Address) Implements Api.PeerHandle(Of Api.InterfaceBinderBase).ForwardOutbound
         ' Traffic is dropped silently while the tunnel is not up.
         If TunnelGREState = Api.AvailabilityState.Up Then
             _peerSink.OnPeerAdded(pInterface, pAddress)
@@ -82,7 +82,7 @@ Partial Public Class IpsecTunnel
 
     Public Sub Forward(ByVal pInterface As Api.InterfaceBinderBase) Implements Api.IMessageHandler(Of Api.InterfaceBinderBase).Forward
         If TunnelGREState = Api.AvailabilityState.Up Then
-            _peerSink.__nb826dec61a56d4a4c00b2039(pInterface)
+            _peerSink.ProcessReceivedPacket(pInterface)
         End If
     End Sub
 #End Region

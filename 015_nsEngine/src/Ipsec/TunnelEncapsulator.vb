@@ -93,12 +93,12 @@ Public Class TunnelPacket
     Public Property Key() As UInt32
     Public Property EncapsulatedPacket() As InterfaceBinderBase
 
-    Friend Function __n71d1d2ac4a0bbbe89787fc10(ByVal the_router As nsEngine.[global].router_type, ByVal inInterface As nsEngine.[global].int_type) As IProtocolHost(Of InterfaceProviderBase)
+    Friend Function GetTunnel(ByVal the_router As nsEngine.[global].router_type, ByVal inInterface As nsEngine.[global].int_type) As IProtocolHost(Of InterfaceProviderBase)
         Return inInterface.Tunnel
     End Function
 
     Friend Overrides Function CreateProvider(ByVal router As nsEngine.[global].router_type, ByVal [interface] As nsEngine.[global].int_type) As IProtocolHost(Of InterfaceProviderBase)
-        Return __n71d1d2ac4a0bbbe89787fc10(router, [interface])
+        Return GetTunnel(router, [interface])
     End Function
 
 End Class
@@ -128,7 +128,7 @@ Public Class MulticastTunnelHandler
         m_Tunnel = tunnel
     End Sub
 
-    Public Sub ProcessReceivedPacket(ByVal packet As InterfaceBinderBase) Implements IPeerEventSink.__nb826dec61a56d4a4c00b2039
+    Public Sub ProcessReceivedPacket(ByVal packet As InterfaceBinderBase) Implements IPeerEventSink.ProcessReceivedPacket
         Dim encapsulatedPacket As NetworkPacket = Nothing
         Dim tunnelPacket As DataPacket = packet
         Dim deencapsulatedResults As EncapsulationResult = m_Encapsulator.Decapsulate(tunnelPacket.Data, encapsulatedPacket)
@@ -140,7 +140,7 @@ Public Class MulticastTunnelHandler
             m_Tunnel.RemovePeer(encapsulatedPacket.Source)
         End If
 
-        m_Tunnel.Policy.__n4e7522aeff82775b2e7dc3b0(encapsulatedPacket)
+        m_Tunnel.Policy.EnqueueUnwrapped(encapsulatedPacket)
 
     End Sub
 
@@ -161,9 +161,9 @@ Public Class MulticastTunnelHandler
             ' we've encapsulated this packet.
             Dim outgoingTunnel As New DataPacket()
             outgoingTunnel.Source = m_Tunnel.Address
-            ' Only the outer header targets the route's dge. The inner packet is carried
+            ' Only the outer header targets the route's NBMA address. The inner packet is carried
             ' unchanged.
-            outgoingTunnel.Destination = destination.dge
+            outgoingTunnel.Destination = destination.NBMAAddress
             outgoingTunnel.Data = encapsulatedPacket
 
             ' Multicast addresses keep their peer entry. A unicast peer is removed before its
@@ -203,7 +203,7 @@ Public Class PointToPointTunnelHandler
         m_Tunnel = tunnel
     End Sub
 
-    Public Sub ProcessReceivedPacket(ByVal packet As InterfaceBinderBase) Implements IPeerEventSink.__nb826dec61a56d4a4c00b2039
+    Public Sub ProcessReceivedPacket(ByVal packet As InterfaceBinderBase) Implements IPeerEventSink.ProcessReceivedPacket
         Dim encapsulatedPacket As InterfaceBinderBase = Nothing
         Dim tunnelPacket As DataPacket = packet
 
@@ -215,7 +215,7 @@ Public Class PointToPointTunnelHandler
         If Not deencapsulatedResults.Success Then Return
 
 
-        m_Tunnel.Policy.__n4e7522aeff82775b2e7dc3b0(encapsulatedPacket)
+        m_Tunnel.Policy.EnqueueUnwrapped(encapsulatedPacket)
 
     End Sub
 

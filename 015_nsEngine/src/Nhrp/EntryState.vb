@@ -31,26 +31,21 @@ Namespace Nhrp
     End Enum
 
     ''' <summary>
-    ''' A peer entry of an NHRP interface: its addresses, state and activation. dge is the NBMA
-    ''' address, dgf the tunnel address; the four short-named methods are what the tunnel calls on
-    ''' traffic, availability and peer removal.
+    ''' A peer entry of an NHRP interface: its addresses, state and activation. The tunnel calls
+    ''' Activate and Deactivate as it gains and loses availability, StopHoldingTimer on traffic
+    ''' from the peer or a reset of its sessions, and StartHoldingTimer when the peer is removed.
     ''' </summary>
     Public Interface IEntryState
         ReadOnly Property Name() As String
         ReadOnly Property NBMAAddress() As IPv4Address
         ReadOnly Property State() As EntryState
-        ReadOnly Property dge() As IPv4Address
-        ReadOnly Property dgf() As IPv4Address
+        ReadOnly Property TunnelAddress() As IPv4Address
         Sub Activate()
         Sub Deactivate()
         Sub StartHoldingTimer()
         Sub StopHoldingTimer()
         Function IsDeleted() As Boolean
         Function IsUnicast() As Boolean
-        Sub __n36b8f85c60c8e47e33c1aefd()
-        Sub __n2e5c389d5293c55d7c6c2b38()
-        Sub __n738da499b287bff782175ccf()
-        Sub __n559129f0a5dd19948a613c32()
     End Interface
 
     ''' <summary>
@@ -66,10 +61,10 @@ Namespace Nhrp
     End Interface
 
     ''' <summary>
-    ''' A destination that tunnel traffic is sent to; dge is the outer (NBMA) address.
+    ''' A destination that tunnel traffic is sent to; NBMAAddress is the outer address.
     ''' </summary>
     Public Interface IRouteInfo
-        ReadOnly Property dge() As IPv4Address
+        ReadOnly Property NBMAAddress() As IPv4Address
         Function GetGroupAddress() As IPv4Address
         Function GetMulticastAddress() As IPv4Address
     End Interface

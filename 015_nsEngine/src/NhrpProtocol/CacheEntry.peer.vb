@@ -25,7 +25,7 @@ Namespace NhrpProtocol
         ''' </summary>
         Private ReadOnly Property ExpiryTime As TimeSpan Implements INhrpEntry.ExpiryTime
             Get
-                Return DirectCast(Me, INextHopInfo).__n4780e8dfde1ff37988cbb8b1()
+                Return DirectCast(Me, INextHopInfo).GetRemainingTime()
             End Get
         End Property
 
@@ -108,13 +108,13 @@ Namespace NhrpProtocol
 
 #Region " Peer "
 
-        Private ReadOnly Property EntryNbmaAddress As IPv4Address Implements Nhrp.IEntryState.NBMAAddress, Nhrp.IEntryTimer.NBMAAddress, Nhrp.IEntryState.dge, Nhrp.IRouteInfo.dge
+        Private ReadOnly Property EntryNbmaAddress As IPv4Address Implements Nhrp.IEntryState.NBMAAddress, Nhrp.IEntryTimer.NBMAAddress, Nhrp.IRouteInfo.NBMAAddress
             Get
                 Return Me._NbmaAddress
             End Get
         End Property
 
-        Private ReadOnly Property TunnelAddress As IPv4Address Implements Nhrp.IEntryTimer.TunnelAddress, Nhrp.IEntryState.dgf
+        Private ReadOnly Property TunnelAddress As IPv4Address Implements Nhrp.IEntryTimer.TunnelAddress, Nhrp.IEntryState.TunnelAddress
             Get
                 Return Me._NextHopAddress
             End Get
@@ -159,7 +159,7 @@ Namespace NhrpProtocol
         Private ReadOnly Property DownUpTime As TimeSpan Implements Nhrp.IEntryTimer.DownUpTime
             Get
                 If Me.HasBeenRefreshed Then Return Me.Age
-                Return DirectCast(Me, INextHopInfo).__nf7f6e06e0116dd923a2c37e3()
+                Return DirectCast(Me, INextHopInfo).GetLifetime()
             End Get
         End Property
 

@@ -163,20 +163,20 @@ Namespace NhrpProtocol
             End Get
         End Property
 
-        Private Sub Deactivate() Implements Nhrp.IEntryState.Deactivate, Nhrp.IEntryState.__n2e5c389d5293c55d7c6c2b38
+        Private Sub Deactivate() Implements Nhrp.IEntryState.Deactivate
             Me._Active = False
 
         End Sub
 
-        Private Sub Activate() Implements Nhrp.IEntryState.Activate, Nhrp.IEntryState.__n36b8f85c60c8e47e33c1aefd
+        Private Sub Activate() Implements Nhrp.IEntryState.Activate
             Me._Active = True
         End Sub
 
-        Private Sub StartHoldingTimer() Implements Nhrp.IEntryState.StartHoldingTimer, Nhrp.IEntryState.__n559129f0a5dd19948a613c32
+        Private Sub StartHoldingTimer() Implements Nhrp.IEntryState.StartHoldingTimer
             Me._Timer = True
         End Sub
 
-        Private Sub StopHoldingTimer() Implements Nhrp.IEntryState.StopHoldingTimer, Nhrp.IEntryState.__n738da499b287bff782175ccf
+        Private Sub StopHoldingTimer() Implements Nhrp.IEntryState.StopHoldingTimer
             Me._Timer = False
         End Sub
 

@@ -6,7 +6,7 @@ Namespace NhrpProtocol
     ''' </summary>
     Partial Public Class MulticastTarget
 
-        Private ReadOnly Property RouteAddress As IPv4Address Implements Nhrp.IRouteInfo.dge
+        Private ReadOnly Property RouteAddress As IPv4Address Implements Nhrp.IRouteInfo.NBMAAddress
             Get
                 Return Me.NbmaAddress
             End Get

@@ -137,9 +137,9 @@ Namespace NhrpProtocol
         ''' </summary>
         Protected Sub ApplyRegistration(ByVal info As HoldInfo, ByVal deleted As Boolean)
             State = EntryKind.Complete
-            _HoldTime = info.dmo
-            _IsAuthoritative = info.dmq
-            _IsRouted = info.dmr
+            _HoldTime = info.HoldingTime
+            _IsAuthoritative = info.IsReply
+            _IsRouted = info.IsRequest
             _HasMapping = True
             _IsDeleted = deleted
             _LastRefreshed = DateTime.Now
@@ -252,11 +252,11 @@ Namespace NhrpProtocol
 
 #Region "INextHopInfo Implementation"
 
-        Private Function GetInterfaceName() As String Implements INextHopInfo.__n8254c2816895c023ada902e3
+        Private Function GetInterfaceName() As String Implements INextHopInfo.GetInterfaceName
             Return _InterfaceName
         End Function
 
-        Private Function GetLifetime() As TimeSpan Implements INextHopInfo.__nf7f6e06e0116dd923a2c37e3
+        Private Function GetLifetime() As TimeSpan Implements INextHopInfo.GetLifetime
             Return DateTime.Now - _CreatedAt
         End Function
 
@@ -264,7 +264,7 @@ Namespace NhrpProtocol
         ''' Counts from creation, not from the last refresh, and goes negative once the hold time
         ''' has passed. With a hold time of 300 s, the result at creation plus 120 s is 180 s.
         ''' </summary>
-        Private Function GetRemainingTime() As TimeSpan Implements INextHopInfo.__n4780e8dfde1ff37988cbb8b1
+        Private Function GetRemainingTime() As TimeSpan Implements INextHopInfo.GetRemainingTime
             Dim remaining As TimeSpan
 
             If State = EntryKind.Incomplete Then

@@ -8,7 +8,7 @@ Namespace NhrpProtocol
         ''' </summary>
         Private ReadOnly Property NotifierInterfaceName As String Implements Nhrp.INextHopNotifier.InterfaceName
             Get
-                Return _NhrpInterface.dkv
+                Return _NhrpInterface.InterfaceName
             End Get
         End Property
 
@@ -41,7 +41,7 @@ Namespace NhrpProtocol
         Private Sub LearnRequester(ByVal e As ResolutionRequest)
             Dim entry As CacheEntry = CacheEntryLookup.FindByNextHop(NextHopCache, e.Source)
             If entry Is Nothing Then
-                entry = New CacheEntry(_NhrpInterface.dkv, New IPv4Subnet(e.Source, New IPv4Mask(32)), e.Source, e.SourceNbmaAddress)
+                entry = New CacheEntry(_NhrpInterface.InterfaceName, New IPv4Subnet(e.Source, New IPv4Mask(32)), e.Source, e.SourceNbmaAddress)
                 entry.RefreshFromRequest(e, False)
                 NextHopCache.AddNextHop(entry)
             Else
@@ -55,9 +55,9 @@ Namespace NhrpProtocol
             reply.HoldingTime = e.HoldingTime
             reply.RequestId = e.RequestId
             reply.Destination = e.Source
-            reply.Source = _NhrpInterface.dla
-            reply.SourceNbmaAddress = _NhrpInterface.dlb
-            reply.ClientProtocolAddress = _NhrpInterface.dla
+            reply.Source = _NhrpInterface.TunnelAddress
+            reply.SourceNbmaAddress = _NhrpInterface.SourceNbmaAddress
+            reply.ClientProtocolAddress = _NhrpInterface.TunnelAddress
             _NhrpInterface.ForwardOutbound(reply, e.Source)
         End Sub
 

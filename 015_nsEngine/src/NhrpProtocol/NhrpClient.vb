@@ -83,7 +83,7 @@ Namespace NhrpProtocol
             If entry IsNot Nothing Then
                 entry.StartKeepAlive()
             Else
-                Dim interfaceName As String = _NhrpInterface.dkv
+                Dim interfaceName As String = _NhrpInterface.InterfaceName
                 entry = New CacheEntry(interfaceName, _
                    New IPv4Subnet(address, New IPv4Mask(32)), address, New IPv4Address("0.0.0.0"))
 
@@ -136,7 +136,7 @@ Namespace NhrpProtocol
         Private Sub AddMapping(ByVal mapping As NbmaMapping)
             _Mappings.Add(mapping)
 
-            Dim interfaceName As String = _NhrpInterface.dkv
+            Dim interfaceName As String = _NhrpInterface.InterfaceName
             Dim entry As CacheEntry
             entry = New CacheEntry(interfaceName, _
                New IPv4Subnet(mapping.DestinationAddress, New IPv4Mask(32)), mapping.DestinationAddress, mapping.NbmaAddress)
@@ -223,8 +223,8 @@ Namespace NhrpProtocol
                     request.RequestType = NhrpPacketType.RegistrationRequest
                     request.HoldingTime = HoldTime
                     request.Destination = server.Address
-                    request.Source = _NhrpInterface.dla
-                    request.SourceNbmaAddress = _NhrpInterface.dlb
+                    request.Source = _NhrpInterface.TunnelAddress
+                    request.SourceNbmaAddress = _NhrpInterface.SourceNbmaAddress
 
                     _NhrpInterface.ForwardOutbound(request, server.Address)
                 End If
@@ -286,8 +286,8 @@ Namespace NhrpProtocol
                     request.RequestType = NhrpPacketType.ResolutionRequest
                     request.HoldingTime = HoldTime
                     request.Destination = server.Address
-                    request.Source = _NhrpInterface.dla
-                    request.SourceNbmaAddress = _NhrpInterface.dlb
+                    request.Source = _NhrpInterface.TunnelAddress
+                    request.SourceNbmaAddress = _NhrpInterface.SourceNbmaAddress
 
                     _NhrpInterface.ForwardOutbound(request, nextHopAddress)
                 End If
@@ -340,8 +340,8 @@ Namespace NhrpProtocol
                 request.RequestType = NhrpPacketType.TrafficIndication
                 request.HoldingTime = HoldTime
                 request.Destination = e.Source
-                request.Source = _NhrpInterface.dla
-                request.SourceNbmaAddress = _NhrpInterface.dlb
+                request.Source = _NhrpInterface.TunnelAddress
+                request.SourceNbmaAddress = _NhrpInterface.SourceNbmaAddress
                 request.ClientProtocolAddress = e.Destination
 
                 _NhrpInterface.ForwardOutbound(request, e.Source)
@@ -382,7 +382,7 @@ Namespace NhrpProtocol
         ''' Returns the live list, not a copy. Enumerating it while a state change edits it throws
         ''' InvalidOperationException.
         ''' </summary>
-        Private Function GetMulticastTargets() As IEnumerable(Of MulticastTarget) Implements INhrpDataSource.__n70d699f0c0fa21a67f01e946, INhrpDataSource.GetMulticastTargets
+        Private Function GetMulticastTargets() As IEnumerable(Of MulticastTarget) Implements INhrpDataSource.GetMulticastTargets
             Return _MulticastTargets
         End Function
 
@@ -391,7 +391,7 @@ Namespace NhrpProtocol
         ''' interface's own address is appended, marked by Activate and listing every resolved
         ''' server. That extra entry is never added to NextHopCache.
         ''' </summary>
-        Private Function GetCacheEntries() As IEnumerable(Of CacheEntry) Implements INhrpDataSource.__n3a3c4c96ed6434ce4e212283, INhrpDataSource.GetCacheEntries
+        Private Function GetCacheEntries() As IEnumerable(Of CacheEntry) Implements INhrpDataSource.GetCacheEntries
 
             Dim entry As CacheEntry
             Dim entries As New List(Of CacheEntry)
@@ -401,9 +401,9 @@ Namespace NhrpProtocol
             Next
 
             If _ResolvedServers.Count > 0 Then
-                Dim interfaceName As String = _NhrpInterface.dkv
+                Dim interfaceName As String = _NhrpInterface.InterfaceName
                 entry = New CacheEntry(interfaceName, _
-                   New IPv4Subnet(_NhrpInterface.dla, New IPv4Mask(32)), _NhrpInterface.dla, _NhrpInterface.dlb)
+                   New IPv4Subnet(_NhrpInterface.TunnelAddress, New IPv4Mask(32)), _NhrpInterface.TunnelAddress, _NhrpInterface.SourceNbmaAddress)
                 entry.Activate()
 
                 For Each server As NhsAddressedServer In _ResolvedServers
@@ -417,7 +417,7 @@ Namespace NhrpProtocol
 
         End Function
 
-        Private Function GetServerAddresses() As IEnumerable(Of IPv4Address) Implements INhrpDataSource.__n00a2ee7bdfe9d933af8d0e20, INhrpDataSource.GetServers
+        Private Function GetServerAddresses() As IEnumerable(Of IPv4Address) Implements INhrpDataSource.GetServers
 
             Dim addresses As New List(Of IPv4Address)
 
@@ -432,7 +432,7 @@ Namespace NhrpProtocol
         ''' <summary>
         ''' Returns the live mapping list, with the same enumeration rule as the multicast targets.
         ''' </summary>
-        Private Function GetMappings() As IEnumerable(Of NbmaMapping) Implements INhrpDataSource.__nc33315e429123656fd26f854, INhrpDataSource.GetStaticMappings
+        Private Function GetMappings() As IEnumerable(Of NbmaMapping) Implements INhrpDataSource.GetStaticMappings
             Return _Mappings
         End Function
 
@@ -447,7 +447,7 @@ Namespace NhrpProtocol
             ' Addresses are compared by their text, so distinct IPv4Address instances with the
             ' same value match. Unknown request types addressed here are dropped. Anything
             ' addressed elsewhere is forwarded unchanged.
-            If request.Destination.ToString() = _NhrpInterface.dla.ToString() Then
+            If request.Destination.ToString() = _NhrpInterface.TunnelAddress.ToString() Then
                 Select Case request.RequestType
                     Case NhrpPacketType.RegistrationRequest
                         HandleRegistrationRequest(DirectCast(e, ResolutionRequest))
@@ -476,7 +476,7 @@ Namespace NhrpProtocol
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Function GetInterfaceName() As String
-            Return _NhrpInterface.dkv
+            Return _NhrpInterface.InterfaceName
         End Function
 
 #End Region
@@ -520,7 +520,7 @@ Namespace NhrpProtocol
         ''' </summary>
         Public Sub AddServer(ByVal address As IPv4Address) Implements INextHopNotifier.AddServer
 
-            Dim interfaceName As String = _NhrpInterface.dkv
+            Dim interfaceName As String = _NhrpInterface.InterfaceName
             Dim entry As CacheEntry
             Dim server As NhsAddressedServer
 

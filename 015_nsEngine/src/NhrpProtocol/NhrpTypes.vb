@@ -23,17 +23,14 @@ Namespace NhrpProtocol
     End Enum
 
     ''' <summary>
-    ''' What a cache entry takes from a request that registers or resolves it. dmo is the holding
-    ''' time, dmp the request ID, dmq and dmr the reply and request flags.
+    ''' What a cache entry takes from a request that registers or resolves it: the holding time,
+    ''' the reply and request flags and the request ID.
     ''' </summary>
     Public Interface HoldInfo
         ReadOnly Property HoldingTime() As UInt16
         ReadOnly Property IsReply() As Boolean
         ReadOnly Property IsRequest() As Boolean
         ReadOnly Property RequestId() As UInt32
-        ReadOnly Property dmo() As UInt16
-        ReadOnly Property dmq() As Boolean
-        ReadOnly Property dmr() As Boolean
     End Interface
 
     ''' <summary>
@@ -48,9 +45,9 @@ Namespace NhrpProtocol
     ''' Interface name, lifetime and remaining hold time of a next hop.
     ''' </summary>
     Public Interface INextHopInfo
-        Function __n8254c2816895c023ada902e3() As String
-        Function __nf7f6e06e0116dd923a2c37e3() As TimeSpan
-        Function __n4780e8dfde1ff37988cbb8b1() As TimeSpan
+        Function GetInterfaceName() As String
+        Function GetLifetime() As TimeSpan
+        Function GetRemainingTime() As TimeSpan
     End Interface
 
     ''' <summary>
@@ -79,13 +76,8 @@ Namespace NhrpProtocol
 
     ''' <summary>
     ''' The NHRP configuration and cache of an interface, for the configuration and cache output.
-    ''' The four short-named functions are the same lists under the names the client implements.
     ''' </summary>
     Public Interface INhrpDataSource
-        Function __n70d699f0c0fa21a67f01e946() As IEnumerable(Of MulticastTarget)
-        Function __n3a3c4c96ed6434ce4e212283() As IEnumerable(Of CacheEntry)
-        Function __n00a2ee7bdfe9d933af8d0e20() As IEnumerable(Of IPv4Address)
-        Function __nc33315e429123656fd26f854() As IEnumerable(Of NbmaMapping)
         Function GetMulticastTargets() As IEnumerable(Of MulticastTarget)
         Function GetCacheEntries() As IEnumerable(Of CacheEntry)
         Function GetServers() As IEnumerable(Of IPv4Address)
@@ -107,16 +99,11 @@ Namespace NhrpProtocol
     End Interface
 
     ''' <summary>
-    ''' The tunnel interface an NHRP client runs on: name, state and its events. dkv is the name,
-    ''' dkw the state, dkx/dky availability gained/lost and dkz a received packet; InterfaceUp,
-    ''' InterfaceDown, PacketReceived and InterfaceStatus are the same under the client's names.
+    ''' The tunnel interface an NHRP client runs on: its name, its state, its availability gained
+    ''' (InterfaceUp) and lost (InterfaceDown), and a received packet.
     ''' </summary>
     Public Interface NhrpInterface
-        ReadOnly Property dkv() As String
-        ReadOnly Property dkw() As Api.AvailabilityState
-        Event dkx As EventHandler(Of Api.AvailabilityEventArgs)
-        Event dky As EventHandler(Of Api.AvailabilityEventArgs)
-        Event dkz As EventHandler(Of PacketEventArgs)
+        ReadOnly Property InterfaceName() As String
         ReadOnly Property InterfaceStatus() As Api.AvailabilityState
         Event InterfaceUp As EventHandler(Of Api.AvailabilityEventArgs)
         Event InterfaceDown As EventHandler(Of Api.AvailabilityEventArgs)
@@ -124,12 +111,12 @@ Namespace NhrpProtocol
     End Interface
 
     ''' <summary>
-    ''' The tunnel addresses an NHRP client sends from (dla tunnel address, dlb NBMA source) and
+    ''' The addresses an NHRP client sends from (its tunnel address and its NBMA source address) and
     ''' the way it sends.
     ''' </summary>
     Public Interface NhrpInterface2
-        Inherits NhrpInterface, Api.jc(Of Api.InterfaceBinderBase)
-        ReadOnly Property dla() As IPv4Address
-        ReadOnly Property dlb() As IPv4Address
+        Inherits NhrpInterface, Api.PeerHandle(Of Api.InterfaceBinderBase)
+        ReadOnly Property TunnelAddress() As IPv4Address
+        ReadOnly Property SourceNbmaAddress() As IPv4Address
     End Interface
 End Namespace

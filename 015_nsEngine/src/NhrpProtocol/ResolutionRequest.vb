@@ -75,7 +75,7 @@ Namespace NhrpProtocol
                 Return Me.Source
             End Get
         End Property
-        Private ReadOnly Property HoldInfoHoldingTime() As UInt16 Implements HoldInfo.HoldingTime, HoldInfo.dmo
+        Private ReadOnly Property HoldInfoHoldingTime() As UInt16 Implements HoldInfo.HoldingTime
             Get
                 Return Me.HoldingTime
             End Get
@@ -83,7 +83,7 @@ Namespace NhrpProtocol
         ''' <summary>
         ''' Always reports a request and never a reply, whatever RequestType holds.
         ''' </summary>
-        Private ReadOnly Property HoldInfoIsReply() As Boolean Implements HoldInfo.IsReply, HoldInfo.dmq
+        Private ReadOnly Property HoldInfoIsReply() As Boolean Implements HoldInfo.IsReply
             Get
                 Return False
             End Get
@@ -93,7 +93,7 @@ Namespace NhrpProtocol
                 Return Me.RequestId
             End Get
         End Property
-        Private ReadOnly Property HoldInfoIsRequest() As Boolean Implements HoldInfo.IsRequest, HoldInfo.dmr
+        Private ReadOnly Property HoldInfoIsRequest() As Boolean Implements HoldInfo.IsRequest
             Get
                 Return True
             End Get

@@ -10,10 +10,10 @@ Namespace nsEngine
 Public Module SDM
 
     ''' <summary>
-    ''' A VPN tunnel as the SDM shows it: eaj is the peer address.
+    ''' A VPN tunnel as the SDM shows it: its peer address.
     ''' </summary>
-    Public Interface tc
-        ReadOnly Property eaj As IPv4Address
+    Public Interface IVpnTunnel
+        ReadOnly Property PeerIPAddress As IPv4Address
     End Interface
 
     Public Const SdmProgram As String = "NetSimSDM.exe"

@@ -438,7 +438,7 @@ Partial Public Class clsDocument
                 vpnTestResponse.AddDetailedActivity(0, "  Send Error: 0")
                 vpnTestResponse.AddDetailedActivity(0, "  Received Error: 0")
                 Dim crytoInterface As int_type
-                crytoInterface = r.interface(interfaceID).Tunnel.cih(r.interface)
+                crytoInterface = r.interface(interfaceID).Tunnel.Source_Interface_Pointer(r.interface)
                 ' Passed needs both line and protocol up. The detail lines below report shutdown
                 ' and line state separately.
                 If (crytoInterface.line_state = "up" And crytoInterface.protocol_state = "up") Then
