@@ -55,15 +55,15 @@ Namespace RouteHandling
             Dim operation = DirectCast(measure, IIcmpEchoData)
             Dim statisticsString = New System.Text.StringBuilder()
 
-            Dim nowString = cck(operation.duh)
+            Dim nowString = SummaryCode(operation.OperationStatus)
 
             Dim sinceLastUpdate As TimeSpan
             ' LastStarted still at DateTime.MinValue means no request has been sent. The elapsed
             ' time is then the whole simulation time in seconds.
-            If operation.due = System.DateTime.MinValue Then
+            If operation.LastStarted = System.DateTime.MinValue Then
                 sinceLastUpdate = TimeSpan.FromSeconds(nsEngine.[global].Krang_Time)
             Else
-                sinceLastUpdate = Date.Now() - operation.due
+                sinceLastUpdate = Date.Now() - operation.LastStarted
             End If
             Dim sinceLastUpdateString As String
             ' Whole minutes and the Seconds component are shown, so hours count as minutes: 3725
@@ -78,17 +78,17 @@ Namespace RouteHandling
                                                       CInt(sinceLastUpdate.TotalSeconds))
             End If
 
-            Select Case operation.duf
+            Select Case operation.State
                 Case RouteOrigin.Success
                     ' Negative alignment left-justifies each column. Values longer than the width
                     ' are not cut, so later columns shift.
                     statisticsString.AppendLine().AppendFormat(
                         "{0}{1,-12}{2,-12}{3,-18}RTT={4,-8}{5,-12}{6}",
                         nowString,
-                        operation.dug,
+                        operation.Number,
                         "icmp-echo",
-                        operation.dtw.ToString(),
-                        operation.dud.TotalMilliseconds,
+                        operation.Target.ToString(),
+                        operation.RoundTrip.TotalMilliseconds,
                         "OK",
                         sinceLastUpdateString)
 
@@ -96,9 +96,9 @@ Namespace RouteHandling
                     statisticsString.AppendLine().AppendFormat(
                         "{0}{1,-12}{2,-12}{3,-18}{4,-12}{5,-12}{6}",
                         nowString,
-                        operation.dug,
+                        operation.Number,
                         "icmp-echo",
-                        operation.dtw.ToString(),
+                        operation.Target.ToString(),
                         "Unknown",
                         "Timeout",
                         sinceLastUpdateString)
@@ -107,9 +107,9 @@ Namespace RouteHandling
                     statisticsString.AppendLine().AppendFormat(
                         "{0}{1,-12}{2,-12}{3,-18}{4,-12}{5,-12}{6}",
                         nowString,
-                        operation.dug,
+                        operation.Number,
                         "icmp-echo",
-                        operation.dtw.ToString(),
+                        operation.Target.ToString(),
                         "-",
                         "Unknown",
                         sinceLastUpdateString)
@@ -122,21 +122,21 @@ Namespace RouteHandling
             Dim operation = DirectCast(measure, IIcmpEchoData)
             Dim configString = New System.Text.StringBuilder()
 
-            configString.AppendLine().AppendFormat("ip sla {0}", measure.dug)
-            configString.AppendLine().AppendFormat(" icmp-echo {0}", operation.dtw.ToString())
+            configString.AppendLine().AppendFormat("ip sla {0}", measure.Number)
+            configString.AppendLine().AppendFormat(" icmp-echo {0}", operation.Target.ToString())
 
             ' Source IP is checked first here, but source interface is checked first in
             ' ToShowIpSlaConfigurationString, so with both stored the two outputs name different
             ' sources. Either variant is appended to the icmp-echo line, not on a new line.
-            If operation.dty IsNot Nothing Then
-                configString.AppendFormat(" source-ip {0}", operation.dty.ToString())
-            ElseIf Not String.IsNullOrEmpty(operation.dtx) Then
-                configString.AppendFormat(" source-interface {0}", operation.dtx)
+            If operation.Source IsNot Nothing Then
+                configString.AppendFormat(" source-ip {0}", operation.Source.ToString())
+            ElseIf Not String.IsNullOrEmpty(operation.SourceInterface) Then
+                configString.AppendFormat(" source-interface {0}", operation.SourceInterface)
             End If
 
             ' The frequency line is written only when it differs from DefaultFrequency (60).
-            If operation.dui <> IcmpEchoOperation.DefaultFrequency Then
-                configString.AppendLine().AppendFormat(" frequency {0}", operation.dui)
+            If operation.Frequency <> IcmpEchoOperation.DefaultFrequency Then
+                configString.AppendLine().AppendFormat(" frequency {0}", operation.Frequency)
             End If
 
             Return configString.ToString()
@@ -148,18 +148,18 @@ Namespace RouteHandling
 
             configString.AppendLine().Append("Operation timeout (milliseconds): 5000")
             configString.AppendLine().Append("Type of operation to perform: icmp-echo")
-            If Not String.IsNullOrEmpty(operation.dtx) Then
+            If Not String.IsNullOrEmpty(operation.SourceInterface) Then
                 configString.AppendLine().AppendFormat("Target address/Source interface: {0}/{1}",
-                                                       operation.dtw.ToString(),
-                                                       operation.dtx)
-            ElseIf operation.dty IsNot Nothing Then
+                                                       operation.Target.ToString(),
+                                                       operation.SourceInterface)
+            ElseIf operation.Source IsNot Nothing Then
                 configString.AppendLine().AppendFormat("Target address/Source address: {0}/{1}",
-                                                       operation.dtw.ToString(),
-                                                       operation.dty.ToString())
+                                                       operation.Target.ToString(),
+                                                       operation.Source.ToString())
             Else
                 ' With neither source configured, the source is shown as 0.0.0.0.
                 configString.AppendLine().AppendFormat("Target address/Source address: {0}/0.0.0.0",
-                                                       operation.dtw.ToString())
+                                                       operation.Target.ToString())
             End If
             configString.AppendLine().Append("Type Of Service parameters: 0x0")
             configString.AppendLine().Append("Request size (ARR data portion): 28")
@@ -175,42 +175,42 @@ Namespace RouteHandling
 
             ' AttemptCount grows only when a reply or a timeout is recorded, not on send. After
             ' the first request is sent and before it resolves, the counts still read Unknown.
-            If operation.dtz > 0 Then ' At least a single attempt after operation was scheduled and started
-                If operation.duf = RouteOrigin.Processing Then
+            If operation.AttemptCount > 0 Then ' At least a single attempt after operation was scheduled and started
+                If operation.State = RouteOrigin.Processing Then
                     statisticsString.AppendLine().Append("Latest RTT: Unknown")
                     statisticsString.AppendLine().AppendFormat("Latest operation start time: {0}",
-                                                               operation.due.ToString("HH\:mm\:ss 'UTC' ddd MMM d yyyy"))
+                                                               operation.LastStarted.ToString("HH\:mm\:ss 'UTC' ddd MMM d yyyy"))
                     statisticsString.AppendLine().Append("Latest operation return code: Unknown")
-                ElseIf operation.duf = RouteOrigin.Success Then
+                ElseIf operation.State = RouteOrigin.Success Then
                     statisticsString.AppendLine().AppendFormat("Latest RTT: {0} milliseconds",
-                                                               operation.dud.TotalMilliseconds.ToString())
+                                                               operation.RoundTrip.TotalMilliseconds.ToString())
                     statisticsString.AppendLine().AppendFormat("Latest operation start time: {0}",
-                                                               operation.due.ToString("HH\:mm\:ss 'UTC' ddd MMM d yyyy"))
+                                                               operation.LastStarted.ToString("HH\:mm\:ss 'UTC' ddd MMM d yyyy"))
                     statisticsString.AppendLine().Append("Latest operation return code: OK")
                 Else
                     statisticsString.AppendLine().Append("Latest RTT: NoConnection/Busy/Timeout")
                     statisticsString.AppendLine().AppendFormat("Latest operation start time: {0}",
-                                                               operation.due.ToString("HH\:mm\:ss 'UTC' ddd MMM d yyyy"))
+                                                               operation.LastStarted.ToString("HH\:mm\:ss 'UTC' ddd MMM d yyyy"))
                     statisticsString.AppendLine().Append("Latest operation return code: Timeout")
                 End If
                 statisticsString.AppendLine().AppendFormat("Number of successes: {0}",
-                                                           operation.dua.ToString())
+                                                           operation.SuccessCount.ToString())
                 statisticsString.AppendLine().AppendFormat("Number of failures: {0}",
-                                                           operation.dub.ToString())
+                                                           operation.TimeoutCount.ToString())
             Else 'operation has never been executed
                 statisticsString.AppendLine().AppendFormat("Number of successes: Unknown")
                 statisticsString.AppendLine().AppendFormat("Number of failures: Unknown")
             End If
 
             ' TimeSpan.MaxValue prints as Forever and TimeSpan.MinValue as 0.
-            If operation.duc = TimeSpan.MaxValue Then
+            If operation.TimeToLive = TimeSpan.MaxValue Then
                 statisticsString.AppendLine().AppendFormat("Operation time to live: Forever")
-            ElseIf operation.duc = TimeSpan.MinValue Then
+            ElseIf operation.TimeToLive = TimeSpan.MinValue Then
                 'Defaults to 0 implying the operation has not started.
                 statisticsString.AppendLine().AppendFormat("Operation time to live: 0")
             Else
                 statisticsString.AppendLine().AppendFormat("Operation time to live: {0} secs",
-                                                           operation.duc.TotalSeconds.ToString())
+                                                           operation.TimeToLive.TotalSeconds.ToString())
             End If
 
             Return statisticsString.ToString()
@@ -349,37 +349,37 @@ Namespace RouteHandling
 
         Public Event StateChanged As EventHandler(Of Monitoring.TrackStateEventArgs) Implements Monitoring.IProbeNotifier.StateChanged
 
-        Public ReadOnly Property AttemptCount() As Integer Implements IIcmpEchoData.dtz
+        Public ReadOnly Property AttemptCount() As Integer Implements IIcmpEchoData.AttemptCount
             Get
                 Return m_AttemptCount
             End Get
         End Property
 
-        Public ReadOnly Property Target() As nsEngine.IPv4Address Implements IIcmpEchoData.dtw
+        Public ReadOnly Property Target() As nsEngine.IPv4Address Implements IIcmpEchoData.Target
             Get
                 Return m_Target
             End Get
         End Property
 
-        Public ReadOnly Property TimeoutCount() As Integer Implements IIcmpEchoData.dub
+        Public ReadOnly Property TimeoutCount() As Integer Implements IIcmpEchoData.TimeoutCount
             Get
                 Return m_TimeoutCount
             End Get
         End Property
 
-        Public ReadOnly Property State() As RouteOrigin Implements IIcmpEchoData.duf
+        Public ReadOnly Property State() As RouteOrigin Implements IIcmpEchoData.State
             Get
                 Return m_State
             End Get
         End Property
 
-        Public ReadOnly Property RoundTrip() As TimeSpan Implements IIcmpEchoData.dud
+        Public ReadOnly Property RoundTrip() As TimeSpan Implements IIcmpEchoData.RoundTrip
             Get
                 Return m_RoundTrip
             End Get
         End Property
 
-        Public ReadOnly Property LastStarted() As Date Implements IIcmpEchoData.due
+        Public ReadOnly Property LastStarted() As Date Implements IIcmpEchoData.LastStarted
             Get
                 Return m_LastStarted
             End Get
@@ -398,19 +398,19 @@ Namespace RouteHandling
             End Get
         End Property
 
-        Public ReadOnly Property Source() As nsEngine.IPv4Address Implements IIcmpEchoData.dty
+        Public ReadOnly Property Source() As nsEngine.IPv4Address Implements IIcmpEchoData.Source
             Get
                 Return m_Source
             End Get
         End Property
 
-        Public ReadOnly Property SourceInterface() As String Implements IIcmpEchoData.dtx
+        Public ReadOnly Property SourceInterface() As String Implements IIcmpEchoData.SourceInterface
             Get
                 Return m_SourceInterface
             End Get
         End Property
 
-        Public ReadOnly Property SuccessCount() As Integer Implements IIcmpEchoData.dua
+        Public ReadOnly Property SuccessCount() As Integer Implements IIcmpEchoData.SuccessCount
             Get
                 Return m_SuccessCount
             End Get
@@ -428,7 +428,7 @@ Namespace RouteHandling
         Public Sub New(ByVal agreementNumber As Integer,
                        ByVal router As nsEngine.[global].router_type)
             MyBase.New(agreementNumber)
-            Me.cbv = IcmpEchoOperation.DefaultFrequency
+            Me.Frequency = IcmpEchoOperation.DefaultFrequency
             Me.m_Timeout = 5000
 
             ' DateTime.MinValue marks a probe that has never sent, and
@@ -486,7 +486,7 @@ Namespace RouteHandling
                 l4Message.Destination = Me.m_Target
                 l4Message.Source = Me.m_Locator.Address
                 l4Message.Layer4Protocol = "SLA-ECHO-REQUEST"
-                l4Message.Identifier = cbu
+                l4Message.Identifier = Number
                 ' The timer starts before the request is handed to the interface, so a reply
                 ' delivered during that call finds a timer to stop. If the timer started
                 ' afterwards, it would run on and record a timeout for a request that was already
@@ -616,9 +616,9 @@ Namespace RouteHandling
         ''' <remarks></remarks>
         Public Function Accepts(ByVal parameter As FrequencyArgs) As Boolean Implements IRoutePolicy.Accepts
             If parameter.Negated = True Then
-                Me.cbv = IcmpEchoOperation.DefaultFrequency
+                Me.Frequency = IcmpEchoOperation.DefaultFrequency
             Else
-                Me.cbv = parameter.Frequency
+                Me.Frequency = parameter.Frequency
             End If
 
             Return True
@@ -646,7 +646,7 @@ Namespace RouteHandling
         ''' </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function AppliesToInterface(parameter As Api.InterfaceNameOption) As Boolean Implements IRoutePolicy.__na5e7a7cfacd3f322f87b18ad
+        Public Function AppliesToInterface(parameter As Api.InterfaceNameOption) As Boolean Implements IRoutePolicy.AppliesToInterface
 
             If parameter.Negated = True Then
                 Me.m_SourceInterface = String.Empty

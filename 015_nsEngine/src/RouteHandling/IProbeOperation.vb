@@ -1,36 +1,35 @@
 Namespace RouteHandling
     ''' <summary>
-    ''' What every IP SLA operation reports: its number (dug), frequency in seconds (dui), time to
-    ''' live (duc) and whether it is active (duh).
+    ''' What every IP SLA operation reports: its number, frequency in seconds, time to live and
+    ''' whether it is active.
     ''' </summary>
     Friend Interface IProbeEntry
-        ReadOnly Property dug As Integer
-        ReadOnly Property dui As Integer
-        ReadOnly Property duc As TimeSpan
-        ReadOnly Property duh As RouteStatus
+        ReadOnly Property Number As Integer
+        ReadOnly Property Frequency As Integer
+        ReadOnly Property TimeToLive As TimeSpan
+        ReadOnly Property OperationStatus As RouteStatus
     End Interface
 
     ''' <summary>
-    ''' The results of an icmp-echo operation: target (dtw), source address (dty) or interface
-    ''' (dtx), latest state (duf), round trip (dud), start (due) and the attempt (dtz), success (dua)
-    ''' and timeout (dub) counts.
+    ''' The results of an icmp-echo operation: target, source address or interface, latest state,
+    ''' round trip, start and the attempt, success and timeout counts.
     ''' </summary>
     Friend Interface IIcmpEchoData
         Inherits IProbeEntry
-        ReadOnly Property dtz As Integer
-        ReadOnly Property dtw As nsEngine.IPv4Address
-        ReadOnly Property dub As Integer
-        ReadOnly Property duf As RouteOrigin
-        ReadOnly Property dud As TimeSpan
-        ReadOnly Property due As Date
-        ReadOnly Property dty As nsEngine.IPv4Address
-        ReadOnly Property dtx As String
-        ReadOnly Property dua As Integer
+        ReadOnly Property AttemptCount As Integer
+        ReadOnly Property Target As nsEngine.IPv4Address
+        ReadOnly Property TimeoutCount As Integer
+        ReadOnly Property State As RouteOrigin
+        ReadOnly Property RoundTrip As TimeSpan
+        ReadOnly Property LastStarted As Date
+        ReadOnly Property Source As nsEngine.IPv4Address
+        ReadOnly Property SourceInterface As String
+        ReadOnly Property SuccessCount As Integer
     End Interface
 
     ''' <summary>
-    ''' An IP SLA operation ("ip sla N"): its number, which also tags the probes it sends (cbu), its
-    ''' frequency (cbv), time to live (one hour until scheduled otherwise) and state.
+    ''' An IP SLA operation ("ip sla N"): its number, which also tags the probes it sends, its
+    ''' frequency, time to live (one hour until scheduled otherwise) and state.
     ''' </summary>
     Friend MustInherit Class IProbeOperation
         Implements IProbeEntry
@@ -39,37 +38,25 @@ Namespace RouteHandling
         Private m_Life As TimeSpan = TimeSpan.FromHours(1)
         Private m_Status As RouteStatus = RouteStatus.Pending
 
-        Public Property cbv As Integer
+        Public Property Frequency As Integer Implements IProbeEntry.Frequency
 
         Protected Sub New(ByVal number As Integer)
             m_Number = number
         End Sub
 
-        Public ReadOnly Property cbu As Integer
+        Public ReadOnly Property Number As Integer Implements IProbeEntry.Number
             Get
                 Return m_Number
             End Get
         End Property
 
-        Public ReadOnly Property dug As Integer Implements IProbeEntry.dug
-            Get
-                Return m_Number
-            End Get
-        End Property
-
-        Public ReadOnly Property dui As Integer Implements IProbeEntry.dui
-            Get
-                Return cbv
-            End Get
-        End Property
-
-        Public ReadOnly Property duc As TimeSpan Implements IProbeEntry.duc
+        Public ReadOnly Property TimeToLive As TimeSpan Implements IProbeEntry.TimeToLive
             Get
                 Return m_Life
             End Get
         End Property
 
-        Public ReadOnly Property duh As RouteStatus Implements IProbeEntry.duh
+        Public ReadOnly Property OperationStatus As RouteStatus Implements IProbeEntry.OperationStatus
             Get
                 Return m_Status
             End Get
@@ -93,17 +80,17 @@ Namespace RouteHandling
         Protected MustOverride Function FormatStatistics(ByVal measure As IProbeEntry) As String
 
         Private Function FormatDestination(ByVal measure As IProbeEntry) As String Implements IRouteFormatter.FormatDestination
-            Return vbCrLf & "Entry number: " & measure.dug & ToShowIpSlaConfigurationString(measure)
+            Return vbCrLf & "Entry number: " & measure.Number & ToShowIpSlaConfigurationString(measure)
         End Function
 
         Private Function FormatMetric(ByVal measure As IProbeEntry) As String Implements IRouteFormatter.FormatMetric
-            Return vbCrLf & "IPSLA operation id: " & measure.dug & FormatStatistics(measure)
+            Return vbCrLf & "IPSLA operation id: " & measure.Number & FormatStatistics(measure)
         End Function
 
         ''' <summary>
         ''' The summary code of an operation: * active, ~ pending, ^ inactive.
         ''' </summary>
-        Protected Shared Function cck(ByVal state As RouteStatus) As String
+        Protected Shared Function SummaryCode(ByVal state As RouteStatus) As String
             Select Case state
                 Case RouteStatus.Active
                     Return "*"

@@ -17,7 +17,7 @@ Namespace RouteHandling
         Inherits IRouteFilter
         Function Evaluate(ByVal args As DestinationArgs) As Boolean
         Function AppliesTo(ByVal item As Api.InterfaceAddressOption) As Boolean
-        Function __na5e7a7cfacd3f322f87b18ad(ByVal item As Api.InterfaceNameOption) As Boolean
+        Function AppliesToInterface(ByVal item As Api.InterfaceNameOption) As Boolean
     End Interface
 
     ''' <summary>
