@@ -75,8 +75,8 @@ Namespace Logging
 
             Dim NTP_string As String
 
-            ' Only an unset clock whose Ntp.Stratum equals 16 gets a leading "*". Every other case
-            ' returns the timestamp unchanged.
+            ' Only an unset clock whose Ntp.Stratum equals 16 (unsynchronized) gets a leading "*".
+            ' Every other case returns the timestamp unchanged.
             If (Not Me._device.Clock.clock_is_set) Then
                 If Me._device.Ntp.Stratum = 16 Then
                     NTP_string = "*" & dateStringFinal

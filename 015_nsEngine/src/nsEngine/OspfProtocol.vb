@@ -842,8 +842,8 @@ Friend Class OspfProtocol
             oString = oString & pIndention & " no log-adjacency-changes" & vbCrLf
         End If
 
-        If oProcess.DefaultInformation.dos Then
-            If oProcess.DefaultInformation.dot Then
+        If oProcess.DefaultInformation.IsEnabled Then
+            If oProcess.DefaultInformation.AlwaysAdvertise Then
                 oString = oString & pIndention & " default-information originate always" & vbCrLf
             Else
                 oString = oString & pIndention & " default-information originate" & vbCrLf
