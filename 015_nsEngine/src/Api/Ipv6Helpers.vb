@@ -34,8 +34,8 @@ Namespace Api
                             p.ip_dest_address = "255.255.255.255"
                             p.ip_source_address = device.interface(device.interface(i).Parent_int_number).ipv6_link_local
 
-                            p.ipv6_router_advertisement.cur = device.interface(i).ip_Address
-                            p.ipv6_router_advertisement.cus = device.interface(i).subnet_mask
+                            p.ipv6_router_advertisement.prefix = device.interface(i).ip_Address
+                            p.ipv6_router_advertisement.prefix_length = device.interface(i).subnet_mask
                             ' With a DHCPv6 helper on the parent, a stateless request is sent
                             ' tagged with the current time. The lookup below then picks the table
                             ' entries carrying that same tag.
@@ -47,9 +47,9 @@ Namespace Api
                                 ' If several match, the last one wins; if none match, the name
                                 ' server and domain stay unset by this routine.
                                 For i3 = 1 To device.dhcpv6_stateless_table_count
-                                    If device.dhcpv6_stateless_table(i3).cuz = timestamp Then
-                                        p.ipv6_router_advertisement.cut = device.dhcpv6_stateless_table(i3).cuw
-                                        p.ipv6_router_advertisement.cuu = device.dhcpv6_stateless_table(i3).cux
+                                    If device.dhcpv6_stateless_table(i3).Request_Timestamp = timestamp Then
+                                        p.ipv6_router_advertisement.dns_server = device.dhcpv6_stateless_table(i3).dns_server
+                                        p.ipv6_router_advertisement.domain_name = device.dhcpv6_stateless_table(i3).domain_name
                                     End If
                                 Next
                             ElseIf device.interface(device.interface(i).Parent_int_number).ipv6_O_flag = True Then
@@ -59,8 +59,8 @@ Namespace Api
                                 For i2 = 1 To device.dhcp_number_of
                                     If device.Dhcp_Pool(i2).ipv6 Then
                                         If device.Dhcp_Pool(i2).pool_name = device.interface(device.interface(i).Parent_int_number).ipv6_dhcp_server_pool Then
-                                            p.ipv6_router_advertisement.cut = device.Dhcp_Pool(i2).dns_server
-                                            p.ipv6_router_advertisement.cuu = device.Dhcp_Pool(i2).domain_name
+                                            p.ipv6_router_advertisement.dns_server = device.Dhcp_Pool(i2).dns_server
+                                            p.ipv6_router_advertisement.domain_name = device.Dhcp_Pool(i2).domain_name
                                             GoTo bye
                                         End If
                                     End If
@@ -106,7 +106,7 @@ bye:
         ''' </summary>
         Public Sub ApplyRouterAdvertisement(ByRef device As [global].router_type, ByVal packet As [global].packet_type, ByVal interfaceNumber As Integer)
 
-            If ip_routines.Is_Valid_IPV6_Address(packet.ipv6_router_advertisement.cur) Then
+            If ip_routines.Is_Valid_IPV6_Address(packet.ipv6_router_advertisement.prefix) Then
                 Dim st As Integer
 
                 If device.number_of_Created_Interfaces < 1 Then Exit Sub
@@ -124,13 +124,13 @@ bye:
                                 End If
                                 If flag = False Then
                                     Dim network_portion As String
-                                    network_portion = ip_routines.Return_IPv6_Subnet(packet.ipv6_router_advertisement.cur, packet.ipv6_router_advertisement.cus)
+                                    network_portion = ip_routines.Return_IPv6_Subnet(packet.ipv6_router_advertisement.prefix, packet.ipv6_router_advertisement.prefix_length)
                                     Dim mac As String
                                     ' The interface ID comes from the parent's MAC
                                     ' (interfaceNumber), not from the subinterface's.
                                     mac = ip_routines.MacToLinkLocalEui64(device.interface(interfaceNumber).mac_address)
                                     Dim new_address As String
-                                    new_address = BuildEui64Address(network_portion, packet.ipv6_router_advertisement.cus, mac)
+                                    new_address = BuildEui64Address(network_portion, packet.ipv6_router_advertisement.prefix_length, mac)
                                     Dim short_address As String
                                     If ip_routines.Is_Valid_IPV6_Address(new_address) Then
                                         If device.Device_Type = "pc" Then
@@ -142,10 +142,10 @@ bye:
                                         End If
                                         short_address = ip_routines.Create_Short_IPv6_Address(new_address)
                                         device.interface(i).ip_Address = short_address
-                                        device.interface(i).subnet_mask = packet.ipv6_router_advertisement.cus
-                                        device.interface(i).ip_address_network_portion = ip_routines.Return_IPv6_Subnet(device.interface(i).ip_Address, packet.ipv6_router_advertisement.cus)
-                                        device.interface(i).ip_address_network_portion_int = CShort(packet.ipv6_router_advertisement.cus)
-                                        device.interface(i).ip_address_slash = CShort(packet.ipv6_router_advertisement.cus)
+                                        device.interface(i).subnet_mask = packet.ipv6_router_advertisement.prefix_length
+                                        device.interface(i).ip_address_network_portion = ip_routines.Return_IPv6_Subnet(device.interface(i).ip_Address, packet.ipv6_router_advertisement.prefix_length)
+                                        device.interface(i).ip_address_network_portion_int = CShort(packet.ipv6_router_advertisement.prefix_length)
+                                        device.interface(i).ip_address_slash = CShort(packet.ipv6_router_advertisement.prefix_length)
                                         device.interface(i).ipv6_timestamp = Krang_Time
                                         If device.Device_Type = "pc" Then
                                             IP_Functions.Set_PC_IPV6_Address(device, device.interface(i).ip_Address, device.interface(i).subnet_mask)
@@ -185,11 +185,11 @@ bye:
                                         End If
                                         Call OspfCommandHandler.OspfAddressChanged2(device, device.rtr.OspfV3, i, "")
                                     End If
-                                    If Not String.IsNullOrEmpty(packet.ipv6_router_advertisement.cut) Then
-                                        IP_Functions.AddIPNameServer(device, New IPv6Address(packet.ipv6_router_advertisement.cut))
+                                    If Not String.IsNullOrEmpty(packet.ipv6_router_advertisement.dns_server) Then
+                                        IP_Functions.AddIPNameServer(device, New IPv6Address(packet.ipv6_router_advertisement.dns_server))
                                     End If
 
-                                    If Not String.IsNullOrEmpty(packet.ipv6_router_advertisement.cuu) Then
+                                    If Not String.IsNullOrEmpty(packet.ipv6_router_advertisement.domain_name) Then
                                         Dim domain_name_in_table As Boolean
                                         domain_name_in_table = False
                                         If device.ip_domain_list Is Nothing Then
@@ -197,19 +197,19 @@ bye:
                                             ' domain goes into that single slot.
                                             ReDim device.ip_domain_list(1)
                                             ReDim device.ip_domain_list(0)
-                                            device.ip_domain_list(device.ip_domain_list.Length - 1) = packet.ipv6_router_advertisement.cuu
+                                            device.ip_domain_list(device.ip_domain_list.Length - 1) = packet.ipv6_router_advertisement.domain_name
                                         Else
                                             ' Duplicates are skipped; a new domain is appended at
                                             ' the end by growing the array by one.
                                             For i3 = 0 To device.ip_domain_list.Length - 1
-                                                If device.ip_domain_list(i3) = packet.ipv6_router_advertisement.cuu Then
+                                                If device.ip_domain_list(i3) = packet.ipv6_router_advertisement.domain_name Then
                                                     domain_name_in_table = True
                                                     Exit For
                                                 End If
                                             Next
                                             If domain_name_in_table = False Then
                                                 ReDim Preserve device.ip_domain_list(device.ip_domain_list.Length)
-                                                device.ip_domain_list(device.ip_domain_list.Length - 1) = packet.ipv6_router_advertisement.cuu
+                                                device.ip_domain_list(device.ip_domain_list.Length - 1) = packet.ipv6_router_advertisement.domain_name
                                             End If
                                         End If
                                     End If
@@ -304,7 +304,8 @@ bye:
 
         ''' <summary>
         ''' Returns an empty string when the device has no pools. For each IPv6 pool, the active
-        ''' count is the number of dhcpv6_table entries whose crg equals the pool's index.
+        ''' count is the number of dhcpv6_table entries whose pool_member_list_number equals the
+        ''' pool's index.
         ''' </summary>
         Public Function BuildDhcpv6PoolSummary(ByRef device As [global].router_type) As String
             Dim ret As String = ""
@@ -321,7 +322,7 @@ bye:
                         ' continues.
                         For i3 = 0 To device.dhcpv6_num_of_entries
                             Try
-                                If device.dhcpv6_table(i3).crg = i2 Then
+                                If device.dhcpv6_table(i3).pool_member_list_number = i2 Then
                                     i = i + 1
                                 End If
                             Catch ex As Exception

@@ -122,7 +122,7 @@ Module DhcpCommands
         Next
         ' After the loop i is count + 1, so i - 1 is the old last slot, which now holds a stale
         ' copy.
-        pRouter.dhcpv6_table(i - 1).cre = ""
+        pRouter.dhcpv6_table(i - 1).ipv6_address = ""
         pRouter.dhcpv6_num_of_entries = pRouter.dhcpv6_num_of_entries - 1
     End Sub
 
@@ -483,16 +483,16 @@ Module DhcpCommands
         BuildString = BuildString & ("Malformed messages   0") & vbNewLine & vbNewLine
         BuildString = BuildString & ("Message              Received") & vbNewLine
         BuildString = BuildString & ("BOOTREQUEST          0") & vbNewLine
-        BuildString = BuildString & ("DHCPDISCOVER         " & prouter.dhcp_server_stats.crs.ToString) & vbNewLine
-        BuildString = BuildString & ("DHCPREQUEST          " & prouter.dhcp_server_stats.crt.ToString) & vbNewLine
+        BuildString = BuildString & ("DHCPDISCOVER         " & prouter.dhcp_server_stats.Discovers_Received.ToString) & vbNewLine
+        BuildString = BuildString & ("DHCPREQUEST          " & prouter.dhcp_server_stats.Requests_Received.ToString) & vbNewLine
         BuildString = BuildString & ("DHCPDECLINE          0") & vbNewLine
-        BuildString = BuildString & ("DHCPRELEASE          " & prouter.dhcp_server_stats.crv.ToString) & vbNewLine
+        BuildString = BuildString & ("DHCPRELEASE          " & prouter.dhcp_server_stats.Releases.ToString) & vbNewLine
         'has to be consistent
         BuildString = BuildString & ("DHCPINFORM           0") & vbNewLine & vbNewLine
         BuildString = BuildString & ("Message              Sent") & vbNewLine
         BuildString = BuildString & ("BOOTREPLY            0") & vbNewLine
-        BuildString = BuildString & ("DHCPOFFER            " & prouter.dhcp_server_stats.cry.ToString) & vbNewLine
-        BuildString = BuildString & ("DHCPACK              " & prouter.dhcp_server_stats.crz.ToString) & vbNewLine
+        BuildString = BuildString & ("DHCPOFFER            " & prouter.dhcp_server_stats.Real_Offered.ToString) & vbNewLine
+        BuildString = BuildString & ("DHCPACK              " & prouter.dhcp_server_stats.Acks_Sent.ToString) & vbNewLine
         BuildString = BuildString & ("DHCPNAK              0") & vbNewLine
         Return BuildString
     End Function

@@ -119,8 +119,8 @@ Partial Public Class clsDocument
         ' check.
         Dim AclIndex As Short = CShort(Utilities.EntryQueries.FindIndexByName(r.access_lists, r.rtr.pim_Send_RP_Announce.send_rp_group_list))
         If AclIndex > -1 Then
-            For i As Integer = 0 To r.access_lists(AclIndex).cwp.Count - 1
-                If (Various_Functions.Is_IP_Covered_In_Access_List(multicast_group_ip, r.access_lists(AclIndex).cwp(i).SourceIp, r.access_lists(AclIndex).cwp(i).SourceWildcard)) Then
+            For i As Integer = 0 To r.access_lists(AclIndex).Entries.Count - 1
+                If (Various_Functions.Is_IP_Covered_In_Access_List(multicast_group_ip, r.access_lists(AclIndex).Entries(i).SourceIp, r.access_lists(AclIndex).Entries(i).SourceWildcard)) Then
                     Inside = True
                 End If
             Next

@@ -292,8 +292,8 @@ Partial Public Class clsMain
 
             For X = 1 To numconnectors
                 Entry = "CONNECTOR" & Trim(Str(X))
-                Connector(X).csb = Topology.ReadString(Entry, "connectortype")
-                If Connector(X).csb = "FrameRelay" Then
+                Connector(X).connectortype = Topology.ReadString(Entry, "connectortype")
+                If Connector(X).connectortype = "FrameRelay" Then
                     frmPatchPanel.load_frame_switch_config(X, Topology)
                     Connector(X).dev1name = ""
                     Connector(X).dev2name = ""
@@ -351,7 +351,7 @@ Partial Public Class clsMain
                     Connector(X).dev1interface = Replace(Connector(X).dev1interface, " ", "")
                     Connector(X).dev2interface = Replace(Connector(X).dev2interface, " ", "")
 
-                    If UCase(Connector(X).csb) = "ISDN" Or UCase(Connector(X).csb) = "BRI" Then
+                    If UCase(Connector(X).connectortype) = "ISDN" Or UCase(Connector(X).connectortype) = "BRI" Then
                         Connector(X).isdn.IsdnSwitchType = Topology.ReadString(Entry, "IsdnSwitchType")
                         Connector(X).isdn.Dev1Dial1 = Topology.ReadString(Entry, "Dev1Dial1")
                         Connector(X).isdn.Dev1Spid1 = Topology.ReadString(Entry, "Dev1Spid1")
@@ -359,7 +359,7 @@ Partial Public Class clsMain
                         Connector(X).isdn.Dev2Spid1 = Topology.ReadString(Entry, "Dev2Spid1")
                         Connector(X).isdn.Dev1Spid2 = Topology.ReadString(Entry, "Dev1Spid2")
                         Connector(X).isdn.Dev2Spid2 = Topology.ReadString(Entry, "Dev2Spid2")
-                        Connector(X).csb = "ISDN"
+                        Connector(X).connectortype = "ISDN"
 
                         If Mid(Connector(X).isdn.Dev1Spid2, 2, 1) = ":" Then Connector(X).isdn.Dev1Spid2 = ""
                         If Mid(Connector(X).isdn.Dev2Spid2, 2, 1) = ":" Then Connector(X).isdn.Dev2Spid2 = ""

@@ -2537,11 +2537,11 @@ not_found:
                     ipACL = Utilities.EntryQueries.FindIndexByName(temp_router.access_lists, thisMatch.acl)
                     If ipACL > -1 Then
                         Dim intLoop As Int32 'improbable worker.
-                        For intLoop = 0 To temp_router.access_lists(ipACL).cwp.Count - 1
-                            If Not Various_Functions.IsStringEmpty(temp_router.access_lists(ipACL).cwp(intLoop).EqProtocol) Then
+                        For intLoop = 0 To temp_router.access_lists(ipACL).Entries.Count - 1
+                            If Not Various_Functions.IsStringEmpty(temp_router.access_lists(ipACL).Entries(intLoop).EqProtocol) Then
                                 'the line is there and no problem.
-                                List.Add(LCase(temp_router.access_lists(ipACL).cwp(intLoop).EqProtocol))
-                            ElseIf Not temp_router.access_lists(ipACL).cwp(intLoop).IsPortRange Then
+                                List.Add(LCase(temp_router.access_lists(ipACL).Entries(intLoop).EqProtocol))
+                            ElseIf Not temp_router.access_lists(ipACL).Entries(intLoop).IsPortRange Then
                             End If
                         Next
                     End If
@@ -2803,14 +2803,14 @@ not_found:
                             checkforEcho = False
                             checkforEchoReply = False
                             Dim intLoop As Integer
-                            For intLoop = 0 To theRouter.access_lists(ipACL).cwp.Count - 1
+                            For intLoop = 0 To theRouter.access_lists(ipACL).Entries.Count - 1
 
-                                If InStr(theRouter.access_lists(ipACL).cwp(intLoop).FullList, "permit icmp any any echo") > 0 _
-                                    And InStr(theRouter.access_lists(ipACL).cwp(intLoop).FullList, "permit icmp any any echo-reply") = 0 Then
+                                If InStr(theRouter.access_lists(ipACL).Entries(intLoop).FullList, "permit icmp any any echo") > 0 _
+                                    And InStr(theRouter.access_lists(ipACL).Entries(intLoop).FullList, "permit icmp any any echo-reply") = 0 Then
                                     checkforEcho = True
                                 End If
 
-                                If InStr(theRouter.access_lists(ipACL).cwp(intLoop).FullList, "permit icmp any any echo-reply") > 0 Then
+                                If InStr(theRouter.access_lists(ipACL).Entries(intLoop).FullList, "permit icmp any any echo-reply") > 0 Then
                                     checkforEchoReply = True
                                 End If
                                 If checkforEcho And checkforEchoReply Then

@@ -488,7 +488,7 @@ Module [global]
     End Structure
 
     Structure connector_type
-        Dim csb As String ' the connector type: Ethernet, Serial, ISDN, FrameRelay ...
+        Dim connectortype As String ' Ethernet, Serial, ISDN, FrameRelay ...
         Dim dev1name As String
         Dim dev1interface As String
         Dim background_line As String
@@ -1238,15 +1238,6 @@ Module [global]
         ''' mask, built from the prefix length, is matched against the destination fields; for a /16
         ''' that mask is 255.255.0.0.
         ''' </summary>
-        ''' <summary>
-        ''' The entries in sequence order.
-        ''' </summary>
-        Public ReadOnly Property cwp As SortedSet(Of AccessListEntry)
-            Get
-                Return Entries
-            End Get
-        End Property
-
         Public Function IsSubnetIncluded(ByVal subnetAdddress As IPv4Subnet) As Boolean Implements Forwarding.ISubnetFilter(Of IPv4Subnet).IsSubnetIncluded
             For Each entry As AccessListEntry In Entries
                 If Various_Functions.Is_IP_Covered_In_Access_List(subnetAdddress.Address.ToString_Renamed(), entry.SourceIp, entry.SourceWildcard) AndAlso Various_Functions.Is_IP_Covered_In_Access_List(New IPv4Mask(subnetAdddress.PrefixLength).ToString_Renamed(), entry.DestIp, entry.DestWildcard) Then
@@ -2515,7 +2506,7 @@ Module [global]
         Dim master_Active As Boolean
         Dim Priority As Integer
         Dim state As Boolean 'started or not
-        Dim cxa As String ' the member's MAC address
+        Dim mac_address As String ' the member's MAC address
     End Structure
 
     Structure Active_telnet_type
@@ -2538,6 +2529,9 @@ Module [global]
         Public outgoing_interface_index As Integer
         Public outgoing_interface_name As String
         Public incoming_interface_index As String
+        ''' <summary>
+        ''' The leased address; an empty one marks a free slot.
+        ''' </summary>
         Public ipv6_address As String
         Public link_local_address As String
         Public pool_member_list_number As String
@@ -2556,41 +2550,6 @@ Module [global]
             End Set
         End Property
 
-        ''' <summary>
-        ''' The leased address; an empty one marks a free slot.
-        ''' </summary>
-        Public Property cre As String
-            Get
-                Return ipv6_address
-            End Get
-            Set(ByVal value As String)
-                ipv6_address = value
-            End Set
-        End Property
-
-        Public ReadOnly Property crf As String
-            Get
-                Return link_local_address
-            End Get
-        End Property
-
-        Public ReadOnly Property crg As String
-            Get
-                Return pool_member_list_number
-            End Get
-        End Property
-
-        Public ReadOnly Property crh As String
-            Get
-                Return client_id
-            End Get
-        End Property
-
-        Public ReadOnly Property cri As Double
-            Get
-                Return expiration
-            End Get
-        End Property
     End Structure
 
     Structure DebugRouterEigrp
@@ -2750,7 +2709,7 @@ Module [global]
         ''' <summary>
         ''' DHCPDISCOVER received: answered plus dropped.
         ''' </summary>
-        Public ReadOnly Property crs As Integer
+        Public ReadOnly Property Discovers_Received As Integer
             Get
                 Return Discovers_Off_Network + Discovers_Dropped_Function
             End Get
@@ -2759,25 +2718,7 @@ Module [global]
         ''' <summary>
         ''' DHCPREQUEST received: each one is acknowledged.
         ''' </summary>
-        Public ReadOnly Property crt As Integer
-            Get
-                Return Acks_Sent
-            End Get
-        End Property
-
-        Public ReadOnly Property crv As Integer
-            Get
-                Return Releases
-            End Get
-        End Property
-
-        Public ReadOnly Property cry As Integer
-            Get
-                Return Real_Offered
-            End Get
-        End Property
-
-        Public ReadOnly Property crz As Integer
+        Public ReadOnly Property Requests_Received As Integer
             Get
                 Return Acks_Sent
             End Get
@@ -3044,24 +2985,6 @@ Module [global]
         Public DecrementAmount As Integer
         Public InterfaceIndex As Integer
         Public GroupNumber As Integer
-
-        ''' <summary>
-        ''' The track object number.
-        ''' </summary>
-        Public ReadOnly Property cup As String
-            Get
-                Return TrackNumberText
-            End Get
-        End Property
-
-        ''' <summary>
-        ''' The VRRP group that follows the track.
-        ''' </summary>
-        Public ReadOnly Property cuo As Integer
-            Get
-                Return GroupNumber
-            End Get
-        End Property
     End Structure
 
     Structure class_map_bandwidth_type
@@ -3109,21 +3032,9 @@ Module [global]
         ''' <summary>
         ''' Prefix length, name server and domain name advertised with the prefix.
         ''' </summary>
-        Public cus As String
-        Public cut As String
-        Public cuu As String
-
-        ''' <summary>
-        ''' The advertised prefix (an address of the advertising interface).
-        ''' </summary>
-        Public Property cur As String
-            Get
-                Return prefix
-            End Get
-            Set(ByVal value As String)
-                prefix = value
-            End Set
-        End Property
+        Public prefix_length As String
+        Public dns_server As String
+        Public domain_name As String
     End Structure
 
     Public Structure dhcp_excluded_address
@@ -3209,24 +3120,6 @@ Module [global]
             Set(ByVal value As Long)
                 dhcpv6_val = value
             End Set
-        End Property
-
-        Public ReadOnly Property cuw As String
-            Get
-                Return dns_server
-            End Get
-        End Property
-
-        Public ReadOnly Property cux As String
-            Get
-                Return domain_name
-            End Get
-        End Property
-
-        Public ReadOnly Property cuz As Long
-            Get
-                Return dhcpv6_val
-            End Get
         End Property
     End Structure
 

@@ -133,15 +133,15 @@ Partial Module newswitch
                 If (temp_router.track_vrrp_int(z).fhrp_protocol = "vrrp") Then
                 For y5 = 1 To temp_router.number_of_interfaces + temp_router.number_of_Created_Interfaces
                     For y2 = 1 To temp_router.interface(y5).vrrpIntTrackedObjCount
-                        ' A VRRP tracked object is listed when its cup equals this track's
-                        ' vrrp_track_num.
-                        If temp_router.interface(y5).vrrpIntTrackedObj(y2).cup = temp_router.track_vrrp_int(z).vrrp_track_num Then
+                        ' A VRRP tracked object is listed when its TrackNumberText equals this
+                        ' track's vrrp_track_num.
+                        If temp_router.interface(y5).vrrpIntTrackedObj(y2).TrackNumberText = temp_router.track_vrrp_int(z).vrrp_track_num Then
                             If bln_header_printed = False Then
                                 ' print header for track by group if applicable
                                 Temp = Temp & "  Tracked by:" & vbCrLf
                                 bln_header_printed = True
                             End If
-                            temp = temp & "    VRRP " & temp_router.interface(y5).interface_name_pretty & " " & temp_router.interface(y5).vrrpIntTrackedObj(y2).cuo & vbCrLf
+                            temp = temp & "    VRRP " & temp_router.interface(y5).interface_name_pretty & " " & temp_router.interface(y5).vrrpIntTrackedObj(y2).GroupNumber & vbCrLf
                         End If
                     Next
                 Next

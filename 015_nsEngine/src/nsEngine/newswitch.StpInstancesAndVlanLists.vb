@@ -562,7 +562,7 @@ Partial Module newswitch
         lowest_mac = "9999.9999.9999"
         ' A stack takes its address from the master member instead of the interfaces.
         If pRouter.Switch.SwitchStacksNumOf > 0 Then
-            lowest_mac = pRouter.Switch.switchstacks(pRouter.Switch.switchstack_master_device_number).cxa
+            lowest_mac = pRouter.Switch.switchstacks(pRouter.Switch.switchstack_master_device_number).mac_address
         Else
 
             For int = 1 To pRouter.number_of_interfaces

@@ -631,18 +631,18 @@ Partial Module show_ipv6_module
 
     Public Function Build_show_ipv6_dhcp_binding(ByRef pRouter As router_type) As String
         Dim binding As String
-        ' Entries with an empty crh are skipped.
+        ' Entries with an empty client_duid are skipped.
         If pRouter.dhcpv6_table Is Nothing = False Then
             For Each dhcpv6 In pRouter.dhcpv6_table
-                If Not String.IsNullOrEmpty(dhcpv6.crh) Then
+                If Not String.IsNullOrEmpty(dhcpv6.client_duid) Then
 
-                    Dim values() As String = Split(dhcpv6.crh, ":")
+                    Dim values() As String = Split(dhcpv6.client_duid, ":")
                     Dim duid As String = ""
                     Dim iid As String = ""
                     'Examine the creation host value, it is broken into pieces sometimes
                     Try
-                        ' crh holds the DUID and the IA ID separated by ":". With fewer than two
-                        ' pieces, the index error is caught and logged, iid stays empty, and the
+                        ' client_duid holds the DUID and the IA ID separated by ":". With fewer than
+                        ' two pieces, the index error is caught and logged, iid stays empty, and the
                         ' binding is still printed.
                         duid = values(0)
                         iid = values(1)
@@ -653,20 +653,20 @@ Partial Module show_ipv6_module
 
                     Dim d As String
                     Try
-                        ' The expiry date is the current time plus the seconds left until cri. If
-                        ' this fails, d stays Nothing and prints as empty text.
-                        d = Now.AddSeconds(CLng(dhcpv6.cri) - Krang_Time).ToString("MMM d yyyy hh:mm tt")
+                        ' The expiry date is the current time plus the seconds left until expiration.
+                        ' If this fails, d stays Nothing and prints as empty text.
+                        d = Now.AddSeconds(CLng(dhcpv6.expiration) - Krang_Time).ToString("MMM d yyyy hh:mm tt")
                     Catch
                     End Try
 
-                    binding &= "Client: " & dhcpv6.crf & vbCrLf
+                    binding &= "Client: " & dhcpv6.link_local_address & vbCrLf
                     binding &= "  DUID: " & duid & vbCrLf
                     binding &= "  Username : unassigned" & vbCrLf
                     binding &= "  VRF : default" & vbCrLf
                     binding &= "  IA NA: IA ID 0x" & iid & ", T1 43200, T2 69120" & vbCrLf
-                    binding &= "    Address: " & Create_Short_IPv6_Address(dhcpv6.cre) & vbCrLf
+                    binding &= "    Address: " & Create_Short_IPv6_Address(dhcpv6.ipv6_address) & vbCrLf
                     binding &= "            preferred lifetime 86400, valid lifetime 172800" & vbCrLf
-                    binding &= "            expires at " & d & " (" & CLng(dhcpv6.cri) - Krang_Time & " seconds)" & vbCrLf
+                    binding &= "            expires at " & d & " (" & CLng(dhcpv6.expiration) - Krang_Time & " seconds)" & vbCrLf
 
                 End If
 
