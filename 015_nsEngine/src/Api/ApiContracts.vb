@@ -72,12 +72,12 @@ Namespace Api
     End Interface
 
     ''' <summary>
-    ''' The address (dji), mask and state (dwx) of an interface found by name or address.
+    ''' The address, mask and state of an interface found by name or address.
     ''' </summary>
     Public Interface IInterfaceResult
-        ReadOnly Property dji As IPv4Address
+        ReadOnly Property InterfaceIPv4Address As IPv4Address
         ReadOnly Property InterfaceIPv4Mask As IPv4Mask
-        ReadOnly Property dwx As AvailabilityState
+        ReadOnly Property InterfaceState As AvailabilityState
     End Interface
 
     ''' <summary>

@@ -43,7 +43,7 @@ Namespace Api
             End If
         End Sub
 
-        Public ReadOnly Property InterfaceIPv4Address As IPv4Address Implements IInterfaceResult.dji
+        Public ReadOnly Property InterfaceIPv4Address As IPv4Address Implements IInterfaceResult.InterfaceIPv4Address
             Get
                 ' An invalid address yields Nothing rather than an exception; the mask property
                 ' follows the same rule.
@@ -65,7 +65,7 @@ Namespace Api
             End Get
         End Property
 
-        Public ReadOnly Property InterfaceState As AvailabilityState Implements IInterfaceResult.dwx
+        Public ReadOnly Property InterfaceState As AvailabilityState Implements IInterfaceResult.InterfaceState
             Get
                 ' Available requires a protocol state of "up" in any letter case and a non-empty
                 ' IP address.

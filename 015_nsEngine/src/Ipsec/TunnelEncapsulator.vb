@@ -283,7 +283,7 @@ Public Class AddressInterfaceLocator
     Public Overrides ReadOnly Property Kind() As AvailabilityState
         Get
             Dim physInterface As IInterfaceResult = m_InterfaceQueryable.FindInterfaceByAddress(m_Address)
-            If Not (physInterface Is Nothing) Then Return physInterface.dwx
+            If Not (physInterface Is Nothing) Then Return physInterface.InterfaceState
             ' When no interface has the address, this returns Nothing, which is the default value
             ' of AvailabilityState.
             Return Nothing
@@ -315,13 +315,13 @@ Public Class NameInterfaceLocator
 
     Public Overrides ReadOnly Property Address() As nsEngine.IPv4Address
         Get
-            Return m_InterfaceQueryable.FindInterfaceByName(m_InterfaceName).dji
+            Return m_InterfaceQueryable.FindInterfaceByName(m_InterfaceName).InterfaceIPv4Address
         End Get
     End Property
 
     Public Overrides ReadOnly Property Kind() As AvailabilityState
         Get
-            Return m_InterfaceQueryable.FindInterfaceByName(m_InterfaceName).dwx
+            Return m_InterfaceQueryable.FindInterfaceByName(m_InterfaceName).InterfaceState
         End Get
     End Property
 
