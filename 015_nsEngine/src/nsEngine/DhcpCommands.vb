@@ -268,7 +268,6 @@ Module DhcpCommands
 
             ip_num = Convert_Dotted_Decimal_Integer(ip)
             For i = 1 To router.dhcp_excluded_num_of
-                'REM Bugzilla id 11110
                 poolhigh = Convert_Dotted_Decimal_Integer(router.dhcp_excluded_address(i).high)
                 poollow = Convert_Dotted_Decimal_Integer(router.dhcp_excluded_address(i).low)
                 ' Both ends of a range are inclusive.

@@ -917,8 +917,7 @@ Namespace nsEngine
             ' <remarks>
             ' We are processing the link state requests this way to prevent the condition
             ' where a large volume of routes/LSAs will cause the device to not respond to 
-            ' successive OSPF hellos.  This was observed in regards to sequence 4 of
-            ' defect #587.
+            ' successive OSPF hellos.
             ' </remarks>
 
             Dim lList As OrderedList
@@ -1987,8 +1986,8 @@ Namespace nsEngine
                 If pRoutes.Count > 0 Then
                     For lValidCreated = 0 To pRoutes.Count - 1
                         lRoute = pRoutes.Item(lValidCreated)
-                        ' When area goes down and comes back up, was getting hit
-                        ' by defect 1442.  Rogue summary has address of 0.0.0.0/255.255.255.0 where
+                        ' When area goes down and comes back up, a rogue summary can arrive
+                        ' with address 0.0.0.0/255.255.255.0 where
                         ' 0.0.0.0/0.0.0.0 is correct.  Since the mysteries of addressing in OSPF
                         ' are not understood, I need to approach this by looking directly at
                         ' the route when it comes into this system in order to stop any that 
@@ -2005,7 +2004,6 @@ Namespace nsEngine
                                 ' The new summary link state is found in the database.
                                 ' Check if lsa is poisoned or not
                                 If lNewSum.LsaHeader.IsPoisoned Then
-                                    ' defect#1872 fix
                                     ' rogue summary with 0 age is removed as if was not there.
                                     lAreaList.RemoveAt(lSummaryIndex)
                                     mFloodList.Add(lNewSum)
@@ -2065,8 +2063,6 @@ Namespace nsEngine
                                     Next
 
                                 End If
-                                ' Rogue summaries were added.  Trouble ticket #1875.  
-                                ' Line below was added as a part of defect#1872 fix.
                                 ' The higher metric summary with a higher router as a poisoned summary received,
                                 ' it is added to flood list but not added to the tree. so the tree shows the 
                                 ' higher metric summary instead of the lower. Hence it was necessary to add condition,
@@ -2274,9 +2270,6 @@ Namespace nsEngine
         ' This will store the last message identifying a duplicate
         ' router ID within this area.
         ' </summary>
-        ' <remarks>
-        ' Added for defect #1563
-        ' </remarks>
         Public Property LastDupeRouterIDInAreaMsg As Integer Implements IOspfInterfaceEventHandler.LastDupeRouterIDInAreaMsg
 
         ''' <summary>

@@ -119,7 +119,7 @@ Namespace nsEngine
         End Get
         Set(ByVal Value As Integer)
 
-            ' Bug 1296 shift the bad number left one.
+            ' A cost of -1 is taken as 0.
             If Value = -1 Then Value = 0
             ' CostChanged fires only when the value really changes, and only once a callback has
             ' been attached.

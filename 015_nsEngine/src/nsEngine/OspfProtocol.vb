@@ -580,14 +580,9 @@ Friend Class OspfProtocol
         End Try
 
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-        ' 2014/02/23: WORKAROUND
-        '------------------------------------------------------
-        ' Description:
-        '   This workaround fixes various overlapping Identifier and NULL assignment
-        '   bugs of the system.
-        ' Related Bugs:
-        '   1) Mechanical Bug: design and function Override on similar Interface type
-        '   
+        ' The old interface gives way to the new one in three sections: a short wait, the
+        ' removal of any entry the old interface left in the interface list, and the
+        ' replacement, which carries the old interface's settings over.
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         ' Section #01: Give the system a busy sleep.------------------------------------------
         Dim K As Integer = 1

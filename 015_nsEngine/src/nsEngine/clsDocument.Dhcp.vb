@@ -169,7 +169,7 @@ Namespace nsEngine
                     ' The prefix length is always 128 and the lease is always 172800 seconds (48
                     ' hours). For example, time 1000 gives expiry 173800.
                     prefix = "128"
-                    leasetime = "172800"  'temp fix for no setup commands
+                    leasetime = "172800"
                     time = Krang_Time.ToString
 
                     ' The reply fields are joined with "$", and the leading "$" here leaves an
