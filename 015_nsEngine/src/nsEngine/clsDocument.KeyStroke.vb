@@ -141,8 +141,8 @@ Partial Public Class clsDocument
                     End If
                 End If
 
-                ' Without aaa new-model, login local asks for a username (getpass 5). A console
-                ' password with login asks for a password (getpass 2). Otherwise only the exec
+                ' Without aaa new-model, login local asks for a username (GetPass_Username). A console
+                ' password with login asks for a password (GetPass_Console). Otherwise only the exec
                 ' banner is shown.
                 If Router.aaa.new_model = False Then
                     If Router.login_local = True Then
@@ -154,7 +154,7 @@ Partial Public Class clsDocument
 
                         End If
                         Router.curr_prompt = "Username:"
-                        Router.getpass = 5
+                        Router.getpass = GetPass_Username
                     Else
                         If Router.console_password <> "" AndAlso Router.console_login = True Then
 
@@ -166,7 +166,7 @@ Partial Public Class clsDocument
                                 End If
                             End If
                             Router.curr_prompt = "Password:"
-                            Router.getpass = 2
+                            Router.getpass = GetPass_Console
                             Router.Function = "Enable-Password"
                         Else
                             If Not String.IsNullOrEmpty(Router.banner_exec) Then
@@ -194,12 +194,12 @@ Partial Public Class clsDocument
                                 If Router.aaa.authentication(i).login_method(1) = "enable" Then
                                     Router.aaa.current_authentication = Router.aaa.authentication(i)
                                     Router.curr_prompt = "Password:"
-                                    Router.getpass = 2
+                                    Router.getpass = GetPass_Console
                                     Router.Function = "Enable-Password"
                                 ElseIf Router.aaa.authentication(i).login_method(1) = "local" Then
                                     Router.aaa.current_authentication = Router.aaa.authentication(i)
                                     Router.curr_prompt = "Username:"
-                                    Router.getpass = 5
+                                    Router.getpass = GetPass_Username
                                     Router.login_local = True
 
                                 ElseIf Router.aaa.authentication(i).login_method(1) = "tacacs+" Then
@@ -915,7 +915,7 @@ question_mark_pressed_on_5000:
         ' Backspace during username or password entry does not redraw the prompt.
         If Router.getpass > 0 And KeyAscii <> 8 Then
             If Router.Device_Type <> "Switch5000" Then
-                If Router.getpass = 5 Or Router.getpass = 7 Then
+                If Router.getpass = GetPass_Username Or Router.getpass = GetPass_Enable_Username Then
                     txtin.Text = "Username:"
                 Else
                     txtin.Text = "Password:"

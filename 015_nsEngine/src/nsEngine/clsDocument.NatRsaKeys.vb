@@ -541,7 +541,7 @@ Partial Public Class clsDocument
             Router.mode = UserMode
             Router.curr_prompt = prompts(UserMode)
         End If
-        Router.getpass = 0
+        Router.getpass = GetPass_None
         Router.Function = ""
         If Not String.IsNullOrEmpty(Router.banner_exec) Then
             Call output_text(Router.banner_exec)
