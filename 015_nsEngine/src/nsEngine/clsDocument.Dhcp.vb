@@ -250,7 +250,7 @@ none_existing_entry:
                     pPacket_temp.router_config = ipv6_addy & "$" & prefix & "$" & temp_router_config
                     pPacket_temp.ttl = 1
                     If String.IsNullOrEmpty(pPacket_temp.DHCP_RELAY_IP) Then
-                        pPacket_temp.ip_dest_address = "255.255.255.255"
+                        pPacket_temp.ip_dest_address = BroadcastAddress
                     Else
                         pPacket_temp.ip_dest_address = pPacket_temp.DHCP_RELAY_IP
                     End If
@@ -486,7 +486,7 @@ none_existing_entry:
                         pPacket_temp.router_config = ip_add & ":" & subnet_add & ":" & temp_router_config 'might need check - all hosts send this or none due to imaginary environmental factors
                         pPacket_temp.ttl = 1
                         If pPacket_temp.DHCP_RELAY_IP = "" Then
-                            pPacket_temp.ip_dest_address = "255.255.255.255"
+                            pPacket_temp.ip_dest_address = BroadcastAddress
                         Else
                             pPacket_temp.ip_dest_address = pPacket_temp.DHCP_RELAY_IP
                         End If

@@ -49,7 +49,7 @@ Partial Public Class clsDocument
         newhsrp.layer3_protocol = "IP"
         newhsrp.layer4_protocol = "GLBP-HELLO"
         newhsrp.port_num = "3222"
-        newhsrp.layer2_dest_mac = "FFFF.FFFF.FFFF"
+        newhsrp.layer2_dest_mac = BroadcastMac
 
         newhsrp.GLBP_Hello.group_num = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).groupnum
         newhsrp.GLBP_Hello.group_ip = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).ip
@@ -234,7 +234,7 @@ nextGroup:
         newHSRP.layer3_protocol = "IP"
         newHSRP.layer4_protocol = "HSRP-VRRP-HELLO"
         newHSRP.port_num = "1985"
-        newHSRP.layer2_dest_mac = "FFFF.FFFF.FFFF"
+        newHSRP.layer2_dest_mac = BroadcastMac
         Dim interfaceNum = int_num
         newHSRP.ip_source_address = Trim$(Router.interface(interfaceNum).ip_Address)
         newHSRP.source_interface = Router.interface(interfaceNum).interface_name_pretty

@@ -319,8 +319,8 @@ Partial Public Class clsDocument
                                     arp_reply_packet.ip_source_address = pRouter.interface(i).hsrp_vrrp_group(g).ip
                                     arp_reply_packet.layer2_address = pRouter.interface(i).hsrp_vrrp_group(g).Mac
                                     arp_reply_packet.source_mac = pRouter.interface(i).hsrp_vrrp_group(g).Mac
-                                    arp_reply_packet.layer2_dest_mac = "FFFF.FFFF.FFFF"
-                                    arp_reply_packet.ip_dest_address = "255.255.255.255"
+                                    arp_reply_packet.layer2_dest_mac = BroadcastMac
+                                    arp_reply_packet.ip_dest_address = BroadcastAddress
 
                                     ' On an interface where the device switches, the reply goes
                                     ' out through that interface's VLAN; otherwise it goes
@@ -570,8 +570,8 @@ Partial Public Class clsDocument
                                         arp_reply_packet.ip_source_address = pRouter.interface(i).hsrp_vrrp_group(g).ip
                                         arp_reply_packet.layer2_address = pRouter.interface(i).hsrp_vrrp_group(g).Mac
                                         arp_reply_packet.source_mac = pRouter.interface(i).hsrp_vrrp_group(g).Mac
-                                        arp_reply_packet.layer2_dest_mac = "FFFF.FFFF.FFFF"
-                                        arp_reply_packet.ip_dest_address = "255.255.255.255"
+                                        arp_reply_packet.layer2_dest_mac = BroadcastMac
+                                        arp_reply_packet.ip_dest_address = BroadcastAddress
 
                                         If IsDeviceSwitchingOnInterface(Router, i) = True Then
                                             Forward_Packet_from_Vlan_Int(i, arp_reply_packet, pRouter.interface(i).vlan)

@@ -507,7 +507,7 @@ Namespace nsEngine
                             local_packet(0).layer2_address = Router.interface(i).mac_address
                             local_packet(0).layer2_keepalive = False
                             local_packet(0).layer2_cdp.is_cdp_packet = False
-                            local_packet(0).ip_dest_address = "255.255.255.255"
+                            local_packet(0).ip_dest_address = BroadcastAddress
                             local_packet(0).ip_source_address = Router.interface(i).ip_Address
                             local_packet(0).MPLS_Router_ID = Return_MPLS_Router_ID
                             local_packet(0).layer3_protocol = "IP"

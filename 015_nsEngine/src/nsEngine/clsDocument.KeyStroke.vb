@@ -1052,7 +1052,7 @@ question_mark_pressed_on_5000:
             Return_To_Telnet_Session(curr.cmds(2))
         ElseIf Router.Function = "DHCP_REQUEST" Then
             ' DHCP client requests go to the limited broadcast address.
-            Send_DHCP_REQUEST("255.255.255.255")
+            Send_DHCP_REQUEST(BroadcastAddress)
         ElseIf Router.Function = "DHCPV6_REQUEST" Then
             Send_DHCPv6_REQUEST()
         ElseIf Router.Function = "LOADING-CONFIG" Then

@@ -217,7 +217,7 @@ Partial Public Class clsDocument
         Next
 
         ' OSPF multicast, broadcast and packets with no destination never get a new slot.
-        If dup = False And pPacket.ip_dest_address <> "224.0.0.5" And pPacket.ip_dest_address <> "255.255.255.255" And pPacket.ip_dest_address <> "" Then
+        If dup = False And pPacket.ip_dest_address <> "224.0.0.5" And pPacket.ip_dest_address <> BroadcastAddress And pPacket.ip_dest_address <> "" Then
             ' The table holds at most 20 entries. Once it is full, slot 1 is overwritten.
             If rlocal.NAT_Table_num_of = 20 Then
                 Nat_Num = 1

@@ -274,7 +274,7 @@ Partial Public Class clsDocument
 
         pPacket.Initialize()
         If Router.rtr.isis_enabled = False Then Exit Sub
-        pPacket.ip_dest_address = "255.255.255.255"
+        pPacket.ip_dest_address = BroadcastAddress
         pPacket.layer3_protocol = "IP"
         pPacket.layer4_protocol = "ISISHELLO"
         ' One packet object is reused for every interface and passed ByRef. Fields set for one

@@ -104,7 +104,7 @@ Partial Public Class clsDocument
                         padiPacket.layer2_address = Router.[interface](dialerPoolInterface).mac_address
                         ' A broadcast destination is used because no peer MAC is known during
                         ' discovery.
-                        padiPacket.layer2_dest_mac = "FFFF.FFFF.FFFF"
+                        padiPacket.layer2_dest_mac = BroadcastMac
                         padiPacket.layer2_protocol = "PADI"
                         padiPacket.pppoe_session_id = session.SessionId
                         Various_Functions.SendPacketOutOfDevice(Router, dialerPoolInterface, padiPacket)

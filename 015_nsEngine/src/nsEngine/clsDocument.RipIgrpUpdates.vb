@@ -33,7 +33,7 @@ Partial Public Class clsDocument
                 packet.layer2_address = sending.mac_address
                 packet.layer2_keepalive = False
                 packet.layer2_cdp.is_cdp_packet = False
-                packet.ip_dest_address = If(isRip AndAlso Router.rtr.rip_v2_enabled, "224.0.0.9", "255.255.255.255")
+                packet.ip_dest_address = If(isRip AndAlso Router.rtr.rip_v2_enabled, "224.0.0.9", BroadcastAddress)
                 packet.ip_source_address = sending.ip_Address
                 packet.layer3_protocol = "IP"
                 packet.layer4_protocol = pProtocol

@@ -19,10 +19,10 @@ Partial Public Class clsDocument
         packet.Initialize()
         ReDim packet.STP(Router.STP_Instance_Num_of)
         packet.STP_Instance_Num_of = Router.STP_Instance_Num_of
-        packet.layer2_dest_mac = "FFFF.FFFF.FFFF"
+        packet.layer2_dest_mac = BroadcastMac
         packet.layer3_protocol = "IP"
         packet.layer4_protocol = "STP-Packet"
-        packet.ip_dest_address = "255.255.255.255"
+        packet.ip_dest_address = BroadcastAddress
         packet.stp_Topology_Change = True
         packet.stp_TopologyChange_fast = pFast
         packet.source_device_num = Router.my_router_number

@@ -352,7 +352,7 @@ Partial Public Class clsDocument
         End If
 
         s_packet.ip_dest_address = Right(temp_string, Len(temp_string) - 2)
-        s_packet.layer2_dest_mac = "FFFF.FFFF.FFFF"
+        s_packet.layer2_dest_mac = BroadcastMac
         s_packet.layer4_protocol = "ARP-REQUEST"
 
         Dim i As Short
@@ -511,7 +511,7 @@ Partial Public Class clsDocument
         int = Router.interface(interface_number)
         pPacket = New packet_type
         pPacket.Initialize()
-        pPacket.ip_dest_address = "255.255.255.255"
+        pPacket.ip_dest_address = BroadcastAddress
         pPacket.layer3_protocol = "IP"
         pPacket.layer4_protocol = "PIM-QUERY"
         'need to do this on each PIM enabled interface

@@ -27,9 +27,9 @@ Partial Public Class clsDocument
                 xpacket.ttl = 15
                 xpacket.Dns = New Dns.DnsMessage
                 xpacket.Dns.Questions.Add(New Dns.DnsMessage.DnsQuestion(pNameToResolve))
-                If ip.ToString = "255.255.255.255" Then
-                    xpacket.ip_dest_address = "255.255.255.255"
-                    xpacket.layer2_dest_mac = "FFFF.FFFF.FFFF"
+                If ip.ToString = BroadcastAddress Then
+                    xpacket.ip_dest_address = BroadcastAddress
+                    xpacket.layer2_dest_mac = BroadcastMac
                     ' Each interface that has an address and is up gets the query, sent with that
                     ' interface's own source IP and MAC.
                     For int_number = 1 To Router.number_of_interfaces + Router.number_of_Created_Interfaces

@@ -107,8 +107,8 @@ Partial Public Class clsDocument
         End If
 
         Router.Function = ""
-        packet.ip_dest_address = "255.255.255.255"
-        packet.layer2_dest_mac = "FFFF.FFFF.FFFF"
+        packet.ip_dest_address = BroadcastAddress
+        packet.layer2_dest_mac = BroadcastMac
         packet.layer4_protocol = "DHCP-REQUEST"
         packet.ip_source_address = "0.0.0.0"
         packet.ttl = 10
@@ -215,8 +215,8 @@ Partial Public Class clsDocument
         packet.VTP.STP_PVST = Router.Switch.Running_PVST
 
 
-        packet.ip_dest_address = "255.255.255.255"
-        packet.layer2_dest_mac = "FFFF.FFFF.FFFF"
+        packet.ip_dest_address = BroadcastAddress
+        packet.layer2_dest_mac = BroadcastMac
         packet.layer4_protocol = "VTP-Packet"
         packet.ttl = 10
         packet.ip_source_address = Router.Switch.ip_Address
@@ -484,9 +484,9 @@ ExitTheLoop:
             ' The loop stops at the first instance with no designated-root slot. The packet's
             ' instance count is then cut back to the last instance that had one.
             If t <= UBound(Router.stp_designated_root_add) Then
-                packet.ip_dest_address = "255.255.255.255"
+                packet.ip_dest_address = BroadcastAddress
 
-                packet.layer2_dest_mac = "FFFF.FFFF.FFFF"
+                packet.layer2_dest_mac = BroadcastMac
 
                 packet.layer4_protocol = "STP-Packet"
                 packet.ttl = 6
