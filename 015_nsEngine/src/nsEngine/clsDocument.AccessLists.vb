@@ -17,13 +17,13 @@ Partial Public Class clsDocument
     ''' </summary>
     Friend Function Access_List_Allows_Packet_To_Be_Sent(ByRef pPacket As packet_type, ByRef access_list_num As String, coveredDelegate As Various_Functions.WildcardMatchHandler) As Boolean
         Dim access_list_pos As Integer
-        Dim return_value As Boolean
+        Dim list_found As Boolean
         Dim line_num As Integer
         Dim protocol As String
-        Dim female As packet_type
-        Dim number As Boolean
+        Dim packet_copy As packet_type
+        Dim protocol_covered As Boolean
 
-        female = pPacket
+        packet_copy = pPacket
 
         Dim access_loop_control As Integer
 
@@ -34,23 +34,23 @@ Partial Public Class clsDocument
         For access_loop_control = 0 To Router.access_lists.Count - 1
             If Router.access_lists(access_loop_control).AclName = access_list_num Then
                 access_list_pos = access_loop_control
-                return_value = True
+                list_found = True
             End If
         Next
 
         Dim Value_Found As Boolean
         ' A list number with no matching list lets every packet through.
-        If Not return_value Then
+        If Not list_found Then
             'there is no such access list
             Access_List_Allows_Packet_To_Be_Sent = True
             Exit Function
         End If
 
         ' ARP replies and requests pass even when the list would deny them.
-        If female.layer4_protocol = "ARP-REPLY" Then
+        If packet_copy.layer4_protocol = "ARP-REPLY" Then
             Access_List_Allows_Packet_To_Be_Sent = True
             Exit Function
-        ElseIf female.layer4_protocol = "ARP-REQUEST" Then
+        ElseIf packet_copy.layer4_protocol = "ARP-REQUEST" Then
             Access_List_Allows_Packet_To_Be_Sent = True
             Exit Function
         Else
@@ -62,12 +62,12 @@ Partial Public Class clsDocument
 
                 For line_num = 0 To Router.access_lists(access_list_pos).Entries.Count - 1
                     ' Standard entries look at the source address only.
-                    If coveredDelegate(female.ip_source_address, Router.access_lists(access_list_pos).Entries(line_num).SourceIp, Router.access_lists(access_list_pos).Entries(line_num).SourceWildcard) Then
+                    If coveredDelegate(packet_copy.ip_source_address, Router.access_lists(access_list_pos).Entries(line_num).SourceIp, Router.access_lists(access_list_pos).Entries(line_num).SourceWildcard) Then
                         If Router.access_lists(access_list_pos).Entries(line_num).PermitOrDeny = "PERMIT" Then
                             Value_Found = True
                             Access_List_Allows_Packet_To_Be_Sent = True
                             If Router.access_lists(access_list_pos).Entries(line_num).Logging Then
-                                Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} permitted {1} {2} -> {3} (8/0), 1 packets", Router.access_lists(access_list_pos).AclName, Router.access_lists(access_list_pos).Entries(line_num).Protocol2, female.ip_source_address, female.ip_dest_address)
+                                Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} permitted {1} {2} -> {3} (8/0), 1 packets", Router.access_lists(access_list_pos).AclName, Router.access_lists(access_list_pos).Entries(line_num).Protocol2, packet_copy.ip_source_address, packet_copy.ip_dest_address)
                             End If
                             If Router.access_lists(access_list_pos).Entries(line_num).Protocol2 = "ICMP" Then
                                 Router.access_lists(access_list_pos).Entries(line_num).TimesLogged = Router.access_lists(access_list_pos).Entries(line_num).TimesLogged + 1
@@ -78,7 +78,7 @@ Partial Public Class clsDocument
                             'this is a deny
                             Access_List_Allows_Packet_To_Be_Sent = False
                             If Router.access_lists(access_list_pos).Entries(line_num).Logging Then
-                                Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} denied {1} {2} -> {3} (8/0), 1 packets", Router.access_lists(access_list_pos).AclName, Router.access_lists(access_list_pos).Entries(line_num).Protocol2, female.ip_source_address, female.ip_dest_address)
+                                Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} denied {1} {2} -> {3} (8/0), 1 packets", Router.access_lists(access_list_pos).AclName, Router.access_lists(access_list_pos).Entries(line_num).Protocol2, packet_copy.ip_source_address, packet_copy.ip_dest_address)
                             End If
                             ' Denies add 5 whatever Protocol2 is, while permits add 1 for ICMP and
                             ' 5 otherwise.
@@ -97,12 +97,12 @@ Partial Public Class clsDocument
             ElseIf Router.access_lists(access_list_pos).AclRemark = "EXTENDED" Then
 
                 For line_num = 0 To Router.access_lists(access_list_pos).Entries.Count - 1
-                    If coveredDelegate(female.ip_source_address, Router.access_lists(access_list_pos).Entries(line_num).SourceIp, Router.access_lists(access_list_pos).Entries(line_num).SourceWildcard) Then
+                    If coveredDelegate(packet_copy.ip_source_address, Router.access_lists(access_list_pos).Entries(line_num).SourceIp, Router.access_lists(access_list_pos).Entries(line_num).SourceWildcard) Then
                         ' Extended entries need both source and destination covered before the
                         ' protocol is checked.
-                        If coveredDelegate(female.ip_dest_address, Router.access_lists(access_list_pos).Entries(line_num).DestIp, Router.access_lists(access_list_pos).Entries(line_num).DestWildcard) Then
+                        If coveredDelegate(packet_copy.ip_dest_address, Router.access_lists(access_list_pos).Entries(line_num).DestIp, Router.access_lists(access_list_pos).Entries(line_num).DestWildcard) Then
                             'see if we need to look at the protocol
-                            protocol = Various_Functions.ReturnProtocol(female)
+                            protocol = Various_Functions.ReturnProtocol(packet_copy)
                             ' This sets neither Value_Found nor leaves the loop, so later entries
                             ' still run and can override it. The same "NO" check after the loop
                             ' also gives True.
@@ -111,10 +111,10 @@ Partial Public Class clsDocument
                             Else
                                 ' CShort throws OverflowException if the list position or the
                                 ' entry index passes 32767.
-                                number = Is_Protocol_Covered_In_Access_List(CShort(access_list_pos), CShort(line_num), protocol)
+                                protocol_covered = Is_Protocol_Covered_In_Access_List(CShort(access_list_pos), CShort(line_num), protocol)
                                 ' An entry whose addresses match but whose protocol is not covered
                                 ' is skipped, and the scan goes on.
-                                If number Then
+                                If protocol_covered Then
                                     If Router.access_lists(access_list_pos).Entries(line_num).Protocol2 = "ICMP" Then
                                         Router.access_lists(access_list_pos).Entries(line_num).TimesLogged = Router.access_lists(access_list_pos).Entries(line_num).TimesLogged + 1
                                     Else
@@ -140,7 +140,7 @@ Partial Public Class clsDocument
 
                 ' When no permit was found, only a packet with no protocol passes.
                 If Not Value_Found Then
-                    protocol = Various_Functions.ReturnProtocol(female)
+                    protocol = Various_Functions.ReturnProtocol(packet_copy)
                     If protocol = "NO" Then
                         Access_List_Allows_Packet_To_Be_Sent = True
                     Else
@@ -272,19 +272,19 @@ Partial Public Class clsDocument
         Dim is_subnet As Boolean
         Dim x As Integer
 
-        Dim female As packet_type
+        Dim packet_copy As packet_type
 
-        female = pPacket
+        packet_copy = pPacket
 
         ' This is called once per route, so the header is written only with the first route.
-        If num_route = 1 Then Logger.LogDebuggingFormat("IGRP: received update from {0} on {1}", female.ip_source_address, Router.[interface](int_num).interface_name_pretty)
+        If num_route = 1 Then Logger.LogDebuggingFormat("IGRP: received update from {0} on {1}", packet_copy.ip_source_address, Router.[interface](int_num).interface_name_pretty)
         is_subnet = False
         ' Physical and created interfaces are both checked.
         For x = 1 To Router.number_of_interfaces + Router.number_of_Created_Interfaces
             If Router.[interface](x).igrp_enabled Then
                 ' A route equal to the network portion of an IGRP-enabled interface is printed as
                 ' a subnet, anything else as a network.
-                If female.route(num_route).route = Router.[interface](x).ip_address_network_portion Then
+                If packet_copy.route(num_route).route = Router.[interface](x).ip_address_network_portion Then
                     is_subnet = True
                     Exit For
                 End If
@@ -293,9 +293,9 @@ Partial Public Class clsDocument
         If is_subnet Then
             ' The metric argument is printed as the metric, and the route's metric1 as the
             ' neighbor value.
-            Logger.LogDebuggingFormat("   subnet {0}, metric {1} (neighbor {2})", female.route(num_route).route, metric, female.route(num_route).metric1)
+            Logger.LogDebuggingFormat("   subnet {0}, metric {1} (neighbor {2})", packet_copy.route(num_route).route, metric, packet_copy.route(num_route).metric1)
         Else
-            Logger.LogDebuggingFormat("   network {0}, metric {1} (neighbor {2})", female.route(num_route).route, metric, female.route(num_route).metric1)
+            Logger.LogDebuggingFormat("   network {0}, metric {1} (neighbor {2})", packet_copy.route(num_route).route, metric, packet_copy.route(num_route).metric1)
         End If
     End Sub
 

@@ -92,8 +92,8 @@ Namespace nsEngine
 
             Dim temp_router_config As String = String.Empty
 
-            ' Eleven slots (0 to 10), so reading a(8) cannot go out of range.
-            Dim a() As String = New String(10) {}
+            ' Eleven slots (0 to 10), so reading config_fields(8) cannot go out of range.
+            Dim config_fields() As String = New String(10) {}
 
             Dim int_num_ipv6 As Integer = Return_IPv6_Interface_Number(Router, int_num)
 
@@ -101,28 +101,28 @@ Namespace nsEngine
 
             If Router.dhcp_number_of > 0 Then
 
-                Dim existing_entry_num As Integer
+                Dim pool_index As Integer
 
-                ' If the interface names no IPv6 pool or no IPv6 pool matches, existing_entry_num
+                ' If the interface names no IPv6 pool or no IPv6 pool matches, pool_index
                 ' stays 0, and slot 0 of Dhcp_Pool is read below.
                 If Not (String.IsNullOrEmpty(Router.interface(int_num).ipv6_dhcp_server_pool)) Then
                     For i = 1 To Router.dhcp_number_of
 
                         If Router.Dhcp_Pool(i).ipv6 AndAlso Router.Dhcp_Pool(i).pool_name = Router.interface(int_num).ipv6_dhcp_server_pool Then
-                            existing_entry_num = i
+                            pool_index = i
                             Exit For
                         End If
                     Next
                 End If
 
-                Dim ipv6_addy, prefix, leasetime, time As String
+                Dim client_ipv6_address, prefix, leasetime, time As String
                 Dim Stateless As Boolean
 
                 ' A stateless request only gets DNS, domain and NTP data. It gets no lease row and
                 ' is sent back to the source or relay address.
                 If pPacket_temp.DHCPv6_Stateless Then  'rapid commit wont be used anyhow so just reply
-                    pPacket_temp.DHCPv6_Stateless_Data.DNS_Servers = Router.Dhcp_Pool(existing_entry_num).dns_server
-                    pPacket_temp.DHCPv6_Stateless_Data.DNS_Domains = Router.Dhcp_Pool(existing_entry_num).domain_name
+                    pPacket_temp.DHCPv6_Stateless_Data.DNS_Servers = Router.Dhcp_Pool(pool_index).dns_server
+                    pPacket_temp.DHCPv6_Stateless_Data.DNS_Domains = Router.Dhcp_Pool(pool_index).domain_name
                     pPacket_temp.DHCPv6_Stateless_Data.Has_DNS = True
                     pPacket_temp.DHCPv6_Stateless_Data.NTP_Server = Router.interface(int_num_ipv6).ip_Address  'assume this is our address but has to be ipv6
                     pPacket_temp.layer3_protocol = "IP"
@@ -157,10 +157,10 @@ Namespace nsEngine
                     ' The address is built as EUI-64 from the pool prefix and the client's
                     ' link-local address. A pool with no prefix sets Stateless, which skips the
                     ' lease row but still sends a reply.
-                    If Not (String.IsNullOrEmpty(Router.Dhcp_Pool(existing_entry_num).network_start_add)) _
-                    AndAlso Not (String.IsNullOrEmpty(Router.Dhcp_Pool(existing_entry_num).network_submask)) Then
+                    If Not (String.IsNullOrEmpty(Router.Dhcp_Pool(pool_index).network_start_add)) _
+                    AndAlso Not (String.IsNullOrEmpty(Router.Dhcp_Pool(pool_index).network_submask)) Then
 
-                        ipv6_addy = Api.Ipv6Helpers.BuildEui64Address(Router.Dhcp_Pool(existing_entry_num).network_start_add, Router.Dhcp_Pool(existing_entry_num).network_submask, pPacket.DHCPv6_link_local)
+                        client_ipv6_address = Api.Ipv6Helpers.BuildEui64Address(Router.Dhcp_Pool(pool_index).network_start_add, Router.Dhcp_Pool(pool_index).network_submask, pPacket.DHCPv6_link_local)
 
                     Else
                         Stateless = True
@@ -177,8 +177,8 @@ Namespace nsEngine
                     ' address$128$$dns$domain$time$ntp$expiry (fields 0 to 7).
                     temp_router_config = ""
                     'the time command as this type of packet estimates time
-                    temp_router_config = temp_router_config & "$" & Router.Dhcp_Pool(existing_entry_num).dns_server
-                    temp_router_config = temp_router_config & "$" & Router.Dhcp_Pool(existing_entry_num).domain_name
+                    temp_router_config = temp_router_config & "$" & Router.Dhcp_Pool(pool_index).dns_server
+                    temp_router_config = temp_router_config & "$" & Router.Dhcp_Pool(pool_index).domain_name
                     temp_router_config = temp_router_config & "$" & time
 
                     temp_router_config = temp_router_config & "$" & Router.interface(int_num_ipv6).ip_Address 'What is the NTP server, assume we are as not wise to answer all other questions
@@ -224,11 +224,11 @@ none_existing_entry:
                     If Not Stateless Then
                         ' A new row is added only for an unknown client with a valid built
                         ' address. A known client is answered again; otherwise the sub exits without any reply.
-                        If existing_ent = False AndAlso Not ipv6_addy Is Nothing AndAlso is_valid_ipv6_address(ipv6_addy) Then
+                        If existing_ent = False AndAlso Not client_ipv6_address Is Nothing AndAlso is_valid_ipv6_address(client_ipv6_address) Then
                             Router.dhcpv6_num_of_entries += 1
                             Dim ii As Integer = Router.dhcpv6_num_of_entries
-                            Router.dhcpv6_table(ii).ipv6_address = ipv6_addy
-                            Router.dhcpv6_table(ii).pool_member_list_number = CStr(existing_entry_num)
+                            Router.dhcpv6_table(ii).ipv6_address = client_ipv6_address
+                            Router.dhcpv6_table(ii).pool_member_list_number = CStr(pool_index)
                             Router.dhcpv6_table(ii).link_local_address = pPacket_temp.DHCPv6_link_local
                             Router.dhcpv6_table(ii).client_duid = pPacket_temp.DHCP_Client_ID
                             Router.dhcpv6_table(ii).expiration = Krang_Time + CDbl(leasetime)
@@ -247,7 +247,7 @@ none_existing_entry:
                     pPacket_temp.layer3_protocol = "IP"
                     pPacket_temp.layer4_protocol = "DHCP-REPLY"
 
-                    pPacket_temp.router_config = ipv6_addy & "$" & prefix & "$" & temp_router_config
+                    pPacket_temp.router_config = client_ipv6_address & "$" & prefix & "$" & temp_router_config
                     pPacket_temp.ttl = 1
                     If String.IsNullOrEmpty(pPacket_temp.DHCP_RELAY_IP) Then
                         pPacket_temp.ip_dest_address = BroadcastAddress
@@ -321,7 +321,7 @@ none_existing_entry:
             pPacket_temp = pPacket
             Dim temp_router_config As String = String.Empty
 
-            Dim a() As String = New String(10) {}
+            Dim config_fields() As String = New String(10) {}
             Dim ip_add, subnet_add As String
             Dim leasetime As String
             Dim existing_entry As Boolean
@@ -331,14 +331,14 @@ none_existing_entry:
 
             If Router.dhcp_number_of > 0 Then
 
-                Dim existing_entry_num As Integer
+                Dim pool_index As Integer
 
                 'first need to check any static mappings match the mac address (but can't rely on maps as a client might not have a fixed mac)
                 For i = 1 To Router.dhcp_number_of
 
                     If Not (String.IsNullOrEmpty(Router.Dhcp_Pool(i).client_identifier)) AndAlso Not (String.IsNullOrEmpty(pPacket_temp.DHCP_Client_ID)) AndAlso Router.Dhcp_Pool(i).client_identifier.ToLower = pPacket_temp.DHCP_Client_ID.ToLower _
                             AndAlso Not (String.IsNullOrEmpty(Router.Dhcp_Pool(i).host_add)) Then
-                        existing_entry_num = i
+                        pool_index = i
                         static_binding = True
                         Exit For
                     End If
@@ -346,43 +346,43 @@ none_existing_entry:
 
                 ' Next the pool is chosen whose subnet covers the receiving interface's address.
                 ' For relayed requests, the relay address is tried after that.
-                If existing_entry_num = 0 Then
+                If pool_index = 0 Then
                     For i = 1 To Router.dhcp_number_of
 
                         If Various_Functions.Is_IP_Covered_In_subnet(Router.interface(int_num).ip_Address, Router.Dhcp_Pool(i).network_start_add, Router.Dhcp_Pool(i).network_submask) Then
-                            existing_entry_num = i
+                            pool_index = i
                             Exit For
                         End If
                     Next
                 End If
 
-                If existing_entry_num = 0 And pPacket_temp.DHCP_RELAY_IP <> "" Then
+                If pool_index = 0 And pPacket_temp.DHCP_RELAY_IP <> "" Then
                     For i = 1 To Router.dhcp_number_of
 
                         If Various_Functions.Is_IP_Covered_In_subnet(pPacket_temp.DHCP_RELAY_IP, Router.Dhcp_Pool(i).network_start_add, Router.Dhcp_Pool(i).network_submask) Then
-                            existing_entry_num = i
+                            pool_index = i
                             Exit For
                         End If
                     Next
 
                 End If
 
-                ' If no pool matched, existing_entry_num stays 0 and slot 0 of Dhcp_Pool is read.
+                ' If no pool matched, pool_index stays 0 and slot 0 of Dhcp_Pool is read.
                 ' Pools without host_add hand out the next pool address; host pools give their
                 ' fixed address and mask.
-                If String.IsNullOrEmpty(Router.Dhcp_Pool(existing_entry_num).host_add) Then
-                    DhcpCommands.Return_DHCP_Pool_Next_Add(Router, ip_add, subnet_add, existing_entry_num)
+                If String.IsNullOrEmpty(Router.Dhcp_Pool(pool_index).host_add) Then
+                    DhcpCommands.Return_DHCP_Pool_Next_Add(Router, ip_add, subnet_add, pool_index)
                 Else ' its a fixed add        
-                    ip_add = Router.Dhcp_Pool(existing_entry_num).host_add
-                    subnet_add = Router.Dhcp_Pool(existing_entry_num).host_mask
+                    ip_add = Router.Dhcp_Pool(pool_index).host_add
+                    subnet_add = Router.Dhcp_Pool(pool_index).host_mask
                 End If
 
                 'the time command as this type of packet estimates time
                 If pPacket_temp.router_config <> "" Then
-                    a = Split(pPacket_temp.router_config, ":")
-                    If a(8) <> "" Then leasetime = a(8)
+                    config_fields = Split(pPacket_temp.router_config, ":")
+                    If config_fields(8) <> "" Then leasetime = config_fields(8)
                 Else
-                    leasetime = CStr((Me.Router.Dhcp_Pool(existing_entry_num).lease(0) * 86400) + (Me.Router.Dhcp_Pool(existing_entry_num).lease(1) * 3600) + (Me.Router.Dhcp_Pool(existing_entry_num).lease(2) * 60))
+                    leasetime = CStr((Me.Router.Dhcp_Pool(pool_index).lease(0) * 86400) + (Me.Router.Dhcp_Pool(pool_index).lease(1) * 3600) + (Me.Router.Dhcp_Pool(pool_index).lease(2) * 60))
                 End If
 
                 'need to test we can send and empty default router
@@ -390,8 +390,8 @@ none_existing_entry:
 
                 For i = 1 To 8
 
-                    If Me.Router.Dhcp_Pool(existing_entry_num).default_routers(i) <> "" Then
-                        temp_router_config = temp_router_config & Me.Router.Dhcp_Pool(existing_entry_num).default_routers(i)
+                    If Me.Router.Dhcp_Pool(pool_index).default_routers(i) <> "" Then
+                        temp_router_config = temp_router_config & Me.Router.Dhcp_Pool(pool_index).default_routers(i)
                         If i < 8 Then
                             temp_router_config = temp_router_config & "," 'check
                         End If
@@ -401,9 +401,9 @@ none_existing_entry:
                 '<Default_Router>, <DNS_Server>, <Domain_Name>:<NetBIOS_Name_Server>:<Krang_TIME>:<IP_source_Address>
 
                 'call DNS, domain name, nbns and ntp server for convenience full stops and so forth - though do check
-                temp_router_config = temp_router_config & ":" & Router.Dhcp_Pool(existing_entry_num).dns_server
-                temp_router_config = temp_router_config & ":" & Me.Router.Dhcp_Pool(existing_entry_num).domain_name
-                temp_router_config = temp_router_config & ":" & Me.Router.Dhcp_Pool(existing_entry_num).netbios_name_server
+                temp_router_config = temp_router_config & ":" & Router.Dhcp_Pool(pool_index).dns_server
+                temp_router_config = temp_router_config & ":" & Me.Router.Dhcp_Pool(pool_index).domain_name
+                temp_router_config = temp_router_config & ":" & Me.Router.Dhcp_Pool(pool_index).netbios_name_server
                 temp_router_config = temp_router_config & ":" & Krang_Time
                 temp_router_config = temp_router_config & ":" & Router.interface(int_num).ip_Address
                 ' Expiry is the current time plus the lease, e.g. 5000 + 95400 = 100400.
@@ -417,7 +417,7 @@ none_existing_entry:
                     ' below.
                     If Router.dhcp_table(i).sourcedevnum = pPacket_temp.source_device_num And Not (Router.dhcp_table(i).ip_add = Nothing) Then ' the mac-address check might not be correct due to allowing clients to make their own mac address or multiple vms
                         existing_entry = True
-                        If a(8) <> "" Then 'if replying to a req with no router config then there is no lease time so again no need to update
+                        If config_fields(8) <> "" Then 'if replying to a req with no router config then there is no lease time so again no need to update
                             Router.dhcp_table(i).expiration = Krang_Time + CDbl(leasetime)
                         End If
                         Exit For
@@ -448,7 +448,7 @@ none_existing_entry:
                                     existing_entry = True
                                     If Router.dhcp_table(i).sourcedevnum = pPacket_temp.source_device_num Then
                                         'if ipexists then update time only
-                                        If a(8) <> "" Then Router.dhcp_table(i).expiration = Krang_Time + CDbl(leasetime)
+                                        If config_fields(8) <> "" Then Router.dhcp_table(i).expiration = Krang_Time + CDbl(leasetime)
                                         GoTo NoReleaseRenew
                                     End If
                                 End If
@@ -463,7 +463,7 @@ none_existing_entry:
                         End If
                         Router.dhcp_table(j).ip_add = ip_add
 
-                        Router.dhcp_table(j).list_num = existing_entry_num
+                        Router.dhcp_table(j).list_num = pool_index
                         Router.dhcp_table(j).mac_add = pPacket_temp.source_mac
                         Router.dhcp_table(j).client_id = pPacket_temp.DHCP_Client_ID
 

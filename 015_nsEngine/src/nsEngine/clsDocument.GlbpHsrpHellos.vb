@@ -8,7 +8,7 @@ Partial Public Class clsDocument
         Dim intInterfaceNum As Integer = intNum
         Dim instanceNum As Integer = instance
         Dim hsrpGroupList As New List(Of String)
-        Dim newhsrp As New packet_type
+        Dim glbpHello As New packet_type
 
 
         If String.IsNullOrEmpty(Router.interface(intInterfaceNum).ip_Address) Then Exit Sub
@@ -43,54 +43,54 @@ Partial Public Class clsDocument
             End If
         Next
 
-        newhsrp.Initialize()
-        newhsrp.ip_source_address = Router.interface(intInterfaceNum).ip_Address
-        newhsrp.ip_dest_address = "224.0.0.102"
-        newhsrp.layer3_protocol = "IP"
-        newhsrp.layer4_protocol = "GLBP-HELLO"
-        newhsrp.port_num = "3222"
-        newhsrp.layer2_dest_mac = BroadcastMac
+        glbpHello.Initialize()
+        glbpHello.ip_source_address = Router.interface(intInterfaceNum).ip_Address
+        glbpHello.ip_dest_address = "224.0.0.102"
+        glbpHello.layer3_protocol = "IP"
+        glbpHello.layer4_protocol = "GLBP-HELLO"
+        glbpHello.port_num = "3222"
+        glbpHello.layer2_dest_mac = BroadcastMac
 
-        newhsrp.GLBP_Hello.group_num = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).groupnum
-        newhsrp.GLBP_Hello.group_ip = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).ip
-        newhsrp.GLBP_Hello.group_AVG_enumNum = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG_State.AVG_EnumNum
+        glbpHello.GLBP_Hello.group_num = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).groupnum
+        glbpHello.GLBP_Hello.group_ip = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).ip
+        glbpHello.GLBP_Hello.group_AVG_enumNum = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG_State.AVG_EnumNum
         ' The receiver compares auth_password for equality, so both sides must agree on it.
         If Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).authentication_enabled Then
-            newhsrp.GLBP_Hello.auth_password = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).auth_password
+            glbpHello.GLBP_Hello.auth_password = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).auth_password
         End If
-        newhsrp.GLBP_Hello.group_master = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).State = "MASTER"
-        If newhsrp.GLBP_Hello.group_master Then
-            'newhsrp is master
-            newhsrp.GLBP_Hello.Forwarders = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.fowarders
-            For cnt = 0 To newhsrp.GLBP_Hello.Forwarders.Count - 1
+        glbpHello.GLBP_Hello.group_master = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).State = "MASTER"
+        If glbpHello.GLBP_Hello.group_master Then
+            'glbpHello is master
+            glbpHello.GLBP_Hello.Forwarders = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.fowarders
+            For cnt = 0 To glbpHello.GLBP_Hello.Forwarders.Count - 1
                 'Get the master interface in the list and change the AVG to the hello to the correct enumeration
-                If newhsrp.GLBP_Hello.Forwarders(cnt).Remark.ToLower = Router.interface(intInterfaceNum).mac_address.ToLower Then
+                If glbpHello.GLBP_Hello.Forwarders(cnt).Remark.ToLower = Router.interface(intInterfaceNum).mac_address.ToLower Then
                     ' The entry is read, changed and stored back, so the change reaches the list
                     ' even if entries are value types.
-                    Dim tempForwarder = newhsrp.GLBP_Hello.Forwarders(cnt)
+                    Dim tempForwarder = glbpHello.GLBP_Hello.Forwarders(cnt)
                     tempForwarder.nextAVG = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG_State.AVG_EnumNum
-                    newhsrp.GLBP_Hello.Forwarders(cnt) = tempForwarder
+                    glbpHello.GLBP_Hello.Forwarders(cnt) = tempForwarder
                 End If
             Next
         End If
-        newhsrp.GLBP_Hello.InterfaceMacAddress = Router.interface(intInterfaceNum).mac_address
-        If Router.interface(intInterfaceNum).layer2_protocol = "FRAME-RELAY" Then newhsrp.layer2_protocol = "FRAME-RELAY"
+        glbpHello.GLBP_Hello.InterfaceMacAddress = Router.interface(intInterfaceNum).mac_address
+        If Router.interface(intInterfaceNum).layer2_protocol = "FRAME-RELAY" Then glbpHello.layer2_protocol = "FRAME-RELAY"
 
 
         ' Nothing is sent unless the interface is up. The same packet is reused and only
         ' layer2_address changes per send.
         If Router.interface(intInterfaceNum).protocol_state = "up" Then
             For Each member In hsrpGroupList
-                newhsrp.layer2_address = member
+                glbpHello.layer2_address = member
                 ' Router is matched without regard to case, but Switch must match case exactly.
                 ' Any other device type sends nothing.
                 If Router.Device_Type.ToLower = "router" Then
-                    Send_Packet_Out_Interface_To_Network(newhsrp, intInterfaceNum)
+                    Send_Packet_Out_Interface_To_Network(glbpHello, intInterfaceNum)
                 ElseIf Left(Router.Device_Type, 6) = "Switch" Then
                     If IsDeviceSwitchingOnInterface(Router, intInterfaceNum) Then
-                        Forward_Packet_from_Vlan_Int(intInterfaceNum, newhsrp, Router.interface(intInterfaceNum).vlan)
+                        Forward_Packet_from_Vlan_Int(intInterfaceNum, glbpHello, Router.interface(intInterfaceNum).vlan)
                     Else
-                        Send_Packet_Out_Interface_To_Network(newhsrp, intInterfaceNum)
+                        Send_Packet_Out_Interface_To_Network(glbpHello, intInterfaceNum)
                     End If
                 End If
             Next
@@ -101,21 +101,21 @@ Partial Public Class clsDocument
     'triggered state change because received something better
     Friend Sub Process_GLBP_Hello(ByRef pPacket As packet_type, ByVal int_Num As Short)
 
-        Dim newHSRP As packet_type = pPacket
+        Dim receivedHello As packet_type = pPacket
         If String.IsNullOrEmpty(Router.interface(int_Num).ip_Address) Then Exit Sub
         ' Send_GLBP_Hello sends one copy of each hello to the sender's own MAC and one to each
         ' virtual MAC. Dropping the copies under the 0007.b400. prefix means each hello is
         ' processed once, through the copy sent to the real interface MAC.
-        If newHSRP.layer2_address.StartsWith("0007.b400.") Then Exit Sub
+        If receivedHello.layer2_address.StartsWith("0007.b400.") Then Exit Sub
 
         Dim ipFoundInForwardTable As Boolean = False
         If Router.interface(int_Num).hsrp_vrrp_groups_joined_num > 0 Then
             ' Groups are numbered from 1 to hsrp_vrrp_groups_joined_num.
             For counter = 1 To Router.interface(int_Num).hsrp_vrrp_groups_joined_num
-                If Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum = newHSRP.GLBP_Hello.group_num Then
+                If Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum = receivedHello.GLBP_Hello.group_num Then
                     ' A hello applies to a group only when both the group number and the password
                     ' match.
-                    If newHSRP.GLBP_Hello.auth_password = Router.interface(int_Num).hsrp_vrrp_group(counter).auth_password Then
+                    If receivedHello.GLBP_Hello.auth_password = Router.interface(int_Num).hsrp_vrrp_group(counter).auth_password Then
                         If Router.interface(int_Num).calculate_master_hold_time > Krang_Time - 7 Then GoTo nextGroup
                         If String.IsNullOrEmpty(Router.interface(int_Num).hsrp_vrrp_group(counter).ip) Then GoTo nextGroup
                         If String.IsNullOrEmpty(Router.interface(int_Num).hsrp_vrrp_group(counter).ip) Then GoTo nextGroup
@@ -123,8 +123,8 @@ Partial Public Class clsDocument
 
                         ' A non-master that hears from the master logs forwarder ownership changes
                         ' and then adopts the master's forwarder table.
-                        If newHSRP.GLBP_Hello.group_master = True And Router.interface(int_Num).hsrp_vrrp_group(counter).State <> "MASTER" Then
-                            For Each nextNewForwMac In newHSRP.GLBP_Hello.Forwarders
+                        If receivedHello.GLBP_Hello.group_master = True And Router.interface(int_Num).hsrp_vrrp_group(counter).State <> "MASTER" Then
+                            For Each nextNewForwMac In receivedHello.GLBP_Hello.Forwarders
                                 Dim IsForwFoundInMyEntry = False
                                 For Each nextForwEntry In Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders
                                     ' Forwarders are matched by forwarder number, and Remark holds
@@ -155,22 +155,22 @@ Partial Public Class clsDocument
                             ' they read the old table. The master's list then replaces the local
                             ' table in full.
                             Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders.Clear()
-                            For Each nextForwEntry In newHSRP.GLBP_Hello.Forwarders
+                            For Each nextForwEntry In receivedHello.GLBP_Hello.Forwarders
                                 Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders.Add(nextForwEntry)
                             Next
                         ElseIf Router.interface(int_Num).hsrp_vrrp_group(counter).State = "MASTER" Then
                             For cnt = 0 To Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders.Count - 1
                                 Dim tempForwarder = Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt)
-                                If Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt).Remark = newHSRP.GLBP_Hello.InterfaceMacAddress Then
+                                If Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt).Remark = receivedHello.GLBP_Hello.InterfaceMacAddress Then
                                     ipFoundInForwardTable = True
-                                    tempForwarder.Description2 = newHSRP.ip_source_address
-                                    tempForwarder.nextAVG = newHSRP.GLBP_Hello.group_AVG_enumNum
-                                ElseIf Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt).Address2 = newHSRP.GLBP_Hello.InterfaceMacAddress Then
+                                    tempForwarder.Description2 = receivedHello.ip_source_address
+                                    tempForwarder.nextAVG = receivedHello.GLBP_Hello.group_AVG_enumNum
+                                ElseIf Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt).Address2 = receivedHello.GLBP_Hello.InterfaceMacAddress Then
                                     ipFoundInForwardTable = True
                                     'Mac Address is new, add it and check which one goes active
-                                    If Not newHSRP.GLBP_Hello.group_AVG_enumNum.IsShort Then
-                                        tempForwarder.Description2 = newHSRP.ip_source_address
-                                        tempForwarder.Remark = newHSRP.GLBP_Hello.InterfaceMacAddress
+                                    If Not receivedHello.GLBP_Hello.group_AVG_enumNum.IsShort Then
+                                        tempForwarder.Description2 = receivedHello.ip_source_address
+                                        tempForwarder.Remark = receivedHello.GLBP_Hello.InterfaceMacAddress
                                         'forwarder num - if matches my mac switch to listen
                                         If Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt).Remark = Router.interface(int_Num).mac_address Then
                                             Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, tempForwarder.nextForwNum)
@@ -184,7 +184,7 @@ Partial Public Class clsDocument
                             ' state.
                             If Not ipFoundInForwardTable Then
                                 Dim newForwarder = New ConfigEntry
-                                newForwarder.Remark = newHSRP.GLBP_Hello.InterfaceMacAddress
+                                newForwarder.Remark = receivedHello.GLBP_Hello.InterfaceMacAddress
                                 ' counter is the group's array index, which is what the function
                                 ' indexes by.
                                 newForwarder.nextForwNum = CreateNewGlbpForwarderNumber(counter, int_Num)
@@ -194,8 +194,8 @@ Partial Public Class clsDocument
                                 newForwarder.nextVmac = "0007.b400." & String.Format("{0:x2}", CInt(Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum)) & newForwarder.nextForwNum.ToString("00")
 
                                 newForwarder.forwarder_state = ScopeKind.Short
-                                newForwarder.Description2 = newHSRP.ip_source_address
-                                newForwarder.nextAVG = newHSRP.GLBP_Hello.group_AVG_enumNum
+                                newForwarder.Description2 = receivedHello.ip_source_address
+                                newForwarder.nextAVG = receivedHello.GLBP_Hello.group_AVG_enumNum
                                 Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders.Add(newForwarder)
                             End If
                         End If

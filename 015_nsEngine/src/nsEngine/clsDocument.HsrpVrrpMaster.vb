@@ -17,13 +17,13 @@ Partial Public Class clsDocument
         Dim masters(10) As String
         Dim masters_ips(10) As String
         Dim last_state_before_init As StateKind = StateKind.None
-        Dim valid_entry As Boolean
+        Dim already_recorded As Boolean
         Dim send_gratitidous_arp As Boolean
-        Dim group_ip As String
+        Dim group_num As String
         Dim group_virtual_ip As String
         Dim highest_master_priority, highest_backup_priority As Short
         Dim local_preempt As Boolean
-        Dim highest_master_time, secondhighest_mastertime As Short
+        Dim lowest_master_time, second_lowest_master_time As Short
         Dim neighbour_preempt, group_ip_on_device As Boolean
         Dim B_ip, M_ip, priority As String
 
@@ -33,17 +33,17 @@ Partial Public Class clsDocument
         For i = 1 To (pRouter.number_of_interfaces + pRouter.number_of_Created_Interfaces)
             If pRouter.interface(i).hsrp_vrrp_groups_joined_num > 0 Then
                 For g = 1 To pRouter.interface(i).hsrp_vrrp_groups_joined_num
-                    valid_entry = False
+                    already_recorded = False
                     'Compare against all other entries.
                     For q = 1 To count_of_masters_backups
                         ' An entry is a pair of group number and virtual address. The same group
                         ' joined on two interfaces with the same address is counted once. The same
                         ' group number with a different address gets its own pass.
                         If masters(q) = pRouter.interface(i).hsrp_vrrp_group(g).groupnum AndAlso masters_ips(q) = pRouter.interface(i).hsrp_vrrp_group(g).ip Then
-                            valid_entry = True
+                            already_recorded = True
                         End If
                     Next
-                    If valid_entry = False Then
+                    If already_recorded = False Then
                         count_of_masters_backups = count_of_masters_backups + 1
                         If count_of_masters_backups > UBound(masters) Then
                             ReDim Preserve masters(count_of_masters_backups)
@@ -57,15 +57,15 @@ Partial Public Class clsDocument
         Next
 
         For n = 1 To count_of_masters_backups
-            group_ip = masters(n)
+            group_num = masters(n)
             group_virtual_ip = masters_ips(n)
             highest_master_priority = 0
             highest_backup_priority = 0
             local_preempt = False
             ' These start values sit above any expected master_time, so the first real value
             ' replaces them. A value of 32700 or more is never recorded.
-            highest_master_time = 32700
-            secondhighest_mastertime = 32700
+            lowest_master_time = 32700
+            second_lowest_master_time = 32700
             neighbour_preempt = False
             group_ip_on_device = False
             ' These must be reset for every group. A stale M_ip or B_ip from the previous group
@@ -86,7 +86,7 @@ Partial Public Class clsDocument
                     ' Own entries count only once calculate_master_hold_time is at least 7 below
                     ' Krang_Time. For example, at Krang_Time 100 a value of 93 counts and 95 does
                     ' not. Neighbours below get no such check.
-                    If (pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_ip AndAlso pRouter.interface(i).hsrp_vrrp_group(g).ip = group_virtual_ip AndAlso Not String.IsNullOrEmpty(pRouter.interface(i).hsrp_vrrp_group(g).ip) AndAlso pRouter.interface(i).calculate_master_hold_time <= Krang_Time - 7) Then
+                    If (pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_num AndAlso pRouter.interface(i).hsrp_vrrp_group(g).ip = group_virtual_ip AndAlso Not String.IsNullOrEmpty(pRouter.interface(i).hsrp_vrrp_group(g).ip) AndAlso pRouter.interface(i).calculate_master_hold_time <= Krang_Time - 7) Then
                         priority = Return_HSRP_VRRP_Priority(Router, i, g)
                         ' A new top priority demotes the previous master candidate, with its
                         ' address, to backup candidate. The priority is read with CDbl and stored
@@ -111,13 +111,13 @@ Partial Public Class clsDocument
                         End If
                         ' Keeps the two lowest master_time values seen for this group, across own
                         ' interfaces and neighbours. Example: times 5, 3 and 8 in that order give
-                        ' highest_master_time 3 and secondhighest_mastertime 5. With a single
+                        ' lowest_master_time 3 and second_lowest_master_time 5. With a single
                         ' entry, the second value stays at its start value of 32700.
-                        If pRouter.interface(i).hsrp_vrrp_group(g).master_time < highest_master_time Then
-                            secondhighest_mastertime = highest_master_time
-                            highest_master_time = pRouter.interface(i).hsrp_vrrp_group(g).master_time
-                        ElseIf pRouter.interface(i).hsrp_vrrp_group(g).master_time < secondhighest_mastertime Then
-                            secondhighest_mastertime = pRouter.interface(i).hsrp_vrrp_group(g).master_time
+                        If pRouter.interface(i).hsrp_vrrp_group(g).master_time < lowest_master_time Then
+                            second_lowest_master_time = lowest_master_time
+                            lowest_master_time = pRouter.interface(i).hsrp_vrrp_group(g).master_time
+                        ElseIf pRouter.interface(i).hsrp_vrrp_group(g).master_time < second_lowest_master_time Then
+                            second_lowest_master_time = pRouter.interface(i).hsrp_vrrp_group(g).master_time
                         End If
                         ' Each matching entry overwrites this, so the last matching interface
                         ' decides local_preempt.
@@ -128,7 +128,7 @@ Partial Public Class clsDocument
             'Compare against neighbours.
 
             For i = 1 To pRouter.hsrp_vrrp_nei_num
-                If pRouter.hsrp_vrrp_nei(i).groupnum = group_ip AndAlso pRouter.hsrp_vrrp_nei(i).groupip = group_virtual_ip AndAlso Not String.IsNullOrEmpty(pRouter.hsrp_vrrp_nei(i).ip) Then
+                If pRouter.hsrp_vrrp_nei(i).groupnum = group_num AndAlso pRouter.hsrp_vrrp_nei(i).groupip = group_virtual_ip AndAlso Not String.IsNullOrEmpty(pRouter.hsrp_vrrp_nei(i).ip) Then
                     If CDbl(pRouter.hsrp_vrrp_nei(i).priority) > highest_master_priority Then
                         highest_backup_priority = highest_master_priority
                         B_ip = M_ip
@@ -159,11 +159,11 @@ Partial Public Class clsDocument
                             B_ip = pRouter.hsrp_vrrp_nei(i).ip
                         End If
                     End If
-                    If pRouter.hsrp_vrrp_nei(i).master_time < highest_master_time Then
-                        secondhighest_mastertime = highest_master_time
-                        highest_master_time = pRouter.hsrp_vrrp_nei(i).master_time
-                    ElseIf pRouter.hsrp_vrrp_nei(i).master_time < secondhighest_mastertime Then
-                        secondhighest_mastertime = pRouter.hsrp_vrrp_nei(i).master_time
+                    If pRouter.hsrp_vrrp_nei(i).master_time < lowest_master_time Then
+                        second_lowest_master_time = lowest_master_time
+                        lowest_master_time = pRouter.hsrp_vrrp_nei(i).master_time
+                    ElseIf pRouter.hsrp_vrrp_nei(i).master_time < second_lowest_master_time Then
+                        second_lowest_master_time = pRouter.hsrp_vrrp_nei(i).master_time
                     End If
                     ' One neighbour with preempt enabled is enough, and the flag is never cleared
                     ' within this group.
@@ -196,7 +196,7 @@ Partial Public Class clsDocument
                         ' entry of this group whose virtual address is outside the interface
                         ' subnet is forced to INIT. The flag then makes the next block skip the
                         ' election for this entry.
-                        If pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_ip AndAlso Is_IP_Covered_In_subnet(pRouter.interface(i).hsrp_vrrp_group(g).ip, pRouter.interface(i).ip_Address, pRouter.interface(i).subnet_mask) = False Then
+                        If pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_num AndAlso Is_IP_Covered_In_subnet(pRouter.interface(i).hsrp_vrrp_group(g).ip, pRouter.interface(i).ip_Address, pRouter.interface(i).subnet_mask) = False Then
                             ' A transition is recorded only from MASTER or BACKUP. An entry
                             ' already in INIT, or with no state, stays silent.
                             If pRouter.interface(i).hsrp_vrrp_group(g).State <> "INIT" Then
@@ -210,7 +210,7 @@ Partial Public Class clsDocument
                             pRouter.interface(i).hsrp_vrrp_group(g).State = "INIT"
                             send_gratitidous_arp = True
                         End If
-                        If pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_ip And send_gratitidous_arp = False Then
+                        If pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_num And send_gratitidous_arp = False Then
                             ' Continue For skips the rest of this entry, including the log step.
                             ' Entries still in hold time, or with another virtual address, are
                             ' neither changed nor logged in this pass.
@@ -234,7 +234,7 @@ Partial Public Class clsDocument
                                 'If I was a master or a backup, set me to INIT state.
                                 'If I wasn't, don't do anything.
                             Else
-                                If pRouter.interface(i).hsrp_vrrp_group(g).master_time = highest_master_time Then          '<-- Could also be "Equal to highest master time" to cater for simultaneous adds.
+                                If pRouter.interface(i).hsrp_vrrp_group(g).master_time = lowest_master_time Then          '<-- Could also be "Equal to highest master time" to cater for simultaneous adds.
                                     ' An empty state counts as backup. A first election therefore
                                     ' logs as Backup to Master and, outside GLBP, sends the ARP
                                     ' reply below.
@@ -247,7 +247,7 @@ Partial Public Class clsDocument
                                     pRouter.interface(i).hsrp_vrrp_group(g).State = "MASTER"
                                     pRouter.interface(i).hsrp_vrrp_group(g).activeip = pRouter.interface(i).ip_Address
                                     pRouter.interface(i).hsrp_vrrp_group(g).priority_master = pRouter.interface(i).hsrp_vrrp_group(g).priority
-                                ElseIf pRouter.interface(i).hsrp_vrrp_group(g).master_time = secondhighest_mastertime Then
+                                ElseIf pRouter.interface(i).hsrp_vrrp_group(g).master_time = second_lowest_master_time Then
                                     If pRouter.interface(i).hsrp_vrrp_group(g).State = "MASTER" OrElse pRouter.interface(i).hsrp_vrrp_group(g).State = "" Then
                                         last_state_before_init = StateKind.MasterToBackup
                                     ElseIf pRouter.interface(i).hsrp_vrrp_group(g).State = "INIT" Then
@@ -266,11 +266,11 @@ Partial Public Class clsDocument
                                 ' record therefore names that neighbour even when a local entry
                                 ' holds an equal time.
                                 For q = 1 To pRouter.hsrp_vrrp_nei_num
-                                    If pRouter.hsrp_vrrp_nei(q).groupnum = group_ip AndAlso pRouter.hsrp_vrrp_nei(q).groupip = group_virtual_ip Then
-                                        If pRouter.hsrp_vrrp_nei(q).master_time = highest_master_time Then
+                                    If pRouter.hsrp_vrrp_nei(q).groupnum = group_num AndAlso pRouter.hsrp_vrrp_nei(q).groupip = group_virtual_ip Then
+                                        If pRouter.hsrp_vrrp_nei(q).master_time = lowest_master_time Then
                                             pRouter.interface(i).hsrp_vrrp_group(g).activeip = pRouter.hsrp_vrrp_nei(q).ip
                                             pRouter.interface(i).hsrp_vrrp_group(g).priority_master = pRouter.hsrp_vrrp_nei(q).priority
-                                        ElseIf pRouter.hsrp_vrrp_nei(q).master_time = secondhighest_mastertime Then
+                                        ElseIf pRouter.hsrp_vrrp_nei(q).master_time = second_lowest_master_time Then
                                             pRouter.interface(i).hsrp_vrrp_group(g).backup = pRouter.hsrp_vrrp_nei(q).ip
                                             pRouter.interface(i).hsrp_vrrp_group(g).priority_backup = pRouter.hsrp_vrrp_nei(q).priority
                                         End If
@@ -384,7 +384,7 @@ Partial Public Class clsDocument
                             send_gratitidous_arp = False
                             ' In this mode the flag is not read again, so a later election branch
                             ' can still replace the INIT set here.
-                            If pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_ip Then
+                            If pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_num Then
                                 If Is_IP_Covered_In_subnet(pRouter.interface(i).hsrp_vrrp_group(g).ip, pRouter.interface(i).ip_Address, pRouter.interface(i).subnet_mask) = False Then
                                     If pRouter.interface(i).hsrp_vrrp_group(g).State <> "INIT" Then
                                         'Invalid config..
@@ -421,7 +421,7 @@ Partial Public Class clsDocument
                                 ' preempt setting. For other protocols with the address on the
                                 ' device, none of the master branches below apply, so the entry
                                 ' can only become backup or be cleared.
-                                If pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_ip AndAlso pRouter.interface(i).hsrp_vrrp_group(g).ip = group_virtual_ip And group_ip_on_device And pRouter.interface(i).hsrp_vrrp_group(g).Protocol = "VRRP" Then
+                                If pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_num AndAlso pRouter.interface(i).hsrp_vrrp_group(g).ip = group_virtual_ip And group_ip_on_device And pRouter.interface(i).hsrp_vrrp_group(g).Protocol = "VRRP" Then
                                     If pRouter.interface(i).hsrp_vrrp_group(g).State = "BACKUP" Or IsStringEmpty(pRouter.interface(i).hsrp_vrrp_group(g).State) Then
                                         last_state_before_init = StateKind.BackupToMaster
                                     ElseIf pRouter.interface(i).hsrp_vrrp_group(g).State = "INIT" Then
@@ -442,7 +442,7 @@ Partial Public Class clsDocument
                                     Else
                                         pRouter.interface(i).hsrp_vrrp_group(g).priority_backup = CStr(0)
                                     End If
-                                ElseIf pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_ip AndAlso pRouter.interface(i).hsrp_vrrp_group(g).ip = group_virtual_ip And CDbl(priority) = highest_master_priority And highest_master_priority = highest_backup_priority And Not group_ip_on_device And pRouter.interface(i).ip_Address = M_ip Then
+                                ElseIf pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_num AndAlso pRouter.interface(i).hsrp_vrrp_group(g).ip = group_virtual_ip And CDbl(priority) = highest_master_priority And highest_master_priority = highest_backup_priority And Not group_ip_on_device And pRouter.interface(i).ip_Address = M_ip Then
                                     ' Without local preempt, only an entry in INIT can take master
                                     ' here. An entry in any other state keeps it, and nothing is
                                     ' logged.
@@ -467,7 +467,7 @@ Partial Public Class clsDocument
                                             pRouter.interface(i).hsrp_vrrp_group(g).priority_backup = CStr(0)
                                         End If
                                     End If
-                                ElseIf pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_ip AndAlso pRouter.interface(i).hsrp_vrrp_group(g).ip = group_virtual_ip And CDbl(priority) = highest_master_priority And highest_master_priority = highest_backup_priority And Not group_ip_on_device And Not (pRouter.interface(i).ip_Address = M_ip) Then
+                                ElseIf pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_num AndAlso pRouter.interface(i).hsrp_vrrp_group(g).ip = group_virtual_ip And CDbl(priority) = highest_master_priority And highest_master_priority = highest_backup_priority And Not group_ip_on_device And Not (pRouter.interface(i).ip_Address = M_ip) Then
                                     ' This mirrors the branch above. With neighbour preempt, or
                                     ' from INIT, this entry yields to the tied address in M_ip and
                                     ' becomes backup.
@@ -492,7 +492,7 @@ Partial Public Class clsDocument
                                             pRouter.interface(i).hsrp_vrrp_group(g).priority_master = CStr(0)
                                         End If
                                     End If
-                                ElseIf pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_ip AndAlso pRouter.interface(i).hsrp_vrrp_group(g).ip = group_virtual_ip And CDbl(priority) = highest_master_priority And Not group_ip_on_device Then
+                                ElseIf pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_num AndAlso pRouter.interface(i).hsrp_vrrp_group(g).ip = group_virtual_ip And CDbl(priority) = highest_master_priority And Not group_ip_on_device Then
                                     If local_preempt Or pRouter.interface(i).hsrp_vrrp_group(g).State = "INIT" Then
                                         If pRouter.interface(i).hsrp_vrrp_group(g).State = "BACKUP" Or IsStringEmpty(pRouter.interface(i).hsrp_vrrp_group(g).State) Then
                                             last_state_before_init = StateKind.BackupToMaster
@@ -513,7 +513,7 @@ Partial Public Class clsDocument
                                             pRouter.interface(i).hsrp_vrrp_group(g).priority_backup = CStr(0)
                                         End If
                                     End If
-                                ElseIf pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_ip AndAlso pRouter.interface(i).hsrp_vrrp_group(g).ip = group_virtual_ip And CDbl(priority) = highest_backup_priority And highest_backup_priority > 0 Then
+                                ElseIf pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_num AndAlso pRouter.interface(i).hsrp_vrrp_group(g).ip = group_virtual_ip And CDbl(priority) = highest_backup_priority And highest_backup_priority > 0 Then
                                     If neighbour_preempt Or pRouter.interface(i).hsrp_vrrp_group(g).State = "INIT" Then
                                         If pRouter.interface(i).hsrp_vrrp_group(g).State = "MASTER" Or IsStringEmpty(pRouter.interface(i).hsrp_vrrp_group(g).State) Then
                                             last_state_before_init = StateKind.MasterToBackup
@@ -535,7 +535,7 @@ Partial Public Class clsDocument
                                             pRouter.interface(i).hsrp_vrrp_group(g).priority_master = CStr(0)
                                         End If
                                     End If
-                                ElseIf (pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_ip AndAlso pRouter.interface(i).hsrp_vrrp_group(g).ip = group_virtual_ip) Then
+                                ElseIf (pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_num AndAlso pRouter.interface(i).hsrp_vrrp_group(g).ip = group_virtual_ip) Then
                                     pRouter.interface(i).hsrp_vrrp_group(g).State = ""
                                 End If
                             End If

@@ -352,7 +352,7 @@ Namespace nsEngine
             End If
 
             'Get the next higher forwarder
-            Dim higestForwarder As Int32 = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries.Max(Function(x) x.fwd)
+            Dim highestForwarder As Int32 = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries.Max(Function(x) x.fwd)
             ' Candidates are taken by priority, highest first; ties go to the higher Remark (owner
             ' MAC) string.
             Dim sortedFwd As List(Of ConfigEntry) = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries.OrderByDescending(Function(x) x.prio).ThenByDescending(Function(y) y.Remark).ToList()
@@ -405,20 +405,20 @@ Namespace nsEngine
                 Next
 
                 If (Not found) Then
-                    For fwd As Int32 = removedForwarder + 1 To higestForwarder
+                    For fwd As Int32 = removedForwarder + 1 To highestForwarder
 
                         If (removedList.Contains(fwd)) OrElse Not Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries.Exists(Function(x) x.fwd = fwd) Then
                             Continue For
                         End If
 
-                        Dim targetGretCopy As ConfigEntry = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries.Find(Function(x) x.fwd = fwd)
+                        Dim higherForwarder As ConfigEntry = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries.Find(Function(x) x.fwd = fwd)
                         found = True
 
                         For j As Int32 = 0 To CurrentAVFList.Count - 1
                             Dim glbpAVFx As ConfigEntry = CurrentAVFList(j)
-                            glbpAVFx.Description2 = targetGretCopy.Description2
+                            glbpAVFx.Description2 = higherForwarder.Description2
                             glbpAVFx.Address2 = glbpAVFx.Remark
-                            glbpAVFx.Remark = targetGretCopy.Remark
+                            glbpAVFx.Remark = higherForwarder.Remark
 
                             If (glbpAVFx.Remark = Router.interface(intIndex).mac_address) Then
                                 Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).Protocol, Router.interface(intIndex).interface_name_pretty, Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).groupnum, glbpAVFx.fwd)

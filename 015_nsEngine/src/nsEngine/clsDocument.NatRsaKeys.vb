@@ -258,13 +258,13 @@ Partial Public Class clsDocument
         Dim Int_Num As Integer
         Dim Temp_Line_To_Match As String
         Dim temp_in As String
-        Dim Result_Int As Integer
+        Dim session_num As Integer
         'i'm going to use this for a general function and not just for telnet!!
         If pSessionNum > Num_Of_Telnet_Sessions Then Exit Sub
         If pSessionNum <> -1 Then
-            Result_Int = pSessionNum
+            session_num = pSessionNum
         Else
-            Result_Int = Telnet_Session
+            session_num = Telnet_Session
         End If
         If Router.Telnet_Source Then
             temp_in = Extra_Line
@@ -279,32 +279,32 @@ Partial Public Class clsDocument
             ' Lines that carry escape sequences are sent unchanged and at once, without the
             ' line-erase prefix.
             If InStr(1, Extra_Line, Chr(27)) Then
-                frmMain2.Winsock1(Result_Int).SendData(Extra_Line)
+                frmMain2.Winsock1(session_num).SendData(Extra_Line)
                 Exit Sub
             End If
             ' Nothing is sent on a socket whose state is 0.
-            If frmMain2.Winsock1(Result_Int).State = 0 Then
+            If frmMain2.Winsock1(session_num).State = 0 Then
                 Exit Sub
             End If
             If Router.Telnet_Source Then
 
-                If Result_Int > 0 Then
+                If session_num > 0 Then
                     If Using_Advanced_Mode = True Then
                         ' ESC [2K erases the current line and ESC [1A moves the cursor up one
                         ' line, so the new text replaces the line already shown.
-                        frmMain2.Winsock1(Result_Int).SendData(Chr(27) + "[2K")
-                        frmMain2.Winsock1(Result_Int).SendData(Chr(27) + "[1A")
+                        frmMain2.Winsock1(session_num).SendData(Chr(27) + "[2K")
+                        frmMain2.Winsock1(session_num).SendData(Chr(27) + "[1A")
                     End If
-                    frmMain2.Winsock1(Result_Int).SendData(Extra_Line)
+                    frmMain2.Winsock1(session_num).SendData(Extra_Line)
                     Exit Sub
                 End If
             Else
-                If Result_Int <= 0 Then Exit Sub
+                If session_num <= 0 Then Exit Sub
                 If Using_Advanced_Mode = True Then
-                    frmMain2.Winsock1(Result_Int).SendData(Chr(27) + "[2K")
-                    frmMain2.Winsock1(Result_Int).SendData(Chr(27) + "[1A")
+                    frmMain2.Winsock1(session_num).SendData(Chr(27) + "[2K")
+                    frmMain2.Winsock1(session_num).SendData(Chr(27) + "[1A")
                 End If
-                frmMain2.Winsock1(Result_Int).SendData(Extra_Line)
+                frmMain2.Winsock1(session_num).SendData(Extra_Line)
                 Exit Sub
             End If
             Exit Sub

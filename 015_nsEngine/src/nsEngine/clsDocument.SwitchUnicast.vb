@@ -9,62 +9,62 @@ Partial Public Class clsDocument
 
         Dim int_number As Integer
         Dim channel_int As Integer
-        Dim xpacket As packet_type
+        Dim dns_query_packet As packet_type
         Dim ip As IIPAddress
 
-        xpacket = New packet_type
+        dns_query_packet = New packet_type
 
         ' Servers are tried in order and skipped once NameIsResolved is true. The packet is
         ' reinitialised for each server so no fields carry over.
         For Each ip In Router.ip_domain_server
             If Not Router.NameIsResolved Then
-                xpacket.Initialize()
+                dns_query_packet.Initialize()
 
-                xpacket.layer2_keepalive = False
-                xpacket.layer2_cdp.is_cdp_packet = False
-                xpacket.layer3_protocol = "IP"
-                xpacket.layer4_protocol = "DNS"
-                xpacket.ttl = 15
-                xpacket.Dns = New Dns.DnsMessage
-                xpacket.Dns.Questions.Add(New Dns.DnsMessage.DnsQuestion(pNameToResolve))
+                dns_query_packet.layer2_keepalive = False
+                dns_query_packet.layer2_cdp.is_cdp_packet = False
+                dns_query_packet.layer3_protocol = "IP"
+                dns_query_packet.layer4_protocol = "DNS"
+                dns_query_packet.ttl = 15
+                dns_query_packet.Dns = New Dns.DnsMessage
+                dns_query_packet.Dns.Questions.Add(New Dns.DnsMessage.DnsQuestion(pNameToResolve))
                 If ip.ToString = BroadcastAddress Then
-                    xpacket.ip_dest_address = BroadcastAddress
-                    xpacket.layer2_dest_mac = BroadcastMac
+                    dns_query_packet.ip_dest_address = BroadcastAddress
+                    dns_query_packet.layer2_dest_mac = BroadcastMac
                     ' Each interface that has an address and is up gets the query, sent with that
                     ' interface's own source IP and MAC.
                     For int_number = 1 To Router.number_of_interfaces + Router.number_of_Created_Interfaces
                         If Router.interface(int_number).ip_Address <> "" AndAlso Router.interface(int_number).protocol_state = "up" Then
-                            xpacket.source_interface = Router.interface(int_number).interface_name_pretty
-                            xpacket.ip_source_address = Router.interface(int_number).ip_Address
-                            xpacket.layer2_protocol = Router.interface(int_number).layer2_protocol
-                            xpacket.layer2_address = Router.interface(int_number).mac_address
+                            dns_query_packet.source_interface = Router.interface(int_number).interface_name_pretty
+                            dns_query_packet.ip_source_address = Router.interface(int_number).ip_Address
+                            dns_query_packet.layer2_protocol = Router.interface(int_number).layer2_protocol
+                            dns_query_packet.layer2_address = Router.interface(int_number).mac_address
                             ' Any Device_Type starting with "switch", in any case (for example
                             ' Switch3550), selects switch forwarding.
                             If LCase(Left(Router.Device_Type, 6)) = "switch" Then
                                 If Router.interface(int_number).interface_type = "PORTCHANNEL" Then
                                     ' A port channel sends through the member Etherchannel
                                     ' selects, not through the logical interface.
-                                    channel_int = Etherchannel.EtherchannelSelectInterfaceToSendPacket(Router, xpacket, Router.interface(int_number).portChannel.PortChannelNumber)
-                                    frmPatchPanel.packet_into_panel("Router" & Trim(Str(Router.my_router_number)), Router.interface(channel_int).interface_name_pretty, xpacket)
+                                    channel_int = Etherchannel.EtherchannelSelectInterfaceToSendPacket(Router, dns_query_packet, Router.interface(int_number).portChannel.PortChannelNumber)
+                                    frmPatchPanel.packet_into_panel("Router" & Trim(Str(Router.my_router_number)), Router.interface(channel_int).interface_name_pretty, dns_query_packet)
                                 ElseIf Router.interface(int_number).Switchport_Disabled Then
-                                    frmPatchPanel.packet_into_panel("Router" & Trim(Str(Router.my_router_number)), Router.interface(int_number).interface_name_pretty, xpacket)
+                                    frmPatchPanel.packet_into_panel("Router" & Trim(Str(Router.my_router_number)), Router.interface(int_number).interface_name_pretty, dns_query_packet)
                                 Else
                                     ' A switched SVI floods the query to the ports of its VLAN.
-                                    Forward_Packet_from_Vlan_Int(CShort(int_number), xpacket, Router.interface(int_number).vlan)
+                                    Forward_Packet_from_Vlan_Int(CShort(int_number), dns_query_packet, Router.interface(int_number).vlan)
                                 End If
                             Else
-                                frmPatchPanel.packet_into_panel("Router" & Trim(Str(Router.my_router_number)), Router.interface(int_number).interface_name_pretty, xpacket)
+                                frmPatchPanel.packet_into_panel("Router" & Trim(Str(Router.my_router_number)), Router.interface(int_number).interface_name_pretty, dns_query_packet)
                             End If
                         End If
                     Next int_number
                 ElseIf LCase(Left(Router.Device_Type, 6)) = "switch" Then
                     ' A unicast server is reached by ARP and gateway forwarding on switches, and
                     ' through the routing table otherwise.
-                    xpacket.ip_dest_address = ip.ToString
-                    UnicastPacket_Switch(xpacket)
+                    dns_query_packet.ip_dest_address = ip.ToString
+                    UnicastPacket_Switch(dns_query_packet)
                 Else
-                    xpacket.ip_dest_address = ip.ToString
-                    ip_route_packet(xpacket)
+                    dns_query_packet.ip_dest_address = ip.ToString
+                    ip_route_packet(dns_query_packet)
                 End If
 
             End If
@@ -79,7 +79,7 @@ Partial Public Class clsDocument
     ''' </summary>
     Private Sub UnicastPacket_Switch(ByRef pPacket As packet_type)
 
-        Dim temp_int As Integer
+        Dim source_int As Integer
         Dim int_number As Integer
         Dim vlan_int_number As Integer
         Dim source_int_number As Integer
@@ -130,7 +130,7 @@ Partial Public Class clsDocument
 
 IpMatch:
         arp_int_found = True
-        temp_int = int_number
+        source_int = int_number
 
 NoIpMatch:
         'ARP FOR THIS IP ADDRESS
@@ -138,7 +138,7 @@ NoIpMatch:
         If arp_int_found Then
             ' This ARP goes out in the matched interface's VLAN. The gateway and direct ARPs pass
             ' an empty VLAN.
-            Do_Broadcast_ARP_Switch(pPacket, "AA" & pPacket.ip_dest_address, 99, 0, "", Router.interface(temp_int).vlan)
+            Do_Broadcast_ARP_Switch(pPacket, "AA" & pPacket.ip_dest_address, 99, 0, "", Router.interface(source_int).vlan)
             ' The flag is cleared right after the broadcast. Success is judged by scanning the ARP
             ' table instead.
             Successfull_ARP = False
@@ -155,22 +155,22 @@ Found_Int:
             pPacket.layer2_dest_mac = rlocal.arp_table(int_number).mac_address
             If Router.interface(rlocal.arp_table(int_number).interface).trunk <> "off" Then 'If Switch has a trunk on this interface - tag with the destination vlan 
                 ' On a trunk, the native VLAN stays untagged and any other VLAN is tagged.
-                If Router.interface(temp_int).operating_native_vlan = Router.interface(temp_int).vlan Then
+                If Router.interface(source_int).operating_native_vlan = Router.interface(source_int).vlan Then
                     'Do Nothing
                 Else
-                    pPacket.TaggedVlan = Router.interface(temp_int).vlan
+                    pPacket.TaggedVlan = Router.interface(source_int).vlan
                 End If
                 ' Encapsulation comes from the configured value when trunking is forced on and
                 ' from the negotiated value when it is auto. Other modes leave it unchanged.
-                If UCase(Router.interface(temp_int).trunk) = "ON" Then
-                    pPacket.encapsulation = Router.interface(temp_int).trunk_encapsulation_Admin
-                ElseIf UCase(Router.interface(temp_int).trunk) = "AUTO" Then
-                    pPacket.encapsulation = Router.interface(temp_int).trunk_encapsulation
+                If UCase(Router.interface(source_int).trunk) = "ON" Then
+                    pPacket.encapsulation = Router.interface(source_int).trunk_encapsulation_Admin
+                ElseIf UCase(Router.interface(source_int).trunk) = "AUTO" Then
+                    pPacket.encapsulation = Router.interface(source_int).trunk_encapsulation
                 End If
             Else 'Untag this packet as it is destined for a access port
-                pPacket.TaggedVlan = Router.interface(temp_int).vlan
+                pPacket.TaggedVlan = Router.interface(source_int).vlan
             End If
-            pPacket.ip_source_address = Router.interface(temp_int).ip_Address
+            pPacket.ip_source_address = Router.interface(source_int).ip_Address
             frmPatchPanel.packet_into_panel("Router" & Trim(Str(Router.my_router_number)), Router.interface(rlocal.arp_table(int_number).interface).interface_name_pretty, pPacket)
             GoTo L12
         Else
@@ -225,11 +225,11 @@ L6:
                             End If
                         End If
                         'Find the static route with the next hop that equals the default gateway
-                        temp_int = Find_Static_Route_Source_IP_From_Next_Hop(Router.Switch.default_gateway)
+                        source_int = Find_Static_Route_Source_IP_From_Next_Hop(Router.Switch.default_gateway)
                         ' A result of 0 means no static route uses the gateway as its next hop.
-                        If temp_int <> 0 Then
-                            pPacket.ip_source_address = Router.interface(temp_int).ip_Address
-                            pPacket.TaggedVlan = Router.interface(temp_int).vlan
+                        If source_int <> 0 Then
+                            pPacket.ip_source_address = Router.interface(source_int).ip_Address
+                            pPacket.TaggedVlan = Router.interface(source_int).vlan
                         Else 'IF no static route exists then use the vlan ip address this packet came in on
                             For int_number = Router.number_of_interfaces + 1 To Router.number_of_interfaces + Router.number_of_Created_Interfaces
                                 ' The fallback takes the first created interface whose name starts
@@ -248,12 +248,12 @@ foundVlanInt:
                             pPacket.ip_source_address = Router.interface(int_number).ip_Address
                             pPacket.TaggedVlan = Router.interface(int_number).vlan
                         End If
-' On the fallback path temp_int is still 0, so the VLAN flood only happens when a static route
+' On the fallback path source_int is still 0, so the VLAN flood only happens when a static route
 ' supplied the source interface.
 NoVlanInt:
-                        If temp_int <> 0 AndAlso Router.interface(temp_int).interface_name_pretty.ToLower.Contains("vlan") Then
+                        If source_int <> 0 AndAlso Router.interface(source_int).interface_name_pretty.ToLower.Contains("vlan") Then
                             'IF THE SOURCE INTERFACE IS A VLAN - FORWARD OUT ALL PORTS IN THAT VLAN
-                            Forward_Packet_from_Vlan_Int(temp_int, pPacket, "")
+                            Forward_Packet_from_Vlan_Int(source_int, pPacket, "")
                             GoTo L12
                         End If
                         frmPatchPanel.packet_into_panel("Router" & Trim(Str(Router.my_router_number)), Router.interface(arp_int).interface_name_pretty, pPacket)
@@ -267,13 +267,13 @@ NoVlanInt:
         End If
 
         'Do broadcast ARP - forward an ARP request
-        Dim dest_ip_address_backupNEW = pPacket.ip_dest_address
+        Dim saved_dest_ip_address = pPacket.ip_dest_address
 
         ' This point is reached only when no SVI subnet matched and no default gateway is set. A
         ' gateway that is set but unresolved ends at L12 instead, and the packet is dropped.
         Do_Broadcast_ARP_Switch(pPacket, "AA" & pPacket.ip_dest_address, 99, 0, "", "")
         Successfull_ARP = False
-        pPacket.ip_dest_address = dest_ip_address_backupNEW
+        pPacket.ip_dest_address = saved_dest_ip_address
         ' The loop never exits on a match, so every ARP entry whose address equals the destination
         ' sends the packet once.
         For int_number = 1 To rlocal.number_arp_entries
@@ -296,10 +296,10 @@ NoVlanInt:
                         End If
                     End If
                     'Find the static route with the next hop that equals the default gateway
-                    temp_int = Find_Static_Route_Source_IP_From_Next_Hop(Router.Switch.default_gateway)
-                    If temp_int <> 0 Then
-                        pPacket.ip_source_address = Router.interface(temp_int).ip_Address
-                        pPacket.TaggedVlan = Router.interface(temp_int).vlan
+                    source_int = Find_Static_Route_Source_IP_From_Next_Hop(Router.Switch.default_gateway)
+                    If source_int <> 0 Then
+                        pPacket.ip_source_address = Router.interface(source_int).ip_Address
+                        pPacket.TaggedVlan = Router.interface(source_int).vlan
                     Else 'IF no static route exists then use the vlan ip address this packet came in on
                         ' This search uses its own counter because int_number still drives the
                         ' outer ARP loop. Reusing int_number here would cut that loop short or
@@ -319,9 +319,9 @@ foundVlanInt2:
                         pPacket.TaggedVlan = Router.interface(vlan_int_number).vlan
                     End If
 NoVlanInt2:
-                    If temp_int <> 0 AndAlso Router.interface(temp_int).interface_name_pretty.ToLower.Contains("vlan") Then
+                    If source_int <> 0 AndAlso Router.interface(source_int).interface_name_pretty.ToLower.Contains("vlan") Then
                         'IF THE SOURCE INTERFACE IS A VLAN - FORWARD OUT ALL PORTS IN THAT VLAN
-                        Forward_Packet_from_Vlan_Int(temp_int, pPacket, "")
+                        Forward_Packet_from_Vlan_Int(source_int, pPacket, "")
                     Else
                         frmPatchPanel.packet_into_panel("Router" & Trim(Str(Router.my_router_number)), Router.interface(arp_int).interface_name_pretty, pPacket)
                     End If
@@ -352,11 +352,11 @@ L11:     'arp entry exists for this mac address
 
         'Get source port
 
-        temp_int = Find_Static_Route_Source_IP_From_Next_Hop(pPacket.ip_dest_address)
+        source_int = Find_Static_Route_Source_IP_From_Next_Hop(pPacket.ip_dest_address)
         ' Here the destination itself is looked up as a static-route next hop.
-        If temp_int <> 0 Then
-            pPacket.ip_source_address = Router.interface(temp_int).ip_Address
-            pPacket.TaggedVlan = Router.interface(temp_int).vlan
+        If source_int <> 0 Then
+            pPacket.ip_source_address = Router.interface(source_int).ip_Address
+            pPacket.TaggedVlan = Router.interface(source_int).vlan
         Else 'IF no static route exists then use the vlan ip address this packet came in on
             ' There is no exit on a match, so the last created interface with an address and state
             ' "up" sets the source address and VLAN.
