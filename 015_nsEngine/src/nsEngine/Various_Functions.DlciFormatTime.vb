@@ -430,7 +430,7 @@ Partial Module Various_Functions
         Dim day As Short
         Dim temp_time As Integer
         Dim holder As String = String.Empty
-        Dim cool As String
+        Dim formatted_time As String
 
         'This section gets the days, hours and minutes in seconds.
 
@@ -485,87 +485,87 @@ Partial Module Various_Functions
         ' For example, 93784 gives "1 day, 2 hours, 3 minutes".
         If format = SelectionOption.long Then
             If day <> 1 Then
-                cool = day & " days, "
+                formatted_time = day & " days, "
             Else
-                cool = "1 day, "
+                formatted_time = "1 day, "
             End If
             If hour <> 1 Then
-                cool = cool & hour & " hours, "
+                formatted_time = formatted_time & hour & " hours, "
             Else
-                cool = cool & "1 hour, "
+                formatted_time = formatted_time & "1 hour, "
             End If
             If min <> 1 Then
-                cool = cool & min & " minutes"
+                formatted_time = formatted_time & min & " minutes"
             Else
-                cool = cool & "1 minute"
+                formatted_time = formatted_time & "1 minute"
             End If
         ElseIf format = SelectionOption.shortterm Then
             ' When there are days, the short form drops minutes and seconds, so 93784 gives
             ' "1d2h". Without days, 3725 gives "01:02:05".
             If day > 0 Then
-                cool = day & "d" & hour & "h"
+                formatted_time = day & "d" & hour & "h"
             Else
                 If hour > 9 Then
-                    cool = hour & ":"
+                    formatted_time = hour & ":"
                 Else
-                    cool = "0" & hour & ":"
+                    formatted_time = "0" & hour & ":"
                 End If
                 If min > 9 Then
-                    cool = cool & min & ":"
+                    formatted_time = formatted_time & min & ":"
                 Else
-                    cool = cool & "0" & min & ":"
+                    formatted_time = formatted_time & "0" & min & ":"
                 End If
                 If second > 9 Then
-                    cool = cool & second
+                    formatted_time = formatted_time & second
                 Else
-                    cool = cool & "0" & second
+                    formatted_time = formatted_time & "0" & second
                 End If
             End If
         ElseIf format = SelectionOption.decim Then
             ' This form uses hours, minutes and seconds only, so whole days are dropped from the
             ' output.
-            cool = Precision(hour, 2, "Right", "0") & ":"
-            cool = cool & Precision(min, 2, "Right", "0") & ":"
-            cool = cool & Precision(second, 2, "Right", "0")
+            formatted_time = Precision(hour, 2, "Right", "0") & ":"
+            formatted_time = formatted_time & Precision(min, 2, "Right", "0") & ":"
+            formatted_time = formatted_time & Precision(second, 2, "Right", "0")
         Else
-            cool = ""
+            formatted_time = ""
             If day > 0 Then
                 If day = 1 Then
-                    cool = "1 day, "
+                    formatted_time = "1 day, "
                 Else
-                    cool = day & " days, "
+                    formatted_time = day & " days, "
                 End If
             End If
             If hour > 0 Then
                 If hour = 1 Then
-                    cool = cool & "1 hour, "
+                    formatted_time = formatted_time & "1 hour, "
                 Else
-                    cool = cool & hour & " hours, "
+                    formatted_time = formatted_time & hour & " hours, "
                 End If
             End If
             If min > 0 Then
                 If min = 1 Then
-                    cool = cool & "1 minute, "
+                    formatted_time = formatted_time & "1 minute, "
                 Else
-                    cool = cool & min & " minutes, "
+                    formatted_time = formatted_time & min & " minutes, "
                 End If
             End If
             If second > 0 Then
                 If second = 1 Then
-                    cool = cool & "1 second, "
+                    formatted_time = formatted_time & "1 second, "
                 Else
-                    cool = cool & second & " seconds, "
+                    formatted_time = formatted_time & second & " seconds, "
                 End If
             End If
 
             ' This removes the trailing ", ". When every part is zero, nothing was added and the
             ' result stays empty.
-            If Len(cool) >= 2 Then
-                cool = Left(cool, Len(cool) - 2)
+            If Len(formatted_time) >= 2 Then
+                formatted_time = Left(formatted_time, Len(formatted_time) - 2)
             End If
         End If
 
-        Return cool
+        Return formatted_time
     End Function
 
     Public Sub Dialer_Map_Commands()

@@ -31,10 +31,10 @@ Namespace nsEngine
             Dim X As Integer
 
             Dim add_wildcard As Boolean
-            Dim add As String = String.Empty
-            Dim age As String = String.Empty
-            Dim add_val As String = String.Empty
-            Dim wc_val As String = String.Empty
+            Dim source_address As String = String.Empty
+            Dim source_wildcard As String = String.Empty
+            Dim dest_address As String = String.Empty
+            Dim dest_wildcard As String = String.Empty
 
             Dim source_offset As Int16
             Dim dest_offset As Int16
@@ -153,21 +153,21 @@ Namespace nsEngine
 
                 ' A destination that cannot be parsed rejects the whole line before anything is
                 ' stored.
-                If Find_Network_And_Wildcard(acl_txt, add, age, dest_offset) = False Then
+                If Find_Network_And_Wildcard(acl_txt, source_address, source_wildcard, dest_offset) = False Then
                     execute_cmd.Invalid_Input()
                     Exit Sub
                 End If
 
-                Find_Network_And_Wildcard(acl_txt, add_val, wc_val, dest_offset)
+                Find_Network_And_Wildcard(acl_txt, dest_address, dest_wildcard, dest_offset)
 
                 ' An empty destination address means the destination did not parse at dest_offset.
                 ' The retry below shifts one, then two, tokens further along.
-                If add_val = "" Then
+                If dest_address = "" Then
                     add_wildcard = True
                 End If
                 ' An empty source address is rejected as invalid input further down, after the
                 ' protocol is examined.
-                If add = "" Then
+                If source_address = "" Then
                     Add_Source_Wildcard = True
                 End If
 
@@ -267,10 +267,10 @@ Namespace nsEngine
                 ' before it is skipped.
                 If add_wildcard Then
                     Dim ICMP_cmd_offset As Int16 = dest_offset + 1
-                    Find_Network_And_Wildcard(acl_txt, add_val, wc_val, ICMP_cmd_offset)
-                    If add_val = "" Then
+                    Find_Network_And_Wildcard(acl_txt, dest_address, dest_wildcard, ICMP_cmd_offset)
+                    If dest_address = "" Then
                         ICMP_cmd_offset = dest_offset + 2
-                        Find_Network_And_Wildcard(acl_txt, add_val, wc_val, ICMP_cmd_offset)
+                        Find_Network_And_Wildcard(acl_txt, dest_address, dest_wildcard, ICMP_cmd_offset)
                     End If
                 End If
 
@@ -305,10 +305,10 @@ Namespace nsEngine
                 End If
 
                 New_Line.SequenceNumber = orig_seq
-                New_Line.SourceIp = add
-                New_Line.SourceWildcard = age
-                New_Line.DestIp = add_val
-                New_Line.DestWildcard = wc_val
+                New_Line.SourceIp = source_address
+                New_Line.SourceWildcard = source_wildcard
+                New_Line.DestIp = dest_address
+                New_Line.DestWildcard = dest_wildcard
                 If Left(curr.cmds(source_offset), 1) = "d" Then
                     Line = " deny   " + curr.cmds(source_offset + 1)
                 Else
@@ -423,8 +423,8 @@ Namespace nsEngine
             Dim acl_num As Int16
 
             Dim add_wildcard As Boolean
-            Dim add_val As String
-            Dim wc_val As String
+            Dim source_mac As String
+            Dim dest_mac As String
 
             If DemoMode And Book_Mode And Book_Publisher = 2 Then Exit Sub
 
@@ -477,14 +477,14 @@ Namespace nsEngine
                 Add_Destination_Wildcard = True
 
                 If curr.foundcmds(2) = "any" Then
-                    add_val = "any"
+                    source_mac = "any"
                     If curr.foundcmds(3) = "any" Then
-                        wc_val = "any"
+                        dest_mac = "any"
                         Add_Destination_Wildcard = False
                         test_command = curr.foundcmds(1) & " any any"
                     ElseIf curr.foundcmds(3) = "host" Then
                         If ip_routines.Is_Mac_Address_Valid(curr.cmds(4)) Then
-                            wc_val = curr.cmds(4)
+                            dest_mac = curr.cmds(4)
                             test_command = curr.foundcmds(1) & " any host " & curr.cmds(4)
                             Add_Destination_Wildcard = False
                         End If
@@ -492,14 +492,14 @@ Namespace nsEngine
                 Else
                     If curr.foundcmds(2) = "host" Then
                         If ip_routines.Is_Mac_Address_Valid(curr.cmds(3)) Then
-                            add_val = curr.cmds(3)
+                            source_mac = curr.cmds(3)
                             If curr.foundcmds(4) = "any" Then
-                                wc_val = "any"
+                                dest_mac = "any"
                                 test_command = curr.foundcmds(1) & " host " & curr.cmds(3) & " any"
                                 Add_Destination_Wildcard = False
                             ElseIf curr.foundcmds(4) = "host" Then
                                 If ip_routines.Is_Mac_Address_Valid(curr.cmds(5)) Then
-                                    wc_val = curr.cmds(5)
+                                    dest_mac = curr.cmds(5)
                                     test_command = curr.foundcmds(1) & " host " & curr.cmds(3) & " host " & curr.cmds(5)
                                     Add_Destination_Wildcard = False
                                 End If
@@ -523,8 +523,8 @@ Namespace nsEngine
                     End If
 
                     Added_Line.FullList = Trim(test_command)
-                    Added_Line.DestIp = wc_val
-                    Added_Line.SourceIp = add_val
+                    Added_Line.DestIp = dest_mac
+                    Added_Line.SourceIp = source_mac
                     temp_router.Switch.mac_access_lists(acl_num).AclRemark = "EXTENDED"
                     ' The new entry gets the highest existing sequence plus 10.
                     Added_Line.SequenceNumber = GetHighestAclSequence(temp_router.Switch.mac_access_lists(acl_num)) + 10

@@ -4,7 +4,7 @@ Partial Module Various_Functions
 
 	Public Sub HSRP_VRRP_Command()
 		Dim Exists As Boolean
-		Dim group_num_exists As Short
+		Dim group_index As Short
 		Dim Track_NumberEX As Short
 		Dim i As Integer
 		Dim j As Short
@@ -37,12 +37,12 @@ Partial Module Various_Functions
 			End If
 		Next
 
-		' Only the established path sets group_num_exists. After a full loop without a match, i is
+		' Only the established path sets group_index. After a full loop without a match, i is
 		' one past the count and must not be used as an index.
 		GoTo Not_established
 established:
 		Exists = True
-		group_num_exists = i
+		group_index = i
 Not_established:
 
 		If Exists = False And curr.a_NO_command = False Then
@@ -50,14 +50,14 @@ Not_established:
 				.hsrp_vrrp_groups_joined_num = .hsrp_vrrp_groups_joined_num + 1
 				ReDim Preserve .hsrp_vrrp_group(.hsrp_vrrp_groups_joined_num)
 				.hsrp_vrrp_group(.hsrp_vrrp_groups_joined_num).Protocol = ProtocolString
-				group_num_exists = .hsrp_vrrp_groups_joined_num ' join group
-				.hsrp_vrrp_group(group_num_exists).groupNum = InputActualGroupNumber
+				group_index = .hsrp_vrrp_groups_joined_num ' join group
+				.hsrp_vrrp_group(group_index).groupNum = InputActualGroupNumber
 				' Only the low byte of the group number is kept, as two hex digits. Group 10 gives
 				' "0A", and group 300 (hex 12C) gives "2C".
-				.hsrp_vrrp_group(group_num_exists).Mac = "0000.0c07.ac" & Microsoft.VisualBasic.Right("00" & Hex(InputActualGroupNumber), 2)
+				.hsrp_vrrp_group(group_index).Mac = "0000.0c07.ac" & Microsoft.VisualBasic.Right("00" & Hex(InputActualGroupNumber), 2)
 				' VRRP groups start with preempt on. HSRP groups start with it off.
-				If .hsrp_vrrp_group(group_num_exists).Protocol = "VRRP" Then
-					.hsrp_vrrp_group(group_num_exists).preempt = True
+				If .hsrp_vrrp_group(group_index).Protocol = "VRRP" Then
+					.hsrp_vrrp_group(group_index).preempt = True
 				End If
 			End With
 		ElseIf Exists = True And curr.a_NO_command = True Then
@@ -66,8 +66,8 @@ Not_established:
 			' never used.
 			If curr.cmds(3 - InputGroupNumberIndex) = "" Then
 				With temp_router.interface(temp_router.current_interface_number)
-					If group_num_exists < .hsrp_vrrp_groups_joined_num Then
-						For i = group_num_exists To .hsrp_vrrp_groups_joined_num - 1
+					If group_index < .hsrp_vrrp_groups_joined_num Then
+						For i = group_index To .hsrp_vrrp_groups_joined_num - 1
 							.hsrp_vrrp_group(i) = .hsrp_vrrp_group(i + 1)
 						Next
 					End If
@@ -83,54 +83,54 @@ Not_established:
 
 					If curr.a_NO_command = True Then
 
-						temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).active = False
-						temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).ip = Nothing
+						temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).active = False
+						temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).ip = Nothing
 
 					Else
 
 						' True only when the group was inactive before this command. It gates the
 						' one-time Init -> Backup log line below.
-						Dim iphasintegernumalways_been_active As Boolean = False
+						Dim was_inactive As Boolean = False
 
-						If temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).active = False Then
-							iphasintegernumalways_been_active = True
+						If temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).active = False Then
+							was_inactive = True
 						End If
 
-						temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).ip = curr.cmds(4 - InputGroupNumberIndex)
-						temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).active = True
+						temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).ip = curr.cmds(4 - InputGroupNumberIndex)
+						temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).active = True
 
 						' With no explicit priority, the default is 100. At 255 (address owner),
 						' moving the virtual IP away from the interface's own address falls back
 						' to the configured priority.
-						If String.IsNullOrEmpty(temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).priority_configured) = True Then
+						If String.IsNullOrEmpty(temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).priority_configured) = True Then
 
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).priority = "100"
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).priority = "100"
 
-						ElseIf temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).priority = "255" Then
-							If temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).ip <> temp_router.interface(temp_router.current_interface_number).ip_Address Then
-								temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).priority = temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).priority_configured
+						ElseIf temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).priority = "255" Then
+							If temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).ip <> temp_router.interface(temp_router.current_interface_number).ip_Address Then
+								temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).priority = temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).priority_configured
 							End If
 						End If
 
 						' The group becomes MASTER only when the virtual IP lies in the
 						' interface's subnet. Otherwise it stays INIT and a warning is logged.
-						If Is_IP_Covered_In_subnet(temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).ip, temp_router.interface(temp_router.current_interface_number).ip_Address, temp_router.interface(temp_router.current_interface_number).subnet_mask) = True Then
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).State = "MASTER"
+						If Is_IP_Covered_In_subnet(temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).ip, temp_router.interface(temp_router.current_interface_number).ip_Address, temp_router.interface(temp_router.current_interface_number).subnet_mask) = True Then
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).State = "MASTER"
 						Else
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).State = "INIT"
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).State = "INIT"
 							frmrouter(temp_router.my_router_number).Logger.Error("% Warning: address is not within a subnet on this interface")
 						End If
 
-						temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).master_time = Krang_Time
-						temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).vlan = temp_router.interface(temp_router.current_interface_number).vlan
+						temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).master_time = Krang_Time
+						temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).vlan = temp_router.interface(temp_router.current_interface_number).vlan
 
 						If ProtocolString = "VRRP" Then
 							' The interface that owns the virtual IP gets priority 255. That value
 							' is what later priority commands and the ip branch check for.
 							If temp_router.interface(temp_router.current_interface_number).ip_Address = curr.cmds(4 - InputGroupNumberIndex) Then
-								temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).priority = "255"
+								temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).priority = "255"
 							End If
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).State = ""
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).State = ""
 
 							' temp_router.Function names the follow-up step. VRRP and HSRP request
 							' different timer actions.
@@ -144,8 +144,8 @@ Not_established:
 
 						If ProtocolString = "VRRP" Then
 
-							If iphasintegernumalways_been_active = True Then
-								frmrouter(temp_router.my_router_number).Logger.LogInformationalFormat("%VRRP-6-STATECHANGE: {0} Grp {1} state Init -> Backup", temp_router.interface(temp_router.current_interface_number).interface_name_pretty, temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).groupNum)
+							If was_inactive = True Then
+								frmrouter(temp_router.my_router_number).Logger.LogInformationalFormat("%VRRP-6-STATECHANGE: {0} Grp {1} state Init -> Backup", temp_router.interface(temp_router.current_interface_number).interface_name_pretty, temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).groupNum)
 							End If
 
 						End If
@@ -161,9 +161,9 @@ Not_established:
 
 				If curr.a_NO_command = True Then
 
-					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).authentication_enabled = False
-					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).auth_password = ""
-					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).auth_md5 = False
+					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).authentication_enabled = False
+					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).auth_password = ""
+					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).auth_md5 = False
 
 				Else
 					If String.IsNullOrEmpty(curr.foundcmds(4 - InputGroupNumberIndex)) = True Then
@@ -174,9 +174,9 @@ Not_established:
 						' follows at position 7. With any other token, that token itself is taken
 						' as the key.
 						If curr.foundcmds(6 - InputGroupNumberIndex) = "0" Then
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).auth_password = curr.cmds_with_case(7 - InputGroupNumberIndex)
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).authentication_enabled = True
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).auth_md5 = True
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).auth_password = curr.cmds_with_case(7 - InputGroupNumberIndex)
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).authentication_enabled = True
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).auth_md5 = True
 						ElseIf curr.foundcmds(6 - InputGroupNumberIndex) = "7" Then
 							Dim sString As String
 							Dim sNEWs As String
@@ -188,13 +188,13 @@ Not_established:
 								DecValue = Asc(Mid(sString, i, 1))
 								sNEWs = sNEWs & Chr(DecValue - 1)
 							Next i
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).auth_password = sNEWs
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).authentication_enabled = True
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).auth_md5 = True
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).auth_password = sNEWs
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).authentication_enabled = True
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).auth_md5 = True
 						Else
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).auth_password = curr.cmds_with_case(6 - InputGroupNumberIndex)
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).authentication_enabled = True
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).auth_md5 = True
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).auth_password = curr.cmds_with_case(6 - InputGroupNumberIndex)
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).authentication_enabled = True
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).auth_md5 = True
 						End If
 					ElseIf curr.foundcmds(4 - InputGroupNumberIndex) = "text" Then
 						' The length is checked on the lower-cased token, but the password is
@@ -203,8 +203,8 @@ Not_established:
 							temp_router.show_output = vbCrLf + "% Maximum text authentication string length is 8"
 							temp_router.show_output_exist = True
 						Else
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).auth_password = curr.cmds_with_case(5 - InputGroupNumberIndex)
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).authentication_enabled = True
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).auth_password = curr.cmds_with_case(5 - InputGroupNumberIndex)
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).authentication_enabled = True
 						End If
 					Else
 						' Without the "text" keyword, the token itself is the text password, with
@@ -213,8 +213,8 @@ Not_established:
 							temp_router.show_output = vbCrLf + "% Maximum text authentication string length is 8"
 							temp_router.show_output_exist = True
 						Else
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).auth_password = curr.cmds_with_case(4 - InputGroupNumberIndex)
-							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).authentication_enabled = True
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).auth_password = curr.cmds_with_case(4 - InputGroupNumberIndex)
+							temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).authentication_enabled = True
 						End If
 					End If
 				End If
@@ -224,32 +224,32 @@ Not_established:
 			If curr.a_NO_command = True Then
 
 				Dim iDecrementBy As Integer
-				If Not temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).priority_configured Is Nothing Then
-					If temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).priority_configured > 0 Then
+				If Not temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).priority_configured Is Nothing Then
+					If temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).priority_configured > 0 Then
 						' Worked example: configured 120 with current priority 110 gives -10, so
 						' the restored priority is 90. The result is 100 shifted by the same
 						' amount that tracking had taken off the configured value. With no
 						' configured priority, the result is just 100.
-						iDecrementBy = temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).priority - temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).priority_configured
+						iDecrementBy = temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).priority - temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).priority_configured
 					End If
 				End If
 
-				temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).priority = 100 + iDecrementBy
-				temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).priority_configured = Nothing
+				temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).priority = 100 + iDecrementBy
+				temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).priority_configured = Nothing
 
 			Else
 
 				If IsNumeric(curr.cmds(4 - InputGroupNumberIndex)) = True Then
-					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).priority_configured = curr.cmds(4 - InputGroupNumberIndex)
+					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).priority_configured = curr.cmds(4 - InputGroupNumberIndex)
 
 					' At 255 the configured value is stored but the effective priority is left
 					' unchanged.
-					If temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).priority = "255" Then
+					If temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).priority = "255" Then
 						'value gets stored as configured value, but has no effect whilst interface is vrrp address owner
 						temp_router.show_output = vbCrLf + "% Priority change will have no effect whilst interface is vrrp address owner"
 						temp_router.show_output_exist = True
 					Else
-						temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).priority = curr.cmds(4 - InputGroupNumberIndex)
+						temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).priority = curr.cmds(4 - InputGroupNumberIndex)
 					End If
 
 					temp_router.Function = "HSRP_UPDATED_PRIOROTY"
@@ -262,11 +262,11 @@ Not_established:
 		ElseIf curr.foundcmds(3 - InputGroupNumberIndex) = "preempt" Then
 
 			If curr.a_NO_command = True Then
-				temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).preempt = False
+				temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).preempt = False
 
 				temp_router.Function = "HSRPVRRPMASTER0"
 			Else
-				temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).preempt = True
+				temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).preempt = True
 				temp_router.Function = "HSRPVRRPMASTER1"
 			End If
 		ElseIf curr.foundcmds(3 - InputGroupNumberIndex) = "track" Then
@@ -277,8 +277,8 @@ Not_established:
 				Else
 					Track_NumberEX = newswitch.Return_Interface_number((curr.cmds(4 - InputGroupNumberIndex)), curr.cmds(5 - InputGroupNumberIndex))
 				End If
-				For i = 1 To temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_int_num_of
-					If temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_interface(i) = Track_NumberEX Then
+				For i = 1 To temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_int_num_of
+					If temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_interface(i) = Track_NumberEX Then
 						GoTo found_track
 					End If
 				Next
@@ -291,31 +291,31 @@ Not_found_track:
 			' With no matching entry, a new slot is appended to both parallel arrays so
 			' track_interface and track_int_priority_decrement keep the same length.
 			If Exists = False Then
-				temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_int_num_of = temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_int_num_of + 1 'join track
-				ReDim Preserve temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_interface(temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_int_num_of)
-				ReDim Preserve temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_int_priority_decrement(temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_int_num_of)
-				j = temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_int_num_of
+				temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_int_num_of = temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_int_num_of + 1 'join track
+				ReDim Preserve temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_interface(temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_int_num_of)
+				ReDim Preserve temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_int_priority_decrement(temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_int_num_of)
+				j = temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_int_num_of
 			End If
 			' An interface given as one token ends in a digit, as in fa0/1. Otherwise type and
 			' number are two tokens, and the decrement moves one position later.
 			If IsNumeric(Microsoft.VisualBasic.Right(curr.cmds(4 - InputGroupNumberIndex), 1)) = True Then
 				Track_NumberEX = newswitch.Return_Interface_number(curr.cmds(4 - InputGroupNumberIndex), "")
 				If curr.cmds(5 - InputGroupNumberIndex) <> "" Then
-					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_interface(j) = Track_NumberEX
-					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_int_priority_decrement(j) = curr.cmds(5 - InputGroupNumberIndex)
+					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_interface(j) = Track_NumberEX
+					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_int_priority_decrement(j) = curr.cmds(5 - InputGroupNumberIndex)
 				Else
-					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_interface(j) = Track_NumberEX
+					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_interface(j) = Track_NumberEX
 					' When no decrement is given, the default is 10.
-					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_int_priority_decrement(j) = "10"
+					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_int_priority_decrement(j) = "10"
 				End If
 			Else
 				Track_NumberEX = newswitch.Return_Interface_number(curr.cmds(4 - InputGroupNumberIndex), curr.cmds(5 - InputGroupNumberIndex))
 				If curr.cmds(6 - InputGroupNumberIndex) <> "" Then
-					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_interface(j) = Track_NumberEX
-					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_int_priority_decrement(j) = curr.cmds(6 - InputGroupNumberIndex)
+					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_interface(j) = Track_NumberEX
+					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_int_priority_decrement(j) = curr.cmds(6 - InputGroupNumberIndex)
 				Else
-					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_interface(j) = Track_NumberEX
-					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_num_exists).track_int_priority_decrement(j) = "10"
+					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_interface(j) = Track_NumberEX
+					temp_router.interface(temp_router.current_interface_number).hsrp_vrrp_group(group_index).track_int_priority_decrement(j) = "10"
 				End If
 			End If
 
