@@ -64,7 +64,7 @@ Partial Module Various_Functions
             For i = 1 To temp_router.interface(interface_int).framerelay_map_num_of
                 If curr.cmds(4) = temp_router.interface(interface_int).framerelay_map(i).ip Then
                     If curr.cmds(5) <> temp_router.interface(interface_int).framerelay_map(i).DLCI Then
-                        GoTo runtimecheck
+                        GoTo Address_Already_In_Map
                     Else
                         alreadyexists = True
                         newm = i
@@ -128,7 +128,7 @@ Partial Module Various_Functions
 
             ' Keeps the success path from falling into the error block below.
             Exit Sub
-runtimecheck:
+Address_Already_In_Map:
             temp_router.show_output = vbCrLf & "%Address already in map"
             temp_router.show_output_exist = True
         End If
@@ -166,10 +166,10 @@ runtimecheck:
             ' the code goes to next_step with delete_started False and the parent is untouched.
             For i = 1 To temp_router.interface(temp_router.interface(number_int).Parent_int_number).framerelay_map_num_of
                 If temp_router.interface(temp_router.interface(number_int).Parent_int_number).framerelay_map(i).DLCI = curr.cmds(5) AndAlso _
-                temp_router.interface(temp_router.interface(number_int).Parent_int_number).framerelay_map(i).ip = curr.cmds(4) Then GoTo hello
+                temp_router.interface(temp_router.interface(number_int).Parent_int_number).framerelay_map(i).ip = curr.cmds(4) Then GoTo Parent_Entry_Found
             Next i
             GoTo next_step
-hello:
+Parent_Entry_Found:
             j = i
             delete_started = True
 next_step:

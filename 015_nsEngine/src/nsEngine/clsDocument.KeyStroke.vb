@@ -463,7 +463,6 @@ Partial Public Class clsDocument
                 ' The 5000 switch collects a trailing ? into the line. On Enter the ? is removed
                 ' and help runs instead of the command.
                 If Router.Device_Type = "Switch5000" And VB.Right(Text1, 1) = "?" Then
-43047:
                     Text1 = VB.Left(Text1, Len(Text1) - 1)
                     GoTo question_mark_pressed_on_5000
                 End If
@@ -782,7 +781,6 @@ Partial Public Class clsDocument
                                 handled = True
                             End If
                         End If
-34863:
                         If Not handled Then
                             If cparse.Ambiguous Or ambiguous Then
                                 output_text(vbCrLf & "% Ambiguous command:  """ & Text1 & """")

@@ -144,7 +144,6 @@ Partial Public Class clsDocument
         Else
             Throw New NotImplementedException("Unknown parameter 'mode'")
         End If
-        Exit_proc:
         Show_IP_NAt = temp_string
     End Function
 

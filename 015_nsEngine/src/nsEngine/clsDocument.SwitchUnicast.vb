@@ -75,7 +75,7 @@ Partial Public Class clsDocument
     ''' <summary>
     ''' Sends a unicast packet from a switch. The order is: a known ARP entry, then L3 routing on
     ''' routing-capable models, then an SVI on the destination's subnet, then the default gateway,
-    ''' and last a direct ARP. Every path either transmits or ends at L12 without sending.
+    ''' and last a direct ARP. Every path either transmits or ends at Finished without sending.
     ''' </summary>
     Private Sub UnicastPacket_Switch(ByRef pPacket As packet_type)
 
@@ -90,7 +90,7 @@ Partial Public Class clsDocument
         For int_number = 1 To rlocal.number_arp_entries
             ' A matching entry on a shut-down interface is ignored, so the lookup falls through to
             ' routing or ARP.
-            If pPacket.ip_dest_address = rlocal.arp_table(int_number).ip_Address And Router.interface(rlocal.arp_table(int_number).interface).shutdown_state = False Then GoTo L11
+            If pPacket.ip_dest_address = rlocal.arp_table(int_number).ip_Address And Router.interface(rlocal.arp_table(int_number).interface).shutdown_state = False Then GoTo Send_To_Arp_Entry
         Next int_number
 
         'If we reach here the destination IP address is not on the layer 2 switch
@@ -101,7 +101,7 @@ Partial Public Class clsDocument
 
         If (Router.Device_Type = "Switch3550" Or Router.Device_Type = "Switch3700") And Router.Switch.ip_Routing_Enabled = True Then
             ip_route_packet(pPacket)
-            GoTo L12
+            GoTo Finished
         End If
 
         'GET SOURCE PORT
@@ -148,7 +148,7 @@ NoIpMatch:
                 End If
             Next int_number
             ' If the ARP broadcast produced no entry for the destination, nothing is sent.
-            GoTo L12
+            GoTo Finished
 
 Found_Int:
             pPacket.layer2_address = Router.interface(rlocal.arp_table(int_number).interface).mac_address
@@ -172,7 +172,7 @@ Found_Int:
             End If
             pPacket.ip_source_address = Router.interface(source_int).ip_Address
             frmPatchPanel.packet_into_panel("Router" & Trim(Str(Router.my_router_number)), Router.interface(rlocal.arp_table(int_number).interface).interface_name_pretty, pPacket)
-            GoTo L12
+            GoTo Finished
         Else
             If Not String.IsNullOrEmpty(Router.Switch.default_gateway) Then
                 'IP address not on local int - forward it out the default gateway if it is set
@@ -181,12 +181,12 @@ Found_Int:
                 Next int_number
 
                 'IF WE GET HERE - ARP FOR THE GATEWAY
-                GoTo L4
+                GoTo Arp_For_Gateway
 Found_Int2:
                 pPacket.layer2_dest_mac = rlocal.arp_table(int_number).mac_address
                 arp_int = rlocal.arp_table(int_number).interface
                 arp_found = True
-L4:
+Arp_For_Gateway:
                 If arp_found = False Then ' Do ARP for Default Gateway
 
                     ' The destination is saved and written back so the packet keeps its original
@@ -198,14 +198,14 @@ L4:
                     For int_number = 1 To rlocal.number_arp_entries
                         If rlocal.arp_table(int_number).ip_Address = Router.Switch.default_gateway Then GoTo Found_Int3
                     Next int_number
-                    GoTo L6
+                    GoTo Send_To_Gateway
 
 Found_Int3:
                     pPacket.layer2_dest_mac = rlocal.arp_table(int_number).mac_address
                     arp_int = rlocal.arp_table(int_number).interface
                     arp_found = True
                 End If
-L6:
+Send_To_Gateway:
                 If arp_found = True Then
                     If Router.interface(arp_int).Is_Connected = True And Router.interface(arp_int).shutdown_state = False Then
                         pPacket.layer2_address = Router.interface(arp_int).mac_address
@@ -254,13 +254,13 @@ NoVlanInt:
                         If source_int <> 0 AndAlso Router.interface(source_int).interface_name_pretty.ToLower.Contains("vlan") Then
                             'IF THE SOURCE INTERFACE IS A VLAN - FORWARD OUT ALL PORTS IN THAT VLAN
                             Forward_Packet_from_Vlan_Int(source_int, pPacket, "")
-                            GoTo L12
+                            GoTo Finished
                         End If
                         frmPatchPanel.packet_into_panel("Router" & Trim(Str(Router.my_router_number)), Router.interface(arp_int).interface_name_pretty, pPacket)
-                        GoTo L12
+                        GoTo Finished
                     End If
                 End If
-                GoTo L12
+                GoTo Finished
 
             End If
 
@@ -270,7 +270,7 @@ NoVlanInt:
         Dim saved_dest_ip_address = pPacket.ip_dest_address
 
         ' This point is reached only when no SVI subnet matched and no default gateway is set. A
-        ' gateway that is set but unresolved ends at L12 instead, and the packet is dropped.
+        ' gateway that is set but unresolved ends at Finished instead, and the packet is dropped.
         Do_Broadcast_ARP_Switch(pPacket, "AA" & pPacket.ip_dest_address, 99, 0, "", "")
         Successfull_ARP = False
         pPacket.ip_dest_address = saved_dest_ip_address
@@ -329,9 +329,9 @@ NoVlanInt2:
             End If
         Next int_number
 
-        GoTo L12
+        GoTo Finished
 
-L11:     'arp entry exists for this mac address
+Send_To_Arp_Entry:     'arp entry exists for this mac address
         pPacket.layer2_address = Router.interface(rlocal.arp_table(int_number).interface).mac_address
         pPacket.layer2_dest_mac = rlocal.arp_table(int_number).mac_address
         ' This is the access-port default. A trunk replaces it below unless the entry's VLAN is
@@ -369,11 +369,11 @@ L11:     'arp entry exists for this mac address
         End If
 
 
-        ' int_number still indexes the ARP entry found before the jump to L11, because the source
+        ' int_number still indexes the ARP entry found before the jump to Send_To_Arp_Entry, because the source
         ' search above uses its own counter.
         frmPatchPanel.packet_into_panel("Router" & Trim(Str(Router.my_router_number)), rlocal.arp_table(int_number).interface_name_pretty, pPacket)
 
-L12:
+Finished:
     End Sub
 
     Public Function GetInterfaceShutdownState(ByVal pInterfaceID As Integer) As Boolean
