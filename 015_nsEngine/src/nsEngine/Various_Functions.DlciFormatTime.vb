@@ -294,7 +294,6 @@ Partial Module Various_Functions
             Telnet_App_Loc = "C:\Windows\telnet.exe"
             Exit Sub
         End If
-        path = ""
 
 
         'I doubt this is really nessicary, but keep as a seperate phase.
@@ -305,7 +304,6 @@ Partial Module Various_Functions
             SaveSetting("selnero", "Settings", "telnethome", "C:\WINDOWS\telnet.exe")
             Exit Sub
         End If
-        path = ""
 
         ' use the default directory C:\winnt
         path = NewDir("C:\WINNT\System32\telnet.exe", FileAttribute.Normal)
@@ -314,7 +312,6 @@ Partial Module Various_Functions
             SaveSetting("selnero", "Settings", "telnethome", "C:\WINNT\System32\telnet.exe")
             Exit Sub
         End If
-        path = ""
 
         'make sure that for win2000 in Windows system32 dir
         path = NewDir("C:\WINDOWS\System32\telnet.exe", FileAttribute.Normal)
@@ -323,7 +320,6 @@ Partial Module Various_Functions
             SaveSetting("selnero", "Settings", "telnethome", "C:\WINDOWS\system32\telnet.exe")
             Exit Sub
         End If
-        path = ""
 
 
         'Check Other as last option.

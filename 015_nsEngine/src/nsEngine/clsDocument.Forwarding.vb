@@ -58,7 +58,7 @@ Partial Public Class clsDocument
         entry.route = pNetwork
         entry.Mask = If(pNetwork.Contains(":"), pMask, RouteTable.DottedMask(RouteTable.MaskLength(pMask)))
         entry.Protocol = "S"
-        entry.admin_distance = CShort(Val(pAdminDistance))
+        entry.admin_distance = pAdminDistance
         entry.time_added = Krang_Time
         Dim viaInterface As Integer = RouteTable.InterfaceIndexByName(Router, pNextHop)
         If viaInterface > 0 Then

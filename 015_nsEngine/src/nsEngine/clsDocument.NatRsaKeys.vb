@@ -266,7 +266,6 @@ Partial Public Class clsDocument
             session_num = Telnet_Session
         End If
         If Router.Telnet_Source Then
-            temp_in = Extra_Line
             ' The copy for the source router's own window has line breaks and escape bytes
             ' stripped.
             temp_in = Replace(Extra_Line, vbCrLf, "")

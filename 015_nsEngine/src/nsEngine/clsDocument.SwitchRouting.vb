@@ -117,7 +117,7 @@ Partial Public Class clsDocument
                     ' never come back into its table.
                     If packet.route(i).originating_router <> Router.my_router_number Then
                         NET_PORTION = packet.route(i).route
-                        Dim ad As Double = CDbl("22")
+                        Dim ad As Double = 22
                         Dim mask As String = packet.route(i).Mask
                         Dim interface_name As String
                         Dim interface_ip As String
@@ -148,7 +148,7 @@ Partial Public Class clsDocument
                         ' RIP treats 16 as unreachable. Only metrics below 16 reach the routing
                         ' table.
                         If metric < 16 Then
-                            update_routes(NET_PORTION, interface_name, ip, ad, CShort(mask), CShort(ar), ro, metric, interface_ip, CShort(Val(current_active_interface)), "", packet.route(i).originating_router, 0, "", 0)
+                            update_routes(NET_PORTION, interface_name, ip, ad, CShort(mask), CShort(ar), ro, metric, interface_ip, current_active_interface, "", packet.route(i).originating_router, 0, "", 0)
                         End If
                     End If
                 Next i
@@ -176,7 +176,7 @@ Partial Public Class clsDocument
                         ' The hop count belongs to the whole packet, so every route in one update
                         ' gets the same value.
                         Dim Hop As Integer = packet.hop_count
-                        update_ipx_routes(interface_name, interface_ip, 120, ro, Hop, CShort(Val(current_active_interface)), NET_PORTION, ip)
+                        update_ipx_routes(interface_name, interface_ip, 120, ro, Hop, current_active_interface, NET_PORTION, ip)
                     Next i
                 End If
             End If
@@ -190,7 +190,7 @@ Partial Public Class clsDocument
                 For i = 1 To packet.ip_routes_number_of ' See if we need to update our routing table.
                     If packet.route(i).originating_router <> Router.my_router_number Then
                         NET_PORTION = packet.route(i).route
-                        Dim ad As Double = CDbl("22")
+                        Dim ad As Double = 22
                         Dim mask As String = packet.route(i).Mask
                         Dim interface_name As String
                         Dim interface_ip As String
@@ -245,7 +245,7 @@ Partial Public Class clsDocument
                             mask = ip_routines.Return_Class_Mask(NET_PORTION)
                         End If
                         ' Only the first IGRP AS number is recorded with the route.
-                        update_routes(NET_PORTION, interface_name, ip, ad, CShort(mask), CShort(ar), t1, packet.route(i).metric1, interface_ip, CShort(Val(current_active_interface)), "", packet.route(i).originating_router, Router.rtr.igrp_as_number(1), "", 0)
+                        update_routes(NET_PORTION, interface_name, ip, ad, CShort(mask), CShort(ar), t1, packet.route(i).metric1, interface_ip, current_active_interface, "", packet.route(i).originating_router, Router.rtr.igrp_as_number(1), "", 0)
                         If Router.DEbug_Ip_Igrp_Transactions = True Then
                             output_Debug_IP_Igrp_Transactions_Receive(packet, current_active_interface, i, packet.route(i).metric1)
                         End If
@@ -293,7 +293,7 @@ Partial Public Class clsDocument
                     For i = 1 To packet.ip_routes_number_of ' See if we need to update our routing table.
                         If packet.route(i).originating_router <> Router.my_router_number Then
                             NET_PORTION = packet.route(i).route
-                            Dim ad As Double = CDbl("22")
+                            Dim ad As Double = 22
                             Dim mask As String = packet.route(i).Mask
                             Dim interface_name As String = Router.interface(current_active_interface).interface_name_pretty
                             Dim interface_ip As String = Router.interface(current_active_interface).ip_Address
@@ -320,7 +320,7 @@ Partial Public Class clsDocument
                                 t1 = "i L2"
                             End If
 
-                            update_routes(NET_PORTION, interface_name, ip, ad, CShort(mask), CShort(ar), t1, packet.route(i).metric1, interface_ip, CShort(Val(current_active_interface)), "", packet.route(i).originating_router, Nothing, "", 0)
+                            update_routes(NET_PORTION, interface_name, ip, ad, CShort(mask), CShort(ar), t1, packet.route(i).metric1, interface_ip, current_active_interface, "", packet.route(i).originating_router, Nothing, "", 0)
                         End If
                     Next i
                 End If
