@@ -18,7 +18,7 @@ Partial Public Class clsDocument
         Dim masters_ips(10) As String
         Dim last_state_before_init As StateKind = StateKind.None
         Dim already_recorded As Boolean
-        Dim send_gratitidous_arp As Boolean
+        Dim send_gratuitous_arp As Boolean
         Dim group_num As String
         Dim group_virtual_ip As String
         Dim highest_master_priority, highest_backup_priority As Short
@@ -191,7 +191,7 @@ Partial Public Class clsDocument
                         ' Reset for every entry so that a transition from the previous entry is
                         ' not logged again here.
                         last_state_before_init = StateKind.None
-                        send_gratitidous_arp = False
+                        send_gratuitous_arp = False
                         ' This runs before the hold-time and virtual address filters below. Any
                         ' entry of this group whose virtual address is outside the interface
                         ' subnet is forced to INIT. The flag then makes the next block skip the
@@ -208,9 +208,9 @@ Partial Public Class clsDocument
                                 End If
                             End If
                             pRouter.interface(i).hsrp_vrrp_group(g).State = "INIT"
-                            send_gratitidous_arp = True
+                            send_gratuitous_arp = True
                         End If
-                        If pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_num And send_gratitidous_arp = False Then
+                        If pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_num And send_gratuitous_arp = False Then
                             ' Continue For skips the rest of this entry, including the log step.
                             ' Entries still in hold time, or with another virtual address, are
                             ' neither changed nor logged in this pass.
@@ -381,7 +381,7 @@ Partial Public Class clsDocument
                             actual_state = pRouter.interface(i).hsrp_vrrp_group(g).State
 
                             last_state_before_init = StateKind.None
-                            send_gratitidous_arp = False
+                            send_gratuitous_arp = False
                             ' In this mode the flag is not read again, so a later election branch
                             ' can still replace the INIT set here.
                             If pRouter.interface(i).hsrp_vrrp_group(g).groupnum = group_num Then
@@ -395,7 +395,7 @@ Partial Public Class clsDocument
                                         End If
                                     End If
                                     pRouter.interface(i).hsrp_vrrp_group(g).State = "INIT"
-                                    send_gratitidous_arp = True
+                                    send_gratuitous_arp = True
                                 End If
                             End If
 
