@@ -51,8 +51,8 @@ Module FlowReportFormatter
             pi &= "  VRF ID : Default" & vbCrLf
 
             Dim Counter As Int32
-            Dim sctp_används As Boolean
-            Dim udp_används As Boolean
+            Dim sctpUsed As Boolean
+            Dim udpUsed As Boolean
 
             For Each this_dst As Endpoint In e.IPFlowExport.Endpoints
                 ' Counter starts at 0, so destinations are numbered from 1 in list order.
@@ -61,10 +61,10 @@ Module FlowReportFormatter
                 ' Any transport other than "udp" is counted as SCTP and printed upper-cased after
                 ' "via".
                 If this_dst.TransportProtocol <> "udp" Then
-                    sctp_används = True
+                    sctpUsed = True
                     pi &= " via " & this_dst.TransportProtocol.ToUpper()
                 Else
-                    udp_används = True
+                    udpUsed = True
                 End If
                 pi &= vbCrLf
 
@@ -73,19 +73,19 @@ Module FlowReportFormatter
             pi &= "  Version " & e.IPFlowExport.Version & " flow records" & vbCrLf
 
             ' Each counter stays 0 unless some destination uses that transport.
-            If udp_används Then
-                Dim ggg As Int32 = flows_time * 100
-                Dim hhh As Int32 = scp_time * 100
-                ' Log is increasing, so ggg is never below hhh. With Krang_Time = 1000 this is
+            If udpUsed Then
+                Dim maxFlows As Int32 = flows_time * 100
+                Dim minFlows As Int32 = scp_time * 100
+                ' Log is increasing, so maxFlows is never below minFlows. With Krang_Time = 1000 this is
                 ' Rand(700, 600).
-                udp_flows = Rand(ggg, hhh)
+                udp_flows = Rand(maxFlows, minFlows)
 
             End If
-            If sctp_används Then
-                Dim ggg As Int32 = flows_time * 100
-                Dim hhh As Int32 = (scp_time * 100)
+            If sctpUsed Then
+                Dim maxFlows As Int32 = flows_time * 100
+                Dim minFlows As Int32 = (scp_time * 100)
 
-                scp_flows = Rand(ggg, hhh)
+                scp_flows = Rand(maxFlows, minFlows)
             End If
 
             ' Datagram and message counts are derived from the flow counts. For example, 650 flows
@@ -110,7 +110,7 @@ Module FlowReportFormatter
 #Region "show ip fs cache and flows"
     Function BuildFlowCacheReport(ByRef e As nsEngine.[global].router_type) As String
         Dim pi As String = String.Empty
-        Dim ittw As Int32
+        Dim rand1536 As Int32
         Dim rand1 As Int32
         Dim rand1kb As Int32
         Dim rand1kb1024 As Double
@@ -118,14 +118,14 @@ Module FlowReportFormatter
 
         Dim rand02 As Double
 
-        Dim itt As Int32 = Math.Log(nsEngine.[global].Krang_Time)
+        Dim highLog As Int32 = Math.Log(nsEngine.[global].Krang_Time)
         ' The lower bound uses 20 percent of Krang_Time. For Krang_Time = 1000, Log(200) gives
-        ' 5.30, so mint is 5 while itt is 7.
-        Dim mint As Int32 = Math.Log(nsEngine.[global].Krang_Time - (nsEngine.[global].Krang_Time * 0.8))
+        ' 5.30, so lowLog is 5 while highLog is 7.
+        Dim lowLog As Int32 = Math.Log(nsEngine.[global].Krang_Time - (nsEngine.[global].Krang_Time * 0.8))
         Dim t As Double = 1000
         ' The four size-bucket shares are per mille and always sum to 1000. For example, Rand(800,
         ' 700) = 750 gives 250. Rand(200, 100) = 150 gives rand1kb = 600. Rand(50, 10) = 30 gives
-        ' rand1 = 120 and ittw = 30.
+        ' rand1 = 120 and rand1536 = 30.
         randPacket128 = t - Rand(800, 700)
 
         rand02 = (1000) - randPacket128
@@ -133,12 +133,12 @@ Module FlowReportFormatter
         rand1kb1024 = (1000) - randPacket128 - rand1kb
 
         rand1 = rand1kb1024 - Rand(50, 10)
-        ' ittw equals the last Rand(50, 10) value, because the other three shares cancel out.
-        ittw = (1000) - randPacket128 - rand1kb - rand1
+        ' rand1536 equals the last Rand(50, 10) value, because the other three shares cancel out.
+        rand1536 = (1000) - randPacket128 - rand1kb - rand1
 
         pi = pi & vbCrLf
         If e.IPFlowExport IsNot Nothing Then
-            pi &= "IP packet size distribution (" & Rand(itt * 100000, mint * 100000) & ") total packets:" & vbCrLf
+            pi &= "IP packet size distribution (" & Rand(highLog * 100000, lowLog * 100000) & ") total packets:" & vbCrLf
             pi &= "   1-32   64   96  128  160  192  224  256  288  320  352  384  416  448  480" & vbCrLf
             pi &= "   ." + randPacket128.ToString() & " ." + rand1kb.ToString()
             ' The header has 15 columns. Two are filled above, so 13 zero columns follow.
@@ -147,14 +147,14 @@ Module FlowReportFormatter
             Next
             pi &= vbCrLf
             pi &= "   512  544  576 1024 1536 2048 2560 3072 3584 4096 4608" & vbCrLf
-            ' This is 11 columns: rand1 falls under 576 and ittw under 1536.
-            pi &= "   .000 .000 ." + rand1.ToString() & " .000 ." & ittw & " .000 .000 .000 .000 .000 .000" & vbCrLf
-            pi &= "IP Flow Switching Cache, " & Rand(itt * 10000, mint * 10000) & " bytes" & vbCrLf
-            pi &= "  " & Rand(itt * 10, mint * 10) & " active, " & Rand(itt * 1000, mint * 1000) & " inactive, " & Rand(itt * 100, mint * 100) & " added" & vbCrLf
-            pi &= "  " & Rand(itt * 1000000, mint * 1000000) & " ager polls, 0 flow alloc failures" & vbCrLf
+            ' This is 11 columns: rand1 falls under 576 and rand1536 under 1536.
+            pi &= "   .000 .000 ." + rand1.ToString() & " .000 ." & rand1536 & " .000 .000 .000 .000 .000 .000" & vbCrLf
+            pi &= "IP Flow Switching Cache, " & Rand(highLog * 10000, lowLog * 10000) & " bytes" & vbCrLf
+            pi &= "  " & Rand(highLog * 10, lowLog * 10) & " active, " & Rand(highLog * 1000, lowLog * 1000) & " inactive, " & Rand(highLog * 100, lowLog * 100) & " added" & vbCrLf
+            pi &= "  " & Rand(highLog * 1000000, lowLog * 1000000) & " ager polls, 0 flow alloc failures" & vbCrLf
             pi &= "  Active flows timeout in 30 minutes" & vbCrLf
             pi &= "  Inactive flows timeout in 15 seconds" & vbCrLf
-            pi &= "IP Sub Flow Cache, " & Rand(itt * 5000, mint * 5000) & " bytes" & vbCrLf
+            pi &= "IP Sub Flow Cache, " & Rand(highLog * 5000, lowLog * 5000) & " bytes" & vbCrLf
             pi &= "  0 active, 1024 inactive, 0 added, 0 added to flow" & vbCrLf
             pi &= "  0 alloc failures, 0 force free" & vbCrLf
             pi &= "  1 chunk, 1 chunk added" & vbCrLf
@@ -166,9 +166,9 @@ Module FlowReportFormatter
             pi &= "SrcIf         SrcIPaddress    DstIf         DstIPaddress    Pr SrcP DstP  Pkts" & vbCrLf
             ' These flow rows are fixed. Only the packet count is random, right-aligned to 4
             ' characters.
-            pi &= "Fa0/0         10.10.10.2      Fa0/1         172.16.10.4     01 0000 0C01  " & CommonString.FormatString(Rand(itt * 10, mint * 10).ToString(), 4, "Right", " ") & vbCrLf
-            pi &= "Fa0/0         10.10.10.3      Fa0/1         172.16.10.6     11 0043 0043  " & CommonString.FormatString(Rand(itt * 10, mint * 10).ToString(), 4, "Right", " ") & vbCrLf
-            pi &= "Fa0/0         10.10.10.5      Fa0/1         172.16.10.7     11 0045 0045  " & CommonString.FormatString(Rand(itt * 10, mint * 10).ToString(), 4, "Right", " ") & vbCrLf
+            pi &= "Fa0/0         10.10.10.2      Fa0/1         172.16.10.4     01 0000 0C01  " & CommonString.FormatString(Rand(highLog * 10, lowLog * 10).ToString(), 4, "Right", " ") & vbCrLf
+            pi &= "Fa0/0         10.10.10.3      Fa0/1         172.16.10.6     11 0043 0043  " & CommonString.FormatString(Rand(highLog * 10, lowLog * 10).ToString(), 4, "Right", " ") & vbCrLf
+            pi &= "Fa0/0         10.10.10.5      Fa0/1         172.16.10.7     11 0045 0045  " & CommonString.FormatString(Rand(highLog * 10, lowLog * 10).ToString(), 4, "Right", " ") & vbCrLf
         End If
 
         BuildFlowCacheReport = pi
@@ -179,10 +179,10 @@ Module FlowReportFormatter
         Dim LineItem() As String = {"TCP-WWW", "TCP-NTP", "TCP-other", "UDP-TFTP", "UDP-other", "ICMP"}
         ' These bounds repeat BuildFlowCacheReport's formulas, so the per-protocol counts fall in
         ' the same range as the flow rows.
-        Dim itt As Int32 = Math.Log(nsEngine.[global].Krang_Time)
-        Dim mint As Int32 = Math.Log(nsEngine.[global].Krang_Time - (nsEngine.[global].Krang_Time * 0.8))
-        Dim mint1, mint2, mint3 As Int32
-        Dim mint4, mint5, mint6 As Decimal
+        Dim highLog As Int32 = Math.Log(nsEngine.[global].Krang_Time)
+        Dim lowLog As Int32 = Math.Log(nsEngine.[global].Krang_Time - (nsEngine.[global].Krang_Time * 0.8))
+        Dim totalPackets, totalBytes, totalPacketsPerFlow As Int32
+        Dim totalRate, totalActive, totalIdle As Decimal
         ' The arrays run from 0 to 6. Only indices 1 to 6 are used, matching LineItem(i - 1).
         Dim pktValues(6) As Int32
         Dim byteValues(6) As Int32
@@ -192,31 +192,31 @@ Module FlowReportFormatter
         Dim idleValues(6) As Decimal
         introw = String.Empty
         For i As Int32 = 1 To 6 'Calculate Total Pkts
-            pktValues(i) = Rand(itt * 10, mint * 10)
-            mint1 = mint1 + pktValues(i)
+            pktValues(i) = Rand(highLog * 10, lowLog * 10)
+            totalPackets = totalPackets + pktValues(i)
         Next
         For i As Int32 = 1 To 6  'Calculate Total byets
-            byteValues(i) = Rand(itt * 100, mint * 100)
-            mint2 = mint2 + byteValues(i)
+            byteValues(i) = Rand(highLog * 100, lowLog * 100)
+            totalBytes = totalBytes + byteValues(i)
         Next
         For i As Int32 = 1 To 6  'Calculate Total packets/Flow
-            flowValues(i) = Rand(itt * 10, mint * 10)
-            mint3 = mint3 + flowValues(i)
+            flowValues(i) = Rand(highLog * 10, lowLog * 10)
+            totalPacketsPerFlow = totalPacketsPerFlow + flowValues(i)
         Next
         For i As Int32 = 1 To 6
             ' The "/" operator yields a fractional value. For example, 7 becomes 0.7.
             rateValues(i) = (Rand(10, 1) / 10)
-            mint4 = mint4 + rateValues(i)
+            totalRate = totalRate + rateValues(i)
         Next
         For i As Int32 = 1 To 6
             ' The result is a whole number plus one tenth. For example, 1200 + 0.5 gives 1200.5.
             activeValues(i) = (Rand(1250, 1170) + (Rand(10, 1) / 10))
-            mint5 = mint5 + activeValues(i)
+            totalActive = totalActive + activeValues(i)
         Next
 
         For i As Int32 = 1 To 6
             idleValues(i) = (Rand(10, 6) / 10)
-            mint6 = mint6 + idleValues(i)
+            totalIdle = totalIdle + idleValues(i)
         Next
         For i As Int32 = 1 To 6
             introw &= CommonString.FormatString(LineItem(i - 1), 9, "Left", " ")
@@ -240,19 +240,19 @@ Module FlowReportFormatter
         introw &= CommonString.FormatString("Total:", 9, "Left", " ")
         ' Only the packet column is a sum. The remaining columns are averages over the six
         ' protocols.
-        introw &= CommonString.FormatString(mint1.ToString(), 4, "Right", " ")
+        introw &= CommonString.FormatString(totalPackets.ToString(), 4, "Right", " ")
         introw &= Space(6)
         introw &= "0.0"
         introw &= Space(4)
-        introw &= CommonString.FormatString((mint2 / 6).ToString(), 6, "Right", " ")
+        introw &= CommonString.FormatString((totalBytes / 6).ToString(), 6, "Right", " ")
         introw &= Space(2)
-        introw &= CommonString.FormatString((mint3 / 6).ToString(), 4, "Right", " ")
+        introw &= CommonString.FormatString((totalPacketsPerFlow / 6).ToString(), 4, "Right", " ")
         introw &= Space(4)
-        introw &= CommonString.FormatString((mint4 / 6).ToString(), 5, "Right", " ")
+        introw &= CommonString.FormatString((totalRate / 6).ToString(), 5, "Right", " ")
         introw &= Space(2)
-        introw &= CommonString.FormatString((mint5 / 6).ToString(), 8, "Right", " ")
+        introw &= CommonString.FormatString((totalActive / 6).ToString(), 8, "Right", " ")
         introw &= Space(4)
-        introw &= CommonString.FormatString((mint6 / 6).ToString(), 6, "Right", " ")
+        introw &= CommonString.FormatString((totalIdle / 6).ToString(), 6, "Right", " ")
         introw &= vbCrLf
         BuildProtocolStatistics = introw
     End Function

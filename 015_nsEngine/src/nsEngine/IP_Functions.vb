@@ -166,7 +166,7 @@ Partial Module IP_Functions
         Dim zz As Int16
         Dim nn As Int16 = Nothing
         Dim found, change As Boolean
-        Dim am As String
+        Dim sourceLetter As String
         Dim temp_as_num As Integer
         Dim protocol1 As String
         Dim jj As Integer
@@ -434,26 +434,26 @@ Partial Module IP_Functions
 
                             If curr.a_NO_command = True Then
                                 If curr.foundcmds(ii) = "RIP" Then
-                                    am = "R"
+                                    sourceLetter = "R"
 
                                 ElseIf curr.foundcmds(ii) = "IGRP" Then
-                                    am = "I"
+                                    sourceLetter = "I"
                                     temp_as_num = CInt(curr.cmds(ii + 1))
 
                                 ElseIf curr.foundcmds(ii) = "EIGRP" Then
-                                    am = "D"
+                                    sourceLetter = "D"
                                     temp_as_num = CInt(curr.cmds(ii + 1))
 
                                 ElseIf curr.foundcmds(ii) = "OSPF" Then
-                                    am = "O"
+                                    sourceLetter = "O"
                                     temp_as_num = CInt(curr.cmds(ii + 1))
                                 ElseIf curr.foundcmds(ii) = "ISIS" Then
-                                    am = "i"
+                                    sourceLetter = "i"
                                     If IsNumeric(curr.cmds(ii + 1)) Then
                                         temp_as_num = CInt(curr.cmds(ii + 1))
                                     End If
                                 ElseIf curr.foundcmds(ii) = "BGP" Then
-                                    am = "B"
+                                    sourceLetter = "B"
                                     temp_as_num = CInt(curr.cmds(ii + 1))
                                 End If
 
@@ -464,15 +464,15 @@ Partial Module IP_Functions
                                 ' protocol itself was found.
                                 If protocol = "D" Then
                                     Dim found2 As Boolean = False
-                                    For jjj As Integer = 1 To temp_router.ip_routes_number_of
-                                        If Return_Protocol_Letter((temp_router.ip_routes(jjj).Protocol)) = am Then
+                                    For routeIndex As Integer = 1 To temp_router.ip_routes_number_of
+                                        If Return_Protocol_Letter((temp_router.ip_routes(routeIndex).Protocol)) = sourceLetter Then
                                             found2 = True
-                                            EigrpFunctions.OnExternalRouteLost(temp_router, 0, temp_router.ip_routes(jjj), False)
-                                        ElseIf Return_Protocol_Letter((temp_router.ip_routes(jjj).Protocol)) = "C" Then
-                                            If am = "O" Then
-                                                If temp_router.[Interface](temp_router.ip_routes(jjj).outgoing_interface_number).OspfInterface IsNot Nothing Then
-                                                    If temp_router.[Interface](temp_router.ip_routes(jjj).outgoing_interface_number).OspfInterface.ProcessID = temp_as_num Then
-                                                        EigrpFunctions.OnExternalRouteLost(temp_router, 0, temp_router.ip_routes(jjj), False)
+                                            EigrpFunctions.OnExternalRouteLost(temp_router, 0, temp_router.ip_routes(routeIndex), False)
+                                        ElseIf Return_Protocol_Letter((temp_router.ip_routes(routeIndex).Protocol)) = "C" Then
+                                            If sourceLetter = "O" Then
+                                                If temp_router.[Interface](temp_router.ip_routes(routeIndex).outgoing_interface_number).OspfInterface IsNot Nothing Then
+                                                    If temp_router.[Interface](temp_router.ip_routes(routeIndex).outgoing_interface_number).OspfInterface.ProcessID = temp_as_num Then
+                                                        EigrpFunctions.OnExternalRouteLost(temp_router, 0, temp_router.ip_routes(routeIndex), False)
                                                     End If
                                                 End If
                                             End If
@@ -555,20 +555,20 @@ Partial Module IP_Functions
 
             If change = True And protocol = "D" Then
                 Dim found2 As Boolean = False
-                For jjj As Integer = 1 To temp_router.ip_routes_number_of
+                For routeIndex As Integer = 1 To temp_router.ip_routes_number_of
                     ' jj is still the slot set by the last protocol token parsed, which is the
                     ' source that set change. Its routes are injected as EIGRP externals. For an
                     ' OSPF source, connected routes on interfaces in that OSPF process are
                     ' injected too.
-                    If Return_Protocol_Letter((temp_router.ip_routes(jjj).Protocol)) = .ForWhatProtocol(jj) Then
+                    If Return_Protocol_Letter((temp_router.ip_routes(routeIndex).Protocol)) = .ForWhatProtocol(jj) Then
                         found2 = True
-                        EigrpFunctions.OnExternalRouteAdded(temp_router, 0, temp_router.ip_routes(jjj), False)
+                        EigrpFunctions.OnExternalRouteAdded(temp_router, 0, temp_router.ip_routes(routeIndex), False)
 
-                    ElseIf Return_Protocol_Letter((temp_router.ip_routes(jjj).Protocol)) = "C" Then
+                    ElseIf Return_Protocol_Letter((temp_router.ip_routes(routeIndex).Protocol)) = "C" Then
                         If .ForWhatProtocol(jj) = "O" Then
-                            If temp_router.[Interface](temp_router.ip_routes(jjj).outgoing_interface_number).OspfInterface IsNot Nothing Then
-                                If temp_router.[Interface](temp_router.ip_routes(jjj).outgoing_interface_number).OspfInterface.ProcessID = .ForWhatProtocolAsNum(jj) Then
-                                    EigrpFunctions.OnExternalRouteAdded(temp_router, 0, temp_router.ip_routes(jjj), False)
+                            If temp_router.[Interface](temp_router.ip_routes(routeIndex).outgoing_interface_number).OspfInterface IsNot Nothing Then
+                                If temp_router.[Interface](temp_router.ip_routes(routeIndex).outgoing_interface_number).OspfInterface.ProcessID = .ForWhatProtocolAsNum(jj) Then
+                                    EigrpFunctions.OnExternalRouteAdded(temp_router, 0, temp_router.ip_routes(routeIndex), False)
                                 End If
                             End If
                         End If

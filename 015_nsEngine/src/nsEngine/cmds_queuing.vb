@@ -719,17 +719,17 @@ ipprecid4_is_unique:
                     If IsArrayEmpty(ret_val) Then NetSimLogError("Add_Cmap_Match_2(...)", "Split array in case mpls returned no content.")
 
                     Dim y As Int16 'service complicated worker variable.
-                    Dim date_cheese_whiz As Integer
+                    Dim bitIndex As Integer
                     'ip precedence was the command.
                     'only one such match with this id exists.
                     'compare ("match ip precedence").'
                     .num_of_matches += 1
                     .Match(.num_of_matches).match_what = "mpls"
 
-                    For date_cheese_whiz = 0 To UBound(ret_val)
+                    For bitIndex = 0 To UBound(ret_val)
                         'second part to compare.
                         'THESE MUST BE STORED in numerical order ? (.
-                        .Match(.num_of_matches).mpls_bits(date_cheese_whiz + 1) = CShort(ret_val(date_cheese_whiz))
+                        .Match(.num_of_matches).mpls_bits(bitIndex + 1) = CShort(ret_val(bitIndex))
 
                         y += 1
                     Next

@@ -6,18 +6,18 @@ Module IsdnCommands
 
     Public Sub Isdn_Show(ByRef curr As curr_type)
 
-        Dim temp_moneystring As String
+        Dim showKeyword As String
 
 
         ' foundcmds(3) is the word after "isdn", trimmed and lowercased. Only "status" sets
         ' show_output; any other word leaves it as it was.
-        temp_moneystring = Trim$(LCase(curr.foundcmds(3)))
+        showKeyword = Trim$(LCase(curr.foundcmds(3)))
 
         'If any text has been entered after the "isdn" command then act upon it.
 
-        If temp_moneystring <> "" Then
+        If showKeyword <> "" Then
 
-            Select Case temp_moneystring
+            Select Case showKeyword
 
                 Case "status"
 
