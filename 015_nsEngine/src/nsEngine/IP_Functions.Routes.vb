@@ -82,7 +82,7 @@ Partial Module IP_Functions
     ''' datagram size, timeout[, source address or interface]". pTftp marks a ping that carries a
     ''' TFTP transfer.
     ''' </summary>
-    Public Sub do_ping(ByVal pTarget As String, ByVal pOptions As String, ByVal pTftp As TftfPacketEnum)
+    Public Sub do_ping(ByVal pTarget As String, ByVal pOptions As String, ByVal pTftp As TftpPacketEnum)
         Dim packet As New packet_type
         packet.Initialize()
         packet.ip_dest_address = Trim(pTarget)

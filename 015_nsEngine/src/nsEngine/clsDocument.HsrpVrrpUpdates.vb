@@ -572,7 +572,7 @@ Namespace nsEngine
 
                     Dim ping_s As String = ip.ToString_Renamed
                     Dim ping_n As String = ""
-                    IP_Functions.do_ping(ping_s, ping_n, TftfPacketEnum.None)
+                    IP_Functions.do_ping(ping_s, ping_n, TftpPacketEnum.None)
 
                     Router.do_ping_packet = temp_router.do_ping_packet
                     ' NameIsResolved is set only after the resolved address has been pinged.

@@ -385,7 +385,7 @@ Namespace nsEngine
         End Sub
 
         Private Sub ExtendedPingWizardComplete(ByVal sender As ExtendedPing)
-            IP_Functions.do_ping(sender.TargetIPAddress.ToString_Renamed, sender.ToCommands, TftfPacketEnum.None)
+            IP_Functions.do_ping(sender.TargetIPAddress.ToString_Renamed, sender.ToCommands, TftpPacketEnum.None)
             Router.Function = "PINGING"
             temp_router.Function = "PINGING"
             ' The 2900 series and models 1912 and 5002 use the switch execution path; all other
@@ -421,7 +421,7 @@ Namespace nsEngine
         End Sub
 
         Private Sub ExtendedTracerouteWizardComplete(ByVal sender As ExtendedTraceroute)
-            IP_Functions.do_ping(sender.TargetIPAddress.ToString_Renamed, sender.ToCommands, TftfPacketEnum.None)
+            IP_Functions.do_ping(sender.TargetIPAddress.ToString_Renamed, sender.ToCommands, TftpPacketEnum.None)
             Router.Function = "TRACEROUTE"
             temp_router.Function = "TRACEROUTE"
             If temp_router.Series = "2900" Or temp_router.Model = "1912" Or temp_router.Model = "5002" Then
@@ -468,7 +468,7 @@ Namespace nsEngine
                 ' configuration, so "r1-confg" becomes "r1-confg$" followed by the configuration
                 ' text.
                 targetFile = sender.Filename & "$" & cmds_show.Build_Running_Config
-                IP_Functions.do_ping(targetHost, targetFile, TftfPacketEnum.Store)
+                IP_Functions.do_ping(targetHost, targetFile, TftpPacketEnum.Store)
             Else
                 If mIsLoadingConfigFromTftp Then
                     Loading_config = True
@@ -477,7 +477,7 @@ Namespace nsEngine
                 End If
                 targetHost = If(sender.HostType = HostTypeEnum.Address, sender.HostAddress.ToString_Renamed, sender.Hostname)
                 targetFile = sender.Filename
-                IP_Functions.do_ping(targetHost, targetFile, TftfPacketEnum.Request)
+                IP_Functions.do_ping(targetHost, targetFile, TftpPacketEnum.Request)
             End If
 
             Router.Function = "PINGING"

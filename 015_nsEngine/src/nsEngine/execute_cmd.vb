@@ -338,7 +338,7 @@ Partial Module execute_cmd
             temp_router.NameIsResolved = False
             temp_router.NameToResolve = target
         Else
-            IP_Functions.do_ping(target, "", TftfPacketEnum.None)
+            IP_Functions.do_ping(target, "", TftpPacketEnum.None)
         End If
         temp_router.Function = If(trace, "TRACEROUTE", "PINGING")
     End Sub

@@ -972,7 +972,7 @@ Module [global]
         <VBFixedArray(5)> Dim telnet_local_user_db() As local_user_db_type
         Dim telnet_local_user_count As Short
         Dim telnet As telnet_type
-        Dim TftpType As TftfPacketEnum
+        Dim TftpType As TftpPacketEnum
         Dim ssh As Boolean
         Dim ssh_data As telnet_type
         Dim Timeout As String
@@ -2900,7 +2900,7 @@ Module [global]
     ''' <summary>
     ''' None is 0, so a packet whose TftpType was never set reads as None.
     ''' </summary>
-    Public Enum TftfPacketEnum
+    Public Enum TftpPacketEnum
         None
         Request
         Reply
