@@ -118,7 +118,6 @@ Partial Public Class MainWindow2
         End If
     End Sub
 
-    'Added the below in response to #8263
     Private Sub MockWindow6_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.KeyUp
         ' Oem3 is the backtick/tilde key on a US layout. It only toggles the menu when auto-hide
         ' is on, and otherwise does nothing.

@@ -186,7 +186,7 @@ Partial Public Class MainWindow2
 #Region "Startup Page Event Handlers"
 
     Private Sub OpenManualButton_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
-        'CAW-827: NetSim should start up with the Selnero XPS Viewer.
+        'The user manual opens in the Selnero XPS Viewer.
         Dim mXps As New ExternalXpsViewer
         mXps.Show("NetSim User Manual", Common.MyUserManualDirectory, 0)
 
@@ -384,7 +384,7 @@ Partial Public Class MainWindow2
             If Lab.IsDBLab AndAlso Lab.DBLabID <> Guid.Empty Then
                 mCurrentLabID = Lab.DBLabID
 
-                'CAW-801
+                'The lab's name comes from the standard database, else the custom one, else stays as it was.
                 Dim LabName As String = mCurrentLabName
                 Try
                     LabName = mStandardDM.GetLabNameByID(Lab.DBLabID)
@@ -515,7 +515,6 @@ Partial Public Class MainWindow2
             Return False
         End If
 
-        'CAW-419
         'edit 20120108
         'hide the console pane, and wait for lab loading to finish
         'then, decide which console to display based on the mode is beginner or advanced
@@ -705,7 +704,6 @@ Partial Public Class MainWindow2
 
         If IsBeginnerMode() = True Then
             'open Console in beginner mode
-            'CAW-408 change: 
             '1. aligning the console list with the console (this is done in BeginnerModeConsole.xaml, no code change required here)
             '2. Console list is read-only
             If DevicesList.SelectedIndex <> pIndex Then
@@ -803,7 +801,7 @@ Partial Public Class MainWindow2
                                           ControlChars.Quote & " before closing?",
                                       "Selnero NetSim", MessageBoxButton.YesNoCancel, MessageBoxImage.Warning)
 
-            'should select "CANCEL" return. -- CAW-17
+            'should select "CANCEL" return.
             If ans = MessageBoxResult.Cancel Then
                 Return
             End If
