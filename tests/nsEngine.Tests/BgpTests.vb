@@ -23,7 +23,7 @@ Public Class BgpTests
 
     Private Shared Function PathTo(ByVal network As String, ByVal nextHop As String, ByVal ParamArray asNumbers() As Integer) As BgpPath
         Dim path As New BgpPath(New IPv4Address(network), New IPv4Mask(16))
-        path.NextHop2 = New IPv4Address(nextHop)
+        path.NextHop = New IPv4Address(nextHop)
         path.LocalPreference = 100
         path.RoutePath.AsNumbers.AddRange(asNumbers)
         Return path

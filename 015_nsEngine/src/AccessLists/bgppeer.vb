@@ -659,12 +659,12 @@ Namespace AccessLists
 
                             ' Add withdraw routes to debug output
                             For Each we As BgpPath In x.WithdrawnRoutes
-                                _hostProtocol.Logger.LogDebuggingFormat("     withdrawl route {0}/{1}:{2}", we.Destination.ToString(), we.Mask.Slash.ToString(), we.NextHop2.ToString())
+                                _hostProtocol.Logger.LogDebuggingFormat("     withdrawl route {0}/{1}:{2}", we.Destination.ToString(), we.Mask.Slash.ToString(), we.NextHop.ToString())
                             Next
 
                             ' and prefixes
                             For Each wi As BgpPath In x.AddedRoutes
-                                _hostProtocol.Logger.LogDebuggingFormat("     add route {0}/{1}:{2}", wi.Destination.ToString(), wi.Mask.Slash.ToString(), wi.NextHop2.ToString())
+                                _hostProtocol.Logger.LogDebuggingFormat("     add route {0}/{1}:{2}", wi.Destination.ToString(), wi.Mask.Slash.ToString(), wi.NextHop.ToString())
                             Next
                         End If
 

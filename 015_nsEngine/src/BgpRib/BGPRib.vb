@@ -209,7 +209,7 @@ Namespace BgpRib
             End Get
         End Property
 
-        Public Property NextHop2() As IPv4Address
+        Public Property NextHop() As IPv4Address
             Get
                 Return Me._NextHop
             End Get
@@ -257,7 +257,7 @@ Namespace BgpRib
             Me.Age = path.Age
             Me.LocalPreference = path.LocalPreference
             Me.Metric = path.Metric
-            Me.NextHop2 = path.NextHop2
+            Me.NextHop = path.NextHop
             Me.Origin = path.Origin
             Me.Weight = path.Weight
             Me.Tag = path.Tag
@@ -284,7 +284,7 @@ Namespace BgpRib
 
         Private ReadOnly Property IBgpRoute_NextHop() As IPv4Address Implements Bgp.IBgpRoute.NextHop
             Get
-                Return Me.NextHop2
+                Return Me.NextHop
             End Get
         End Property
 
@@ -335,7 +335,7 @@ Namespace BgpRib
         Public Overloads Function Equals(ByVal other As BgpPath) As Boolean Implements IEquatable(Of BgpPath).Equals
             If String.Equals(Me.Destination.ToString(), other.Destination.ToString()) AndAlso _
                 Me.Metric = other.Metric AndAlso _
-                String.Equals(Me.NextHop2.ToString(), other.NextHop2.ToString()) Then
+                String.Equals(Me.NextHop.ToString(), other.NextHop.ToString()) Then
                 'This path is possibly a duplicate
                 If Me.LearnedFromPeer Is Nothing And Not other.LearnedFromPeer Is Nothing Then
                     Return False
@@ -367,7 +367,7 @@ Namespace BgpRib
             ' apart by Equals.
             hash = 91 + Me.Destination.GetHashCode()
             hash = hash * 7 + Me.Metric.GetHashCode()
-            hash = hash * 7 + Me.NextHop2.GetHashCode()
+            hash = hash * 7 + Me.NextHop.GetHashCode()
             Return (hash)
         End Function
 
@@ -403,10 +403,10 @@ Namespace BgpRib
 
         Private Property IRouteAttributes_NextHopAddess() As IPv4Address Implements RouteFilters.IRouteAttributes.NextHopAddess
             Get
-                Return Me.NextHop2
+                Return Me.NextHop
             End Get
             Set(ByVal value As IPv4Address)
-                Me.NextHop2 = value
+                Me.NextHop = value
             End Set
         End Property
 
@@ -427,7 +427,7 @@ Namespace BgpRib
 
         Private ReadOnly Property IRouteAttributes_RouteType() As Routing2.RouteType2 Implements RouteFilters.IRouteAttributes.RouteType
             Get
-                If Me.NextHop2.ToString() = "0.0.0.0" Then
+                If Me.NextHop.ToString() = "0.0.0.0" Then
                     Return Routing2.RouteType2.Local
                 ElseIf Me.StatusCodes.Contains(BgpAttributes.BgpStatusCode.AtomicAggregate) Then
                     Return Routing2.RouteType2.Aggregate
@@ -489,9 +489,9 @@ Namespace BgpRib
             End If
 
             '.3. Locally originated
-            If x.NextHop2.ToString = "0.0.0.0" And Not y.NextHop2.ToString = "0.0.0.0" Then
+            If x.NextHop.ToString = "0.0.0.0" And Not y.NextHop.ToString = "0.0.0.0" Then
                 Return -1
-            ElseIf Not x.NextHop2.ToString = "0.0.0.0" And y.NextHop2.ToString = "0.0.0.0" Then
+            ElseIf Not x.NextHop.ToString = "0.0.0.0" And y.NextHop.ToString = "0.0.0.0" Then
                 Return 1
             End If
 

@@ -911,7 +911,7 @@ Friend Class RouteMapEntry
                     result = True
                     Exit For
                 End If
-                If routeType = Routing2.RouteType2.Local AndAlso path.NextHop2.ToString() = "0.0.0.0" Then
+                If routeType = Routing2.RouteType2.Local AndAlso path.NextHop.ToString() = "0.0.0.0" Then
                     result = True
                     Exit For
                 End If
@@ -924,7 +924,7 @@ Friend Class RouteMapEntry
             result = False
             For Each aclName As String In Me._NextHopAcls
                 acl = Me._AclQuery.FindAclByIdentity(aclName)
-                If acl.IsSubnetIncluded(New IPv4Subnet(path.NextHop2, 32)) Then
+                If acl.IsSubnetIncluded(New IPv4Subnet(path.NextHop, 32)) Then
                     result = True
                     Exit For
                 End If
@@ -972,7 +972,7 @@ Friend Class RouteMapEntry
             result = False
             For Each prefixListName As String In Me._NextHopPrefixLists
                 Dim prefixList As PrefixFilters.IPv4PrefixList = Me._PrefixListQuery.FindPrefixListByName(prefixListName)
-                If prefixList.IsSubnetIncluded(New IPv4Subnet(path.NextHop2, 32)) Then
+                If prefixList.IsSubnetIncluded(New IPv4Subnet(path.NextHop, 32)) Then
                     result = True
                     Exit For
                 End If
@@ -1050,7 +1050,7 @@ Friend Class RouteMapEntry
             End If
 
             If Me._SetNextHopAddress IsNot Nothing Then
-                path.NextHop2 = Me._SetNextHopAddress
+                path.NextHop = Me._SetNextHopAddress
             End If
 
         End If

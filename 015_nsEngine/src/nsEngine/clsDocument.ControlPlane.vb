@@ -322,7 +322,7 @@ Partial Public Class clsDocument
                         If (Router.ip_routes_possible(index).Protocol = "B") _
                             And (Router.ip_routes_possible(index).route = r1.Destination.ToString) _
                                   And (Router.ip_routes_possible(index).Mask = r1.Mask.Slash) _
-                                  And (Router.ip_routes_possible(index).next_hop = r1.NextHop2.ToString) Then
+                                  And (Router.ip_routes_possible(index).next_hop = r1.NextHop.ToString) Then
                             Exit For
                         End If
                     Next
@@ -345,7 +345,7 @@ Partial Public Class clsDocument
             'Added Routes to the list sent by Bgp
             If e.NewRoutes.Count > 0 Then
                 For Each r1 As BgpPath In e.NewRoutes
-                    If r1.NextHop2.ToString = "0.0.0.0" Then Continue For
+                    If r1.NextHop.ToString = "0.0.0.0" Then Continue For
                     'Determine AD, eBGP or iBGP
                     Dim AD As Integer
                     ' iBGP routes get distance 200 and eBGP routes get 20, so eBGP is preferred
@@ -355,7 +355,7 @@ Partial Public Class clsDocument
                     Else
                         AD = 20
                     End If
-                    update_routes(r1.Destination.ToString, String.Empty, r1.NextHop2.ToString, r1.Destination.ToDecimal, r1.Mask.Slash, AD, "B", 0, String.Empty, 0, "", 0, 0, String.Empty, 0)
+                    update_routes(r1.Destination.ToString, String.Empty, r1.NextHop.ToString, r1.Destination.ToDecimal, r1.Mask.Slash, AD, "B", 0, String.Empty, 0, "", 0, 0, String.Empty, 0)
                 Next
             End If
         Catch

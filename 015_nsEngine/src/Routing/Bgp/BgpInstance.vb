@@ -126,7 +126,7 @@ Friend NotInheritable Class BgpInstance
         If _networks.Contains(key) Then Return
         _networks.Add(key)
         Dim path As New BgpPath(address, mask)
-        path.NextHop2 = New nsEngine.IPv4Address("0.0.0.0")
+        path.NextHop = New nsEngine.IPv4Address("0.0.0.0")
         path.Weight = LocalWeight
         path.LocalPreference = EffectiveLocalPreference
         path.Origin = BgpOrigin.Igp
@@ -149,8 +149,8 @@ Friend NotInheritable Class BgpInstance
     ''' Prefers the path whose next hop is this router or a directly connected neighbor.
     ''' </summary>
     Public Function FindIgpNeighborDistanceForRoute(ByVal path As BgpPath) As Integer Implements BgpPathHost.FindIgpNeighborDistanceForRoute
-        If path.NextHop2 Is Nothing OrElse path.NextHop2.ToString() = "0.0.0.0" Then Return 0
-        If _systemProvider.IsPeerDirectlyConnected(path.NextHop2) Then Return 0
+        If path.NextHop Is Nothing OrElse path.NextHop.ToString() = "0.0.0.0" Then Return 0
+        If _systemProvider.IsPeerDirectlyConnected(path.NextHop) Then Return 0
         Return 1
     End Function
 

@@ -417,7 +417,7 @@ Partial Friend NotInheritable Class BgpPeer
                     ' neither. Because route is a fresh BgpPath, this match depends on BgpPath's
                     ' Equals.
                     If Me._pendingAdditions.Contains(route) Then
-                        If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: adjacency out table changed; route {0}/{1}:{2} from {3} removed form pending new list instead of added to pending withdrawl", route.Destination.ToString, route.Mask.Slash.ToString, route.NextHop2.ToString, Neighbor)
+                        If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: adjacency out table changed; route {0}/{1}:{2} from {3} removed form pending new list instead of added to pending withdrawl", route.Destination.ToString, route.Mask.Slash.ToString, route.NextHop.ToString, Neighbor)
                         Me._pendingAdditions.Remove(route)
                     Else
                         Me._pendingWithdrawals.Add(route)
@@ -548,10 +548,10 @@ Partial Friend NotInheritable Class BgpPeer
             If MyBase._debugFlags.Messages Or MyBase._debugFlags.UpdateMessages Then
                 Me._device.Logger.LogDebuggingFormat("BGP: sending update to peer {0} ({1}) #{2}", Me.NeighborID, updateMessage.UpdateId, Me._updateSequence)
                 For Each route As BgpPath In withdrawnRoutes
-                    Me._device.Logger.LogDebuggingFormat("     withdrawl route {0}/{1}:{2} from {3} ", route.Destination.ToString, route.Mask.Slash.ToString, route.NextHop2.ToString, Me.Neighbor)
+                    Me._device.Logger.LogDebuggingFormat("     withdrawl route {0}/{1}:{2} from {3} ", route.Destination.ToString, route.Mask.Slash.ToString, route.NextHop.ToString, Me.Neighbor)
                 Next
                 For Each route As BgpPath In addedRoutes
-                    Me._device.Logger.LogDebuggingFormat("     add route {0}/{1}:{2} from {3} ", route.Destination.ToString, route.Mask.Slash.ToString, route.NextHop2.ToString, Me.Neighbor)
+                    Me._device.Logger.LogDebuggingFormat("     add route {0}/{1}:{2} from {3} ", route.Destination.ToString, route.Mask.Slash.ToString, route.NextHop.ToString, Me.Neighbor)
                 Next
             End If
             Me.SendPacket(updateMessage)
@@ -641,7 +641,7 @@ Partial Friend NotInheritable Class BgpPeer
                     For Each path As BgpPath In message.WithdrawnRoutes
                         ' Loop prevention: a path whose AsNumbers already hold the local AS is skipped.
                         If Not path.AsPath.AsNumbers.Contains(Me._instance.LocalAS) Then
-                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: withdrawal route {0}/{1}:{2} from {3} received and uninstalled; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.AsPath.AsNumbers), Me._instance.LocalAS, message.UpdateId)
+                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: withdrawal route {0}/{1}:{2} from {3} received and uninstalled; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop.ToString, Neighbor, String.Join(" ", path.AsPath.AsNumbers), Me._instance.LocalAS, message.UpdateId)
                             ' Withdrawn paths get the same rewriting as added paths below, so both
                             ' carry matching LearnedFromPeer, weight, INTERNAL flag, next hop and
                             ' LocalPreference.
@@ -651,19 +651,19 @@ Partial Friend NotInheritable Class BgpPeer
                             path.Weight = Me.EffectiveWeight
                             If Me._instance.LocalAS = Me.RemoteAS Then
                                 path.StatusCodes.Add(BgpStatusCode.INTERNAL)
-                                If path.NextHop2.ToString = "0.0.0.0" OrElse path.NextHopSelf = AdminState.NEVER Then path.NextHop2 = Me.Neighbor : path.NextHopSelf = AdminState.ANY
+                                If path.NextHop.ToString = "0.0.0.0" OrElse path.NextHopSelf = AdminState.NEVER Then path.NextHop = Me.Neighbor : path.NextHopSelf = AdminState.ANY
                             Else
                                 path.StatusCodes.Remove(BgpStatusCode.INTERNAL)
                                 ' Between different ASes the next hop is always the neighbor
                                 ' address.
-                                path.NextHop2 = Me.Neighbor
+                                path.NextHop = Me.Neighbor
                             End If
                             ' The marker set on outgoing copies toward an external peer is
                             ' replaced by this peer's DefaultLocalPreference.
                             If path.LocalPreference = -2147483647 Then path.LocalPreference = Me.DefaultLocalPreference
                             withdrawnPaths.Add(path)
                         Else
-                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: withdrawal route {0}/{1}:{2} from {3} ignored because BGP split-horizon; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.AsPath.AsNumbers), Me._instance.LocalAS, message.UpdateId)
+                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: withdrawal route {0}/{1}:{2} from {3} ignored because BGP split-horizon; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop.ToString, Neighbor, String.Join(" ", path.AsPath.AsNumbers), Me._instance.LocalAS, message.UpdateId)
                         End If
                     Next
                     Me._inboundTable.Remove(withdrawnPaths)
@@ -673,22 +673,22 @@ Partial Friend NotInheritable Class BgpPeer
                     Dim addedPaths As New List(Of BgpPath)
                     For Each path As BgpPath In message.AddedRoutes
                         If Not path.AsPath.AsNumbers.Contains(Me._instance.LocalAS) Then
-                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: route {0}/{1}:{2} from {3} received and installed; ASSegment: {4}; LocalAS: {5}; RemoteAS: {6} ({7})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.AsPath.AsNumbers), Me._instance.LocalAS, Me.RemoteAS, message.UpdateId)
+                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: route {0}/{1}:{2} from {3} received and installed; ASSegment: {4}; LocalAS: {5}; RemoteAS: {6} ({7})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop.ToString, Neighbor, String.Join(" ", path.AsPath.AsNumbers), Me._instance.LocalAS, Me.RemoteAS, message.UpdateId)
                             path = New BgpPath(path)
                             path.LearnedFromPeer = Me
                             path.Age = DateTime.Now
                             path.Weight = Me.EffectiveWeight
                             If Me._instance.LocalAS = Me.RemoteAS Then
                                 path.StatusCodes.Add(BgpStatusCode.INTERNAL)
-                                If path.NextHop2.ToString = "0.0.0.0" OrElse path.NextHopSelf = AdminState.NEVER Then path.NextHop2 = Me.Neighbor : path.NextHopSelf = AdminState.ANY
+                                If path.NextHop.ToString = "0.0.0.0" OrElse path.NextHopSelf = AdminState.NEVER Then path.NextHop = Me.Neighbor : path.NextHopSelf = AdminState.ANY
                             Else
                                 path.StatusCodes.Remove(BgpStatusCode.INTERNAL)
-                                path.NextHop2 = Me.Neighbor
+                                path.NextHop = Me.Neighbor
                             End If
                             If path.LocalPreference = -2147483647 Then path.LocalPreference = Me.DefaultLocalPreference
                             addedPaths.Add(path)
                         Else
-                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: route {0}/{1}:{2} from {3} ignored because BGP split-horizon; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop2.ToString, Neighbor, String.Join(" ", path.AsPath.AsNumbers), Me._instance.LocalAS, message.UpdateId)
+                            If MyBase._debugFlags.Events Or MyBase._debugFlags.RibEvent Then Me._device.Logger.LogDebuggingFormat("BGP: route {0}/{1}:{2} from {3} ignored because BGP split-horizon; ASSegment: {4}; LocalAS: {5} ({6})", path.Destination.ToString, path.Mask.Slash.ToString, path.NextHop.ToString, Neighbor, String.Join(" ", path.AsPath.AsNumbers), Me._instance.LocalAS, message.UpdateId)
                         End If
                     Next
                     Me._inboundTable.Add(addedPaths)
