@@ -180,10 +180,10 @@ bye:
                                                 ' parent is not shut down and its protocol is up.
                                                 ' The address-change notice below is sent either
                                                 ' way.
-                                                Call OspfCommandHandler.OspfInterfaceUp2(device, device.rtr.OspfV3, i)
+                                                Call OspfCommandHandler.OspfInterfaceUp(device, device.rtr.OspfV3, i)
                                             End If
                                         End If
-                                        Call OspfCommandHandler.OspfAddressChanged2(device, device.rtr.OspfV3, i, "")
+                                        Call OspfCommandHandler.OspfAddressChanged(device, device.rtr.OspfV3, i, "")
                                     End If
                                     If Not String.IsNullOrEmpty(packet.ipv6_router_advertisement.dns_server) Then
                                         IP_Functions.AddIPNameServer(device, New IPv6Address(packet.ipv6_router_advertisement.dns_server))

@@ -108,9 +108,9 @@ Namespace Api
 
                     If IPv4Address.IsValidAddress(command.cmds(2)) And IsNumeric(command.cmds(5)) Then
                         If command.a_NO_command Then
-                            RemoveOspfNetwork2(router, router.rtr.OspfCurrentProcess, command.cmds(5), command.cmds(2), wildcard)
+                            RemoveOspfNetwork(router, router.rtr.OspfCurrentProcess, command.cmds(5), command.cmds(2), wildcard)
                         Else
-                            AddOspfNetwork2(router, router.rtr.OspfCurrentProcess, curr.cmds(5), curr.cmds(2), wildcard)
+                            AddOspfNetwork(router, router.rtr.OspfCurrentProcess, curr.cmds(5), curr.cmds(2), wildcard)
                         End If
                     Else
                         Invalid_Input()
@@ -410,7 +410,7 @@ Namespace Api
                                     If (protocol.OspfVersion = OspfProtocol.eOspfVersion.Version3) Then
                                         router.rtr.ospf_v3_enabled = True
                                     End If
-                                    AddOspfProcess2(router, protocol, command.cmds(3))
+                                    AddOspfProcess(router, protocol, command.cmds(3))
                                 End If
                                 If ospfInterface.State <> OspfBaseInterface.eOspfInterfaceState.emDown Then
                                     ' The interface is up in a different area, so its old area
@@ -470,7 +470,7 @@ Namespace Api
         ''' <param name="areaId">OSPF area ID</param>
         ''' <param name="address">OSPF Network IP</param>
         ''' <param name="wildcard">Wildcard mask of the network</param>
-        Public Sub AddOspfNetwork2(ByRef router As router_type, ByVal processId As Double, ByVal areaId As Integer, ByVal address As String, ByVal wildcard As String)
+        Public Sub AddOspfNetwork(ByRef router As router_type, ByVal processId As Double, ByVal areaId As Integer, ByVal address As String, ByVal wildcard As String)
             Try
                 If (router.rtr.OspfV2 IsNot Nothing) Then
                     Dim process As OspfProcess
@@ -499,13 +499,13 @@ Namespace Api
         ''' <param name="areaId">OSPF area ID</param>
         ''' <param name="address">OSPF Network IP</param>
         ''' <param name="wildcard">Wildcard mask of the network</param>
-        Public Sub RemoveOspfNetwork2(ByRef router As router_type, ByVal processId As Double, ByVal areaId As Integer, ByVal address As String, ByVal wildcard As String)
+        Public Sub RemoveOspfNetwork(ByRef router As router_type, ByVal processId As Double, ByVal areaId As Integer, ByVal address As String, ByVal wildcard As String)
             Try
                 If router.rtr.OspfV2 IsNot Nothing Then
                     Dim network As OspfNetwork
                     Dim networkAddress As IPv4Address
                     Dim networkWildcard As IPv4Wildcard
-                    ' Unlike AddOspfNetwork2, the process is not looked up here. The ID goes
+                    ' Unlike AddOspfNetwork, the process is not looked up here. The ID goes
                     ' straight to RemoveInterfaceMask.
                     networkAddress = New IPv4Address(address)
                     networkWildcard = New IPv4Wildcard(wildcard)
@@ -516,7 +516,7 @@ Namespace Api
                 NetSimLogError("Ospf::RemoveOspfNetwork()", ex.ToString)
             End Try
         End Sub
-        Public Sub OspfAddressChanged2(ByRef router As router_type, ByRef protocol As OspfProtocol, ByVal interfaceNumber As Integer, ByVal previousAddress As String)
+        Public Sub OspfAddressChanged(ByRef router As router_type, ByRef protocol As OspfProtocol, ByVal interfaceNumber As Integer, ByVal previousAddress As String)
             Dim subnet As IIPSubnet, address As IIPAddress
             subnet = Nothing : address = Nothing
 
@@ -534,28 +534,28 @@ Namespace Api
                         ' Other interfaces use their own.
                         If .interface_type = "IPV6" Then
                             If Not router.interface(.Parent_int_number).shutdown_state And router.interface(.Parent_int_number).line_state = "up" Then
-                                OspfInterfaceUp2(router, protocol, interfaceNumber)
+                                OspfInterfaceUp(router, protocol, interfaceNumber)
                             End If
                         Else
                             If Not .shutdown_state And .line_state = "up" Then
-                                OspfInterfaceUp2(router, protocol, interfaceNumber)
+                                OspfInterfaceUp(router, protocol, interfaceNumber)
                             End If
                         End If
                     ElseIf Len(.ip_Address) = 0 Then 'if previous address was set, but not new address.
                         'Means, previous address was removed by user.
-                        OspfInterfaceDown2(router, protocol, interfaceNumber)
+                        OspfInterfaceDown(router, protocol, interfaceNumber)
                         .OspfInterface.ConfigureAddress(Nothing, Nothing)
                     Else
                         ' On a change of address the interface is taken down only when its state
                         ' value is above 1. It is then reconfigured and brought back up if it is
                         ' not shut down and its line is up.
                         If CInt(.OspfInterface.State) > 1 Then
-                            OspfInterfaceDown2(router, protocol, interfaceNumber)
+                            OspfInterfaceDown(router, protocol, interfaceNumber)
                         End If
                         .OspfInterface.ConfigureAddress(address, subnet.Mask)
 
                         If Not .shutdown_state And .line_state = "up" Then
-                            OspfInterfaceUp2(router, protocol, interfaceNumber)
+                            OspfInterfaceUp(router, protocol, interfaceNumber)
                         End If
                     End If
                 End With
@@ -563,7 +563,7 @@ Namespace Api
                 NetSimLogError("Ospf::OspfAddressChanged()", ex.ToString)
             End Try
         End Sub
-        Public Sub OspfInterfaceUp2(ByRef router As router_type, ByRef protocol As OspfProtocol, ByVal interfaceNumber As Integer)
+        Public Sub OspfInterfaceUp(ByRef router As router_type, ByRef protocol As OspfProtocol, ByVal interfaceNumber As Integer)
             Try
                 ' Does nothing for an interface with no IP address.
                 If Not IsStringEmpty(router.interface(interfaceNumber).ip_Address) Then
@@ -573,7 +573,7 @@ Namespace Api
                 NetSimLogError("Ospf::OspfInterfaceUp()", ex.ToString)
             End Try
         End Sub
-        Public Sub OspfInterfaceDown2(ByRef router As router_type, ByRef protocol As OspfProtocol, ByVal interfaceNumber As Integer)
+        Public Sub OspfInterfaceDown(ByRef router As router_type, ByRef protocol As OspfProtocol, ByVal interfaceNumber As Integer)
 
             Try
                 protocol.InterfaceProtocolDown(router.interface(interfaceNumber).OspfInterface)
@@ -582,7 +582,7 @@ Namespace Api
             End Try
         End Sub
 
-        Public Sub AddOspfProcess2(ByRef router As router_type, ByRef protocol As OspfProtocol, ByVal processId As Double)
+        Public Sub AddOspfProcess(ByRef router As router_type, ByRef protocol As OspfProtocol, ByVal processId As Double)
             Dim index As Integer
 
             Try
@@ -615,7 +615,7 @@ Namespace Api
             End Try
         End Sub
 
-        Public Sub RemoveOspfProcess2(ByRef router As router_type, ByRef protocol As OspfProtocol, ByVal processId As Double)
+        Public Sub RemoveOspfProcess(ByRef router As router_type, ByRef protocol As OspfProtocol, ByVal processId As Double)
             Try
                 ' Removing an unknown process ID does nothing.
                 If protocol.ProcessExists(processId) Then

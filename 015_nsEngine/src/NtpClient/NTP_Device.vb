@@ -312,7 +312,7 @@ Namespace NtpClient
             IsIpAddressAllowed = Is_Source_Address_OK
 
         End Function
-        Friend Sub SendNtpRequests2(ByVal send_packet As clsDocument.PacketHandler)
+        Friend Sub SendNtpRequests(ByVal send_packet As clsDocument.PacketHandler)
             Try
                 For Each Me_Server As PeerAssociation In Servers
                     If Is_Access_Granted(DirectCast(Me_Server.Address, IPv4Address)) Then

@@ -22,7 +22,7 @@ Partial Module IP_Functions
         End With
         ' OSPF learns the new address (or its removal) on the interface.
         If pRouter.rtr.OspfV2 IsNot Nothing AndAlso pRouter.interface(int_num).OspfInterface IsNot Nothing AndAlso Not (String.IsNullOrEmpty(previousAddress) AndAlso String.IsNullOrEmpty(ipaddress)) Then
-            Api.OspfCommandHandler.OspfAddressChanged2(pRouter, pRouter.rtr.OspfV2, int_num, previousAddress)
+            Api.OspfCommandHandler.OspfAddressChanged(pRouter, pRouter.rtr.OspfV2, int_num, previousAddress)
         End If
         If String.IsNullOrEmpty(ipaddress) Then Exit Sub
 

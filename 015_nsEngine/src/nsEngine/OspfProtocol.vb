@@ -627,11 +627,11 @@ Friend Class OspfProtocol
         If Not String.IsNullOrEmpty(router.interface(interfaceIndex).ip_Address) Then
             ' on the event that the interface has been assigned an 
             ' ip address before change network type, re-assign ip address.
-            Call Api.OspfCommandHandler.OspfAddressChanged2(router, protocol, interfaceIndex, String.Empty)
+            Call Api.OspfCommandHandler.OspfAddressChanged(router, protocol, interfaceIndex, String.Empty)
         ElseIf Not CBool(router.interface(interfaceIndex).shutdown_state) AndAlso router.interface(interfaceIndex).protocol_state = "up" Then
             ' if ip address has not been assigned and the interface
             ' is up and not shut down, run interface protocol up.
-            Call Api.OspfCommandHandler.OspfInterfaceUp2(router, protocol, interfaceIndex)
+            Call Api.OspfCommandHandler.OspfInterfaceUp(router, protocol, interfaceIndex)
         End If
     End Sub
 

@@ -137,7 +137,7 @@ Namespace nsEngine
             ' the loop below, which picks created interfaces whose Parent_int_number is i.
             If Router.interface(i).interface_type <> "IPV6" Then
                 If Router.rtr.ospf_enabled = True Then
-                    OspfCommandHandler.OspfInterfaceUp2(Router, TargetProtocol, i)
+                    OspfCommandHandler.OspfInterfaceUp(Router, TargetProtocol, i)
                 End If
                 If Router.rtr.ospf_v3_enabled = True Then
                     ' Created interfaces sit from number_of_interfaces + 1 to number_of_interfaces
@@ -145,7 +145,7 @@ Namespace nsEngine
                     ' interfaces give indices 5 and 6.
                     For interface_int = Router.number_of_interfaces + 1 To Router.number_of_interfaces + Router.number_of_Created_Interfaces
                         If Router.interface(interface_int).Parent_int_number = i And Router.interface(interface_int).interface_type = "IPV6" Then
-                            OspfCommandHandler.OspfInterfaceUp2(Router, Router.rtr.OspfV3, interface_int)
+                            OspfCommandHandler.OspfInterfaceUp(Router, Router.rtr.OspfV3, interface_int)
                         End If
                     Next
                 End If
@@ -240,15 +240,15 @@ Namespace nsEngine
             ' Unlike the up path, an IPV6 interface going down is handled here directly in OspfV3.
             If Router.rtr.ospf_enabled = True Then
                 If Router.interface(i).interface_type = "IPV6" Then
-                    OspfCommandHandler.OspfInterfaceDown2(Router, Router.rtr.OspfV3, i)
+                    OspfCommandHandler.OspfInterfaceDown(Router, Router.rtr.OspfV3, i)
                 Else
-                    OspfCommandHandler.OspfInterfaceDown2(Router, Router.rtr.OspfV2, i)
+                    OspfCommandHandler.OspfInterfaceDown(Router, Router.rtr.OspfV2, i)
                 End If
             End If
             If Router.rtr.ospf_v3_enabled = True Then
                 For interface_int = Router.number_of_interfaces + 1 To Router.number_of_interfaces + Router.number_of_Created_Interfaces
                     If Router.interface(interface_int).Parent_int_number = i And Router.interface(interface_int).interface_type = "IPV6" Then
-                        OspfCommandHandler.OspfInterfaceDown2(Router, Router.rtr.OspfV3, interface_int)
+                        OspfCommandHandler.OspfInterfaceDown(Router, Router.rtr.OspfV3, interface_int)
                     End If
                 Next
             End If

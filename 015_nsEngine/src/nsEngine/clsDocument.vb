@@ -136,9 +136,9 @@ Namespace nsEngine
                 ' Switches hand NTP traffic to the switch unicast path, and routers hand it to IP
                 ' routing.
                 If LCase(Left(Router.Device_Type, 6)) = "switch" Then
-                    Router.ntp.SendNtpRequests2(New PacketHandler(AddressOf UnicastPacket_Switch))
+                    Router.ntp.SendNtpRequests(New PacketHandler(AddressOf UnicastPacket_Switch))
                 Else
-                    Router.ntp.SendNtpRequests2(New PacketHandler(AddressOf ip_route_packet))
+                    Router.ntp.SendNtpRequests(New PacketHandler(AddressOf ip_route_packet))
                 End If
             Catch ex As Exception
                 ' Only a fixed message is logged; the exception details are dropped.

@@ -236,10 +236,10 @@ Partial Module execute_cmd
                 End If
                 If curr.foundcmds(2) <> "ospf" OrElse Not IsNumeric(curr.cmds(3)) Then Return False
                 If curr.a_NO_command Then
-                    Api.OspfCommandHandler.RemoveOspfProcess2(temp_router, temp_router.rtr.OspfV2, CDbl(curr.cmds(3)))
+                    Api.OspfCommandHandler.RemoveOspfProcess(temp_router, temp_router.rtr.OspfV2, CDbl(curr.cmds(3)))
                 Else
                     temp_router.rtr.ospf_enabled = True
-                    Api.OspfCommandHandler.AddOspfProcess2(temp_router, temp_router.rtr.OspfV2, CDbl(curr.cmds(3)))
+                    Api.OspfCommandHandler.AddOspfProcess(temp_router, temp_router.rtr.OspfV2, CDbl(curr.cmds(3)))
                     temp_router.rtr.OspfCurrentProcess = CDbl(curr.cmds(3))
                     Set_Mode(OspfMode)
                 End If

@@ -563,7 +563,7 @@ PIECE_OF_JUNK:
                         'removed as an interfacenum from OSPF if it has no address.
 
                         If pRouter.rtr.ospf_enabled Then
-                            Api.OspfCommandHandler.OspfInterfaceDown2(pRouter, temp_router.rtr.OspfV2, int_num)
+                            Api.OspfCommandHandler.OspfInterfaceDown(pRouter, temp_router.rtr.OspfV2, int_num)
                         End If
                         pRouter.interface(int_num).ip_Address = ""
                         pRouter.interface(int_num).subnet_mask = ""
