@@ -313,7 +313,6 @@ Partial Module Various_Functions
   End Function
 
   Public Function getInterfaceNameShort(ByRef InterfaceName As String, Optional ByVal NumberOfLettersToDisplay As Integer = 2) As String
-    'as per CR-P2 v6.22
     'it is more important that the port names present consistently on User interfaces
     'the current change introduces an additional period in cases where the first letter in the
     'interface name is the same as the short form of it

@@ -578,7 +578,7 @@ Partial Public Class clsDocument
         End If
     End Sub
 
-    'PAL-5954 Expose reachable networks
+    'Expose reachable networks
     Public Function GetReachableNetworks() As IEnumerable(Of IPv4Subnet)
         Dim value As New List(Of IPv4Subnet)
         For counter As Integer = 1 To Router.ip_routes_number_of
