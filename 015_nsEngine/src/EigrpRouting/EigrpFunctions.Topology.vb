@@ -52,7 +52,7 @@ Partial Module EigrpFunctions
                                             ' A route whose FD is the infinite value is removed
                                             ' once its query is settled, because it has no usable
                                             ' path left.
-                                            If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(j).FeasibleDistance = &H7FFFFF4C Then
+                                            If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(j).FeasibleDistance = nsEngine.Common.LONGMAX Then
                                                 rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes.RemoveAt(j)
                                             End If
                                         End If
@@ -593,13 +593,13 @@ Partial Module EigrpFunctions
             ' An infinite received delay makes the local, reported and total distances all
             ' infinite. Only the bandwidth is still kept at the larger of the local cost and the
             ' received value.
-            If Delay = &H7FFFFF4C Then
+            If Delay = nsEngine.Common.LONGMAX Then
 
-                delay2 = &H7FFFFF4C
+                delay2 = nsEngine.Common.LONGMAX
                 reported_bandwidth = Bandwidth
                 Bandwidth2 = Math.Max(GetEigrpBandwidthCostForInterface2(rtr, interface_number), Bandwidth) ' So at least we pass the value passed as argument if is higher.
-                total_fd = &H7FFFFF4C
-                reported_distance = &H7FFFFF4C
+                total_fd = nsEngine.Common.LONGMAX
+                reported_distance = nsEngine.Common.LONGMAX
 
             Else
 
@@ -803,10 +803,10 @@ Partial Module EigrpFunctions
                         Else
 
                             ' an infinite reported metric message is considered.
-                            If eigrp_packet.mRoutes(j).mDelay = &H7FFFFF4C Then 'IF IS INFINITE
+                            If eigrp_packet.mRoutes(j).mDelay = nsEngine.Common.LONGMAX Then 'IF IS INFINITE
                                 ' If the reported metric is inifite 
 
-                                If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(index_o).AllLinks(idx_link).FeasibleDistance = &H7FFFFF4C Then
+                                If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(index_o).AllLinks(idx_link).FeasibleDistance = nsEngine.Common.LONGMAX Then
                                     ' ALREADY HAVE RCVD IT
 
                                 Else
@@ -835,7 +835,7 @@ Partial Module EigrpFunctions
 
                     ' An infinite metric for an unknown destination is ignored, since there is
                     ' nothing to withdraw.
-                    If eigrp_packet.mRoutes(j).mDelay <> &H7FFFFF4C Then
+                    If eigrp_packet.mRoutes(j).mDelay <> nsEngine.Common.LONGMAX Then
                         reply = True
                     End If
 
@@ -847,7 +847,7 @@ Partial Module EigrpFunctions
 
                         If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(index_o).Code = "A" Then
                             ' cannot accept a FC because the active timer is running. Destination routing is not allowed
-                            If eigrp_packet.mRoutes(j).mDelay = &H7FFFFF4C Then
+                            If eigrp_packet.mRoutes(j).mDelay = nsEngine.Common.LONGMAX Then
                                 ' No relevance
                             End If
                         End If

@@ -60,8 +60,8 @@ Friend Class EigrpRoute
             ' Starting at the unreachable distance lets the first link with any finite advertised
             ' distance pass the feasibility check in AddLink2. mAllLinks and both index lists stay
             ' Nothing until links arrive.
-            mFeasibleDistance = 2147483468
-            mFeasibleReportedDistance = 2147483468
+            mFeasibleDistance = Common.LONGMAX
+            mFeasibleReportedDistance = Common.LONGMAX
             mIsNew = False
             mQuerySent = False
             mReplySent = False
@@ -442,7 +442,7 @@ Friend Class EigrpRoute
 
                 Else
 
-                    HopCount = 2147483468
+                    HopCount = Common.LONGMAX
 
                 End If
             End If
@@ -462,7 +462,7 @@ Friend Class EigrpRoute
 
                 Else
 
-                    Delay = 2147483468
+                    Delay = Common.LONGMAX
 
                 End If
             End If
@@ -999,7 +999,7 @@ Friend Class EigrpRoute
 
                 If mCode = "P" Then
 
-                    If link2.AdvertisedDistance < 2147483468 Then
+                    If link2.AdvertisedDistance < Common.LONGMAX Then
 
                         'THIS IS THE NORMAL CASE, NOTHING GOES TO ACTIVE STATE OR WAITING STATE AND NO INFINITE METRIC RECEIVED.
 
@@ -1089,8 +1089,8 @@ Friend Class EigrpRoute
                                 ' Going active sets the distance to unreachable but leaves both
                                 ' index lists as they were.
                                 mTimeWentActive = Krang_Time
-                                mFeasibleDistance = 2147483468
-                                mFeasibleReportedDistance = 2147483468
+                                mFeasibleDistance = Common.LONGMAX
+                                mFeasibleReportedDistance = Common.LONGMAX
 
                                 'MARK ALL LINKS AS QUERIED.
                                 For lIndex = 0 To mAllLinks.Count - 1
@@ -1250,7 +1250,7 @@ Friend Class EigrpRoute
 
                         ' The route is flagged as new only if a reachable path was found. An
                         ' unreachable result still returns the route to passive.
-                        If mFeasibleDistance <> 2147483468 Then
+                        If mFeasibleDistance <> Common.LONGMAX Then
 
                             mIsNew = True
 
@@ -1655,8 +1655,8 @@ MyFooter:
             If mAllLinks.Count > 0 Then
 
                 'Set feasible distance and reported distance to maximum, as though no link exists.
-                lNewFeasibleDistance = 2147483468
-                lNewFeasibleReportedDistance = 2147483468
+                lNewFeasibleDistance = Common.LONGMAX
+                lNewFeasibleReportedDistance = Common.LONGMAX
 
                 lNewLinkIndexes = New LongCollection
                 lNewSuccessorIndexes = New LongCollection
@@ -1707,7 +1707,7 @@ MyFooter:
 
                         Next
 
-                    ElseIf mAllLinks(lLinkIndex).FeasibleDistance = lNewFeasibleDistance And mAllLinks(lLinkIndex).FeasibleDistance <> 2147483468 Then
+                    ElseIf mAllLinks(lLinkIndex).FeasibleDistance = lNewFeasibleDistance And mAllLinks(lLinkIndex).FeasibleDistance <> Common.LONGMAX Then
                         'EQUAL COST PATH: IT IS ANOTHER SUCCESSOR, ORDERED BY ADVERTISED DISTANCE.
                         lHasBeenAdded = False
 
@@ -1751,7 +1751,7 @@ MyFooter:
                         ' A worse path is kept only if it advertises less than the best feasible
                         ' distance found so far and is not unreachable. A later, better link may
                         ' still prune it.
-                        If mAllLinks(lLinkIndex).AdvertisedDistance < lNewFeasibleDistance And mAllLinks(lLinkIndex).AdvertisedDistance <> 2147483468 Then
+                        If mAllLinks(lLinkIndex).AdvertisedDistance < lNewFeasibleDistance And mAllLinks(lLinkIndex).AdvertisedDistance <> Common.LONGMAX Then
 
                             lHasBeenAdded = False
 
@@ -1813,8 +1813,8 @@ MyFooter:
                 ' unreachable.
                 mFeasibleSuccessorsIndexes.Clear()
                 mSuccessorsIndexes.Clear()
-                mFeasibleDistance = 2147483468
-                mFeasibleReportedDistance = 2147483468
+                mFeasibleDistance = Common.LONGMAX
+                mFeasibleReportedDistance = Common.LONGMAX
 
             End If
             '
@@ -1826,8 +1826,8 @@ MyFooter:
 
             'Reset all to maximum positive distance whether or not an error occured during the calculations
             mFeasibleSuccessorsIndexes.Clear()
-            mFeasibleDistance = 2147483468
-            mFeasibleReportedDistance = 2147483468
+            mFeasibleDistance = Common.LONGMAX
+            mFeasibleReportedDistance = Common.LONGMAX
 
         End Try
 
@@ -1898,8 +1898,8 @@ MyFooter:
 
                             'Log invalid state error
                             Call NetSimLogError("EigrpRoute::PerformDualAfterAdd()", "Invalid Feasibility Condition: Feasible successor exists without a successor.")
-                            mFeasibleDistance = 2147483468
-                            mFeasibleReportedDistance = 2147483468
+                            mFeasibleDistance = Common.LONGMAX
+                            mFeasibleReportedDistance = Common.LONGMAX
                             mSuccessorsIndexes = New LongCollection
                             mFeasibleSuccessorsIndexes = New LongCollection
 
@@ -2032,8 +2032,8 @@ MyFooter:
             Call NetSimLogError("EigrpRoute::PerformDualAfterAdd(...)", ex.ToString)
             ' Distances are reset, but the index lists keep whatever changes were made before the
             ' error.
-            mFeasibleDistance = 2147483468
-            mFeasibleReportedDistance = 2147483468
+            mFeasibleDistance = Common.LONGMAX
+            mFeasibleReportedDistance = Common.LONGMAX
 
         End Try
 
@@ -2088,7 +2088,7 @@ MyFooter:
 
                     ' The split uses the advertised distance, not the reply flag. A neighbor that
                     ' answered with an infinite metric is still listed under remaining replies.
-                    If mAllLinks(lIndex).AdvertisedDistance <> 2147483468 Then
+                    If mAllLinks(lIndex).AdvertisedDistance <> Common.LONGMAX Then
 
                         lResult = lResult & mAllLinks(lIndex).GetShowEigrpTopology(pIndentation & "        ") & vbCrLf
 
@@ -2119,7 +2119,7 @@ MyFooter:
                 ' Unreachable" at the unreachable value.
                 lResult = pIndentation & mCode & " " & mNetwork & "/" & Return_Subnet_Slash(mSubnet) & ", " & mSuccessorsIndexes.Count & " successors, FD is "
 
-                If mFeasibleDistance = 2147483468 Then
+                If mFeasibleDistance = Common.LONGMAX Then
 
                     lResult = lResult & "Unreachable" & vbCrLf
 
@@ -2197,7 +2197,7 @@ MyFooter:
                 'Successors first
                 For lIndex = 0 To mAllLinks.Count - 1
 
-                    If mAllLinks(lIndex).AdvertisedDistance <> 2147483468 Then
+                    If mAllLinks(lIndex).AdvertisedDistance <> Common.LONGMAX Then
 
                         lResult = lResult & mAllLinks(lIndex).GetShowEigrpTopology(pIndentation & "        ") & vbCrLf
 
@@ -2226,7 +2226,7 @@ MyFooter:
 
                 lResult = pIndentation & mCode & " " & mNetwork & "/" & Return_Subnet_Slash(mSubnet) & ", " & mSuccessorsIndexes.Count & " successors, FD is "
 
-                If mFeasibleDistance = 2147483468 Then
+                If mFeasibleDistance = Common.LONGMAX Then
 
                     lResult = lResult & "Unreachable" & vbCrLf
 
@@ -2253,7 +2253,7 @@ MyFooter:
 
                         ' Links still at the unreachable value are left out of the passive
                         ' listing.
-                        If mAllLinks(lIndex).AdvertisedDistance <> 2147483468 Then
+                        If mAllLinks(lIndex).AdvertisedDistance <> Common.LONGMAX Then
 
                             lResult = lResult & mAllLinks(lIndex).GetShowEigrpTopology(pIndentation & "        ") & vbCrLf
 
@@ -2312,7 +2312,7 @@ MyFooter:
                 ' prints its own detail block at the same indentation.
                 lResult = pIndentation & "State is Passive, Query origin flag is 1, " & mSuccessorsIndexes.Count & " Successor(s), FD is "
 
-                If mFeasibleDistance = 2147483468 Then
+                If mFeasibleDistance = Common.LONGMAX Then
 
                     lResult = lResult & "Unreachable" & vbCrLf
 
