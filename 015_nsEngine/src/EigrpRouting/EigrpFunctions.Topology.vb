@@ -449,7 +449,7 @@ Partial Module EigrpFunctions
 
     End Sub
 
-    Public Sub RunEigrpProcesses2(ByRef rtr As router_type)
+    Public Sub RunEigrpProcesses(ByRef rtr As router_type)
 
         Try
 

@@ -439,7 +439,7 @@ Partial Module EigrpFunctions
     ''' change. With auto-summary off, the AS keeps summarizing while any interface has a manual
     ''' summary.
     ''' </summary>
-    Public Sub SetEigrpAutoSummary2(ByRef e As router_type, ByVal as_index As Integer, ByVal b As Boolean)
+    Public Sub SetEigrpAutoSummary(ByRef e As router_type, ByVal as_index As Integer, ByVal b As Boolean)
         ' This is for classfull topologys
 
         Try
@@ -555,7 +555,7 @@ Partial Module EigrpFunctions
     ''' Acts only when the passive default is Disabled. With the default Enabled the call changes
     ''' nothing. An interface already listed gets no goodbye and no second entry.
     ''' </summary>
-    Public Sub AddEigrpPassiveInterface2(ByRef r As router_type, ByVal interface_index As Integer, ByVal as_index As Integer)
+    Public Sub AddEigrpPassiveInterface(ByRef r As router_type, ByVal interface_index As Integer, ByVal as_index As Integer)
         Dim is_debug As Boolean = False
 
         Try

@@ -526,7 +526,7 @@ Partial Public Class clsDocument
         ' Routes the OSPF processes chose since the last tick go into the routing table.
         If Router.rtr.OspfV2 IsNot Nothing AndAlso Router.rtr.OspfV2.IsChangedRoutes Then Router.rtr.OspfV2.MaintainRoutes()
         ' EIGRP: hellos, neighbour hold times and the topology's routes into the routing table.
-        If Router.rtr.eigrp_enabled Then EigrpRouting.EigrpFunctions.RunEigrpProcesses2(Router)
+        If Router.rtr.eigrp_enabled Then EigrpRouting.EigrpFunctions.RunEigrpProcesses(Router)
     End Sub
 
     ''' <summary>

@@ -281,7 +281,7 @@ Partial Module execute_cmd
                     EigrpRouting.EigrpFunctions.AddEigrpNetwork(temp_router, asIndex, curr.cmds(2), curr.cmds(3))
                 End If
             Case "auto-summary"
-                EigrpRouting.EigrpFunctions.SetEigrpAutoSummary2(temp_router, asIndex, Not curr.a_NO_command)
+                EigrpRouting.EigrpFunctions.SetEigrpAutoSummary(temp_router, asIndex, Not curr.a_NO_command)
             Case "eigrp"
                 If curr.foundcmds(2) <> "router-id" Then Return False
                 If curr.a_NO_command Then
@@ -305,7 +305,7 @@ Partial Module execute_cmd
                 If curr.a_NO_command Then
                     EigrpRouting.EigrpFunctions.RemoveEigrpPassiveInterface(temp_router, number, asIndex)
                 Else
-                    EigrpRouting.EigrpFunctions.AddEigrpPassiveInterface2(temp_router, number, asIndex)
+                    EigrpRouting.EigrpFunctions.AddEigrpPassiveInterface(temp_router, number, asIndex)
                 End If
             Case Else
                 Return False
