@@ -677,7 +677,7 @@ NextStep:
                     expiredCount = 0
                     For j = 0 To router.rtr.eigrp_neighbors(i).Count - 1
                         'compare ticks
-                        If Krang_Time - router.rtr.eigrp_neighbors(i)(j).laskHelloTime > router.rtr.eigrp_neighbors(i)(j).Hold_Time Then
+                        If Krang_Time - router.rtr.eigrp_neighbors(i)(j).lastHelloTime > router.rtr.eigrp_neighbors(i)(j).Hold_Time Then
                             expiredCount = expiredCount + 1
 
                             If (router.DebugEigrp.mNeighbor Or router.rtr.eigrp_log_neighbor_change(i) Or debugAll) Then

@@ -279,7 +279,7 @@ Partial Module EigrpFunctions
                 End If
 
                 Router.rtr.eigrp_neighbors(EigrpAS)(neighborIndex).lastUpdateReceived = nsEngine.global.Krang_Time
-                Router.rtr.eigrp_neighbors(EigrpAS)(neighborIndex).laskHelloTime = nsEngine.global.Krang_Time
+                Router.rtr.eigrp_neighbors(EigrpAS)(neighborIndex).lastHelloTime = nsEngine.global.Krang_Time
 
                 ' An acknowledge number of 0 carries no acknowledgement, so lastAck and the
                 ' first-update flag stay untouched.
@@ -399,7 +399,7 @@ Partial Module EigrpFunctions
                 Else
                     ' A hello from a known neighbor only refreshes its last-heard time, which
                     ' keeps it from timing out.
-                    Router.rtr.eigrp_neighbors(EigrpAS)(temp_index).laskHelloTime = nsEngine.global.Krang_Time
+                    Router.rtr.eigrp_neighbors(EigrpAS)(temp_index).lastHelloTime = nsEngine.global.Krang_Time
                 End If
             Else
                 ' A goodbye is recognized by parameters that are all ones in AreParametersAllOnes,
@@ -550,7 +550,7 @@ Partial Module EigrpFunctions
                     LogMessages(Router, GetReceivedQueryDebugLines(Router, interface_id, packet, neighbor_ip))
                 End If
 
-                Router.rtr.eigrp_neighbors(EigrpAS)(neighborIndex).laskHelloTime = nsEngine.global.Krang_Time
+                Router.rtr.eigrp_neighbors(EigrpAS)(neighborIndex).lastHelloTime = nsEngine.global.Krang_Time
                 Router.rtr.eigrp_neighbors(EigrpAS)(neighborIndex).sequenceNumber = packet.mSequence
 
                 ' send ack in response

@@ -11,11 +11,11 @@ Partial Module EigrpFunctions
 #Region "EIGRP IMPLEMENT"
 
 
-    Private Sub ManageOutstandingEigrpQueries(ByRef rtr As router_type, ByVal ProcessID As Integer)
+    Private Sub ManageOutstandingEigrpQueries(ByRef rtr As router_type, ByVal asIndex As Integer)
 
         Try
 
-            Dim AffectedRoutes As IList(Of String) = GetListOfNeighborsForReplies(rtr, ProcessID)
+            Dim AffectedRoutes As IList(Of String) = GetListOfNeighborsForReplies(rtr, asIndex)
 
             If AffectedRoutes.Count > 0 Then
 
@@ -26,34 +26,34 @@ Partial Module EigrpFunctions
 
                 For i = 0 To AffectedRoutes.Count - 1
 
-                    idx = GetIndexOfEigrpNeighbor2(rtr, AffectedRoutes(i), ProcessID)
+                    idx = GetIndexOfEigrpNeighbor2(rtr, AffectedRoutes(i), asIndex)
 
                     ' A name with no current neighbor cannot be sent a REPLY. Its pending queries
                     ' are instead marked as replied so they are not handled again.
                     If idx <> -1 Then
 
-                        SendEigrpPacket(rtr, idx, ProcessID, "REPLY", AffectedRoutes(i))
+                        SendEigrpPacket(rtr, idx, asIndex, "REPLY", AffectedRoutes(i))
 
                     Else
 
                         ' The loop walks backwards because RemoveAt shifts later entries down.
-                        For j = rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes.Count - 1 To 0 Step -1
+                        For j = rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes.Count - 1 To 0 Step -1
 
-                            If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(j).Code = "P" Then
+                            If rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(j).Code = "P" Then
 
-                                If Not rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(j).ReplySent Then
+                                If Not rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(j).ReplySent Then
 
-                                    If Not rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(j).QueryOriginatedByMe Then
+                                    If Not rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(j).QueryOriginatedByMe Then
 
-                                        If AffectedRoutes(i) = rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(j).QueryOrigin Then
+                                        If AffectedRoutes(i) = rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(j).QueryOrigin Then
 
-                                            rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(j).ReplySent = True
+                                            rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(j).ReplySent = True
 
                                             ' A route whose FD is the infinite value is removed
                                             ' once its query is settled, because it has no usable
                                             ' path left.
-                                            If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(j).FeasibleDistance = nsEngine.Common.LONGMAX Then
-                                                rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes.RemoveAt(j)
+                                            If rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(j).FeasibleDistance = nsEngine.Common.LONGMAX Then
+                                                rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes.RemoveAt(j)
                                             End If
                                         End If
                                     End If
@@ -70,7 +70,7 @@ Partial Module EigrpFunctions
         End Try
     End Sub
 
-    Private Function GetAllEigrpRoutes2(ByRef rtr As router_type, ByRef ProcessID As LongCollection, ByVal ipv6 As Common.ChecksumMode) As List(Of EigrpRoute)
+    Private Function GetAllEigrpRoutes2(ByRef rtr As router_type, ByRef asIndexes As LongCollection, ByVal ipv6 As Common.ChecksumMode) As List(Of EigrpRoute)
 
         Try
 
@@ -149,8 +149,8 @@ Partial Module EigrpFunctions
                     Dim j2 As Integer
                     Dim k As Integer
 
-                    If ProcessID Is Nothing Then
-                        ProcessID = New LongCollection()
+                    If asIndexes Is Nothing Then
+                        asIndexes = New LongCollection()
                     End If
 
                     For j2 = 0 To hashtbl.Count - 1
@@ -164,9 +164,9 @@ Partial Module EigrpFunctions
                             j = CInt(parts(3))
 
                             routes.Add(rtr.rtr.eigrp_Topology(i).mEigrpRoutes(j))
-                            ' ProcessID grows in step with routes so callers can look up each
+                            ' asIndexes grows in step with routes so callers can look up each
                             ' route's AS by the same position.
-                            ProcessID.Add(i)
+                            asIndexes.Add(i)
 
                         Next
                     Next
@@ -238,7 +238,7 @@ Partial Module EigrpFunctions
 
                                     Dim NextHop As String = curRoute.Successors(j).NextHopAddress
 
-                                    Dim Metirc As Double = IPv4ToDecimal(curRoute.network)
+                                    Dim networkAsNumber As Double = IPv4ToDecimal(curRoute.network)
 
                                     Dim InterfNm As String = curRoute.Successors(j).ViaInterface
                                     Dim InterfIdx As Integer
@@ -269,7 +269,7 @@ Partial Module EigrpFunctions
                                     ' address converted to a number. The feasible distance is
                                     ' passed separately.
                                     frmrouter(rtr.my_router_number).update_routes(curRoute.network, InterfNm,
-                                                                                  NextHop, Metirc,
+                                                                                  NextHop, networkAsNumber,
                                                                                   slashNmbr, adThreshold, protocol, curRoute.FeasibleDistance,
                                                                                   InterfIP4, CShort(InterfIdx), "", Nothing, curRoute.OriginatingAS, String.Empty,
                                                                                   curRoute.Tag)
@@ -306,7 +306,7 @@ Partial Module EigrpFunctions
 
                                             Dim NextHop As String = curRoute.FeasibleSuccessors(k).NextHopAddress
 
-                                            Dim Metirc As Double = IPv4ToDecimal(curRoute.network)
+                                            Dim networkAsNumber As Double = IPv4ToDecimal(curRoute.network)
 
                                             Dim InterfNm As String = curRoute.FeasibleSuccessors(k).ViaInterface
                                             Dim InterfIdx As Integer
@@ -331,7 +331,7 @@ Partial Module EigrpFunctions
                                             End If
 
                                             frmrouter(rtr.my_router_number).update_routes(curRoute.network, InterfNm,
-                                                                                          NextHop, Metirc,
+                                                                                          NextHop, networkAsNumber,
                                                                                           slashNmbr, adThreshold, protocol, curRoute.FeasibleSuccessors(k).FeasibleDistance,
                                                                                           InterfIP4, CShort(InterfIdx), "", Nothing, curRoute.OriginatingAS, String.Empty,
                                                                                           curRoute.FeasibleSuccessors(k).Tag)
@@ -486,7 +486,7 @@ Partial Module EigrpFunctions
     ''' </summary>
     ''' <param name="rtr"></param>
     ''' <param name="interface_number"></param>
-    ''' <param name="ProcessID"></param>
+    ''' <param name="asIndex"></param>
     ''' <param name="Type"></param>
     ''' <param name="RouteType"></param>
     ''' <param name="NextHop"></param>
@@ -505,7 +505,7 @@ Partial Module EigrpFunctions
     ''' <param name="ExternalProtocol"></param>
     ''' <param name="Tag"></param>
     ''' <remarks></remarks>
-    Public Sub AddRouteToEigrpTopologyTable(ByRef rtr As router_type, ByVal interface_number As Integer, ByVal ProcessID As Integer, ByVal Type As String,
+    Public Sub AddRouteToEigrpTopologyTable(ByRef rtr As router_type, ByVal interface_number As Integer, ByVal asIndex As Integer, ByVal Type As String,
                                             ByVal RouteType As String, ByVal NextHop As String, ByVal Delay As Integer,
                                             ByVal Bandwidth As Integer, ByVal Mtu As Integer, ByVal Hopcount As Integer,
                                             ByVal Reliability As Integer, ByVal Load As Integer, ByVal Destination As String,
@@ -532,11 +532,11 @@ Partial Module EigrpFunctions
 
             ' Checks the process id.
 
-            If ProcessID < 0 Or ProcessID > rtr.rtr.eigrp_AS.Count - 1 Then
+            If asIndex < 0 Or asIndex > rtr.rtr.eigrp_AS.Count - 1 Then
                 Exit Sub
             End If
 
-            If rtr.rtr.eigrp_AS(ProcessID).AddressFamily = Common.ChecksumMode.IPv4 Then
+            If rtr.rtr.eigrp_AS(asIndex).AddressFamily = Common.ChecksumMode.IPv4 Then
                 If Not Is_Ip_Valid(Destination) Then
                     Exit Sub
                 End If
@@ -566,7 +566,7 @@ Partial Module EigrpFunctions
 
             Dim index_o As Integer
 
-            index_o = GetIndexOfEigrpTopologyRoute(rtr, ProcessID, Destination, DestinationSubnet)
+            index_o = GetIndexOfEigrpTopologyRoute(rtr, asIndex, Destination, DestinationSubnet)
 
             If index_o = -1 Then
 
@@ -577,13 +577,13 @@ Partial Module EigrpFunctions
                 new_eigrp_route.Wildcard = DestinationWildcard
                 new_eigrp_route.IsNew = True
                 new_eigrp_route.NextHop = NextHop
-                If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes Is Nothing Then
-                    rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes = New List(Of EigrpRoute)()
+                If rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes Is Nothing Then
+                    rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes = New List(Of EigrpRoute)()
                 End If
-                rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes.Add(new_eigrp_route)
+                rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes.Add(new_eigrp_route)
 
                 ' get index.
-                index_o = GetIndexOfEigrpTopologyRoute(rtr, ProcessID, Destination, DestinationSubnet)
+                index_o = GetIndexOfEigrpTopologyRoute(rtr, asIndex, Destination, DestinationSubnet)
 
                 ' A freshly created entry has no links, so the existing-link lookup below is
                 ' skipped and a link is always added.
@@ -606,7 +606,7 @@ Partial Module EigrpFunctions
 
                 ' GETS THE CALCULATION OF THE OF THE EIGRP METRIC PARAMETERS
 
-                With rtr.rtr.eigrp_metric_parameters(ProcessID)
+                With rtr.rtr.eigrp_metric_parameters(asIndex)
 
                     Dim K1 As Integer = .mK1
                     Dim K2 As Integer = .mK2
@@ -652,7 +652,7 @@ Partial Module EigrpFunctions
 
                 ' For received routes, Type holds the sending neighbor's address, so a link is
                 ' identified by local interface plus neighbor.
-                link_idx = rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(index_o).GetIndexOfLinkByViaInterfaceAndAddress(rtr.[interface](interface_number).interface_name_pretty, Type)
+                link_idx = rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(index_o).GetIndexOfLinkByViaInterfaceAndAddress(rtr.[interface](interface_number).interface_name_pretty, Type)
 
                 If link_idx <> -1 Then
                     ExistentRoute = True
@@ -663,22 +663,22 @@ Partial Module EigrpFunctions
 
                 ' Links of an active route are not updated, keeping the values the query was
                 ' started with.
-                If Not rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(index_o).Code = "A" Then
-                    rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(index_o).UpdateLink(NextHop, rtr.[interface](interface_number).interface_name_pretty, Hopcount, delay2, Bandwidth2, Delay, reported_bandwidth, reported_distance, total_fd, Type, Tag)
+                If Not rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(index_o).Code = "A" Then
+                    rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(index_o).UpdateLink(NextHop, rtr.[interface](interface_number).interface_name_pretty, Hopcount, delay2, Bandwidth2, Delay, reported_bandwidth, reported_distance, total_fd, Type, Tag)
                 End If
             Else
 
                 If IsStringEmpty(ExternalProtocol) Then
-                    rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(index_o).AddLink(NextHop, rtr.[interface](interface_number).interface_name_pretty, Hopcount, delay2, Bandwidth2, reported_distance, total_fd, reported_bandwidth, Delay, Type, False, 0, "", 0, "", 0)
+                    rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(index_o).AddLink(NextHop, rtr.[interface](interface_number).interface_name_pretty, Hopcount, delay2, Bandwidth2, reported_distance, total_fd, reported_bandwidth, Delay, Type, False, 0, "", 0, "", 0)
                 Else
-                    rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(index_o).AddLink(NextHop, rtr.[interface](interface_number).interface_name_pretty, Hopcount, delay2, Bandwidth2, reported_distance, total_fd, reported_bandwidth, Delay, Type, True, OriginatingAS, OriginatingIPAddress, ExternalMetric, ExternalProtocol, Tag)
+                    rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(index_o).AddLink(NextHop, rtr.[interface](interface_number).interface_name_pretty, Hopcount, delay2, Bandwidth2, reported_distance, total_fd, reported_bandwidth, Delay, Type, True, OriginatingAS, OriginatingIPAddress, ExternalMetric, ExternalProtocol, Tag)
                 End If
 
                 ' The summarizing hook runs only when a new link is added, not when an existing
                 ' link is updated.
-                If rtr.rtr.eigrp_summarizing(ProcessID) Then
+                If rtr.rtr.eigrp_summarizing(asIndex) Then
 
-                    OnEigrpRouteAdded(rtr, ProcessID, index_o)
+                    OnEigrpRouteAdded(rtr, asIndex, index_o)
 
                 End If
 
@@ -690,9 +690,9 @@ Partial Module EigrpFunctions
 
     End Sub
 
-    Public Sub AddReceivedRouteToTopology(ByRef rtr As router_type, ByVal InterfaceNumber As Integer, ByVal ProcessID As Integer, ByVal Type As String, ByRef Route As EigrpIPRoute)
+    Public Sub AddReceivedRouteToTopology(ByRef rtr As router_type, ByVal InterfaceNumber As Integer, ByVal asIndex As Integer, ByVal Type As String, ByRef Route As EigrpIPRoute)
         ' The caller's Type goes in as Type, and the route's own mType goes in as RouteType.
-        AddRouteToEigrpTopologyTable(rtr, InterfaceNumber, ProcessID, Type, Route.mType, Route.mNextHop, Route.mDelay, Route.mBandwidth, Route.mMtu, Route.mHopCount, Route.mReliability, Route.mLoad, Route.mDestination, Route.mDestinationSubnet, Route.mDestinationWildcard, Route.mOriginatingAS, Route.mOriginatingRouter, Route.mExternalMetric, Route.mExternalProtocol, Route.mTag)
+        AddRouteToEigrpTopologyTable(rtr, InterfaceNumber, asIndex, Type, Route.mType, Route.mNextHop, Route.mDelay, Route.mBandwidth, Route.mMtu, Route.mHopCount, Route.mReliability, Route.mLoad, Route.mDestination, Route.mDestinationSubnet, Route.mDestinationWildcard, Route.mOriginatingAS, Route.mOriginatingRouter, Route.mExternalMetric, Route.mExternalProtocol, Route.mTag)
     End Sub
 
 #Region "EIGRP TOPOLOGY TABLE"
@@ -731,15 +731,15 @@ Partial Module EigrpFunctions
     ''' if the route is no found
     ''' </summary>
     ''' <param name="rtr"></param>
-    ''' <param name="ProcessID"></param>
+    ''' <param name="asIndex"></param>
     ''' <param name="network"></param>
     ''' <param name="subnet"></param>
     ''' <returns></returns>
-    Public Function GetIndexOfEigrpTopologyRoute(ByRef rtr As router_type, ByVal ProcessID As Integer, ByVal network As String, ByVal subnet As String) As Integer
+    Public Function GetIndexOfEigrpTopologyRoute(ByRef rtr As router_type, ByVal asIndex As Integer, ByVal network As String, ByVal subnet As String) As Integer
 
         Try
 
-            Return GetIndexOfRouteInCollection(rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes, network, subnet)
+            Return GetIndexOfRouteInCollection(rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes, network, subnet)
 
         Catch ex As Exception
             NetSimLogError("GetIndexOfEigrpTopologyRoute(...)", ex.ToString())
@@ -758,11 +758,11 @@ Partial Module EigrpFunctions
     ''' </summary>
     ''' <param name="rtr"></param>
     ''' <param name="interface_number">local interface number</param>
-    ''' <param name="ProcessID">Process ID engaging message</param>
+    ''' <param name="asIndex">Process ID engaging message</param>
     ''' <param name="eigrp_packet">Packet received</param>
     ''' <param name="Gateway">Neighbor that sent the update message</param>
     ''' <remarks></remarks>
-    Public Sub ProcessReceivedRoutes(ByRef rtr As router_type, ByVal interface_number As Integer, ByVal ProcessID As Integer, ByRef eigrp_packet As EigrpPacket, ByVal Gateway As String)
+    Public Sub ProcessReceivedRoutes(ByRef rtr As router_type, ByVal interface_number As Integer, ByVal asIndex As Integer, ByRef eigrp_packet As EigrpPacket, ByVal Gateway As String)
 
         Try
             Dim j As Integer
@@ -772,7 +772,7 @@ Partial Module EigrpFunctions
                 Dim reply As Boolean = False
                 Dim changed As Boolean = False
 
-                Dim index_o As Integer = GetIndexOfEigrpTopologyRoute(rtr, ProcessID, eigrp_packet.mRoutes(j).mDestination, eigrp_packet.mRoutes(j).mDestinationSubnet)
+                Dim index_o As Integer = GetIndexOfEigrpTopologyRoute(rtr, asIndex, eigrp_packet.mRoutes(j).mDestination, eigrp_packet.mRoutes(j).mDestinationSubnet)
 
                 ' If the Route is found in Topology Table
                 ' 1. must be immune to outside updates unless changes occurs in the EIGRP topology table
@@ -782,13 +782,13 @@ Partial Module EigrpFunctions
 
                 If index_o >= 0 Then
 
-                    If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(index_o).Code = "A" Then
+                    If rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(index_o).Code = "A" Then
                         'Replies to all neighbors can only be sent when timer expired, and all neighbors replied.
                         ' Then the route code should be updated from active to passive.
                     End If
 
 
-                    Dim links As LongCollection = rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(index_o).GetListOfIndexesByViaInterface(rtr.[interface](interface_number).interface_name_pretty)
+                    Dim links As LongCollection = rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(index_o).GetListOfIndexesByViaInterface(rtr.[interface](interface_number).interface_name_pretty)
 
                     ' No link on the receiving interface, or none from this neighbor, means the
                     ' route is new from this path and is always added.
@@ -796,7 +796,7 @@ Partial Module EigrpFunctions
                         reply = True
                     Else
                         ' The link exists
-                        Dim idx_link As Integer = rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(index_o).GetIndexOfLinkByViaInterfaceAndAddress(rtr.[interface](interface_number).interface_name_pretty, eigrp_packet.mRoutes(j).mNextHop)
+                        Dim idx_link As Integer = rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(index_o).GetIndexOfLinkByViaInterfaceAndAddress(rtr.[interface](interface_number).interface_name_pretty, eigrp_packet.mRoutes(j).mNextHop)
 
                         If idx_link = -1 Then
                             reply = True
@@ -806,7 +806,7 @@ Partial Module EigrpFunctions
                             If eigrp_packet.mRoutes(j).mDelay = nsEngine.Common.LONGMAX Then 'IF IS INFINITE
                                 ' If the reported metric is inifite 
 
-                                If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(index_o).AllLinks(idx_link).FeasibleDistance = nsEngine.Common.LONGMAX Then
+                                If rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(index_o).AllLinks(idx_link).FeasibleDistance = nsEngine.Common.LONGMAX Then
                                     ' ALREADY HAVE RCVD IT
 
                                 Else
@@ -815,7 +815,7 @@ Partial Module EigrpFunctions
                             Else
 
                                 'If the received metric is different from the metric stored should be verified if the previously stored metric was infinite or if is different from infinite but different from the received.
-                                Dim tlnk As EigrpRouteLink = rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(index_o).AllLinks(idx_link)
+                                Dim tlnk As EigrpRouteLink = rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(index_o).AllLinks(idx_link)
                                 ' Only bandwidth and delay are compared. Changes in other metric
                                 ' fields alone do not trigger an update.
                                 If eigrp_packet.mRoutes(j).mBandwidth <> tlnk.Bandwidth Then  'RECEIVED BANDIWIDTH
@@ -845,7 +845,7 @@ Partial Module EigrpFunctions
 
                     If index_o >= 0 Then
 
-                        If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(index_o).Code = "A" Then
+                        If rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(index_o).Code = "A" Then
                             ' cannot accept a FC because the active timer is running. Destination routing is not allowed
                             If eigrp_packet.mRoutes(j).mDelay = nsEngine.Common.LONGMAX Then
                                 ' No relevance
@@ -858,7 +858,7 @@ Partial Module EigrpFunctions
                     eigrp_packet.mRoutes(j).mHopCount = eigrp_packet.mRoutes(j).mHopCount + 1
 
 
-                    AddReceivedRouteToTopology(rtr, interface_number, ProcessID, Gateway, eigrp_packet.mRoutes(j))
+                    AddReceivedRouteToTopology(rtr, interface_number, asIndex, Gateway, eigrp_packet.mRoutes(j))
 
                 End If
             Next
@@ -874,24 +874,24 @@ Partial Module EigrpFunctions
 
 #Region "EIGRP REMOVE ACTIVE ROUTES"
 
-    Public Sub RemoveActiveRoutesAS(ByRef rtr As router_type, ByVal ProcessID As Integer)
+    Public Sub RemoveActiveRoutesAS(ByRef rtr As router_type, ByVal asIndex As Integer)
 
         Try
 
             If Not rtr.rtr.eigrp_AS Is Nothing Then
 
-                If ProcessID >= 0 And ProcessID < rtr.rtr.eigrp_AS.Count Then
+                If asIndex >= 0 And asIndex < rtr.rtr.eigrp_AS.Count Then
 
-                    If Not rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes Is Nothing Then
+                    If Not rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes Is Nothing Then
 
                         Dim i As Integer
 
                         ' The loop walks backwards so that RemoveAt does not skip the entry after
                         ' a removed one.
-                        For i = rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes.Count - 1 To 0 Step -1
+                        For i = rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes.Count - 1 To 0 Step -1
 
-                            If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(i).Code = "A" Then
-                                rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes.RemoveAt(i)
+                            If rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(i).Code = "A" Then
+                                rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes.RemoveAt(i)
                             End If
 
                         Next
@@ -912,17 +912,17 @@ Partial Module EigrpFunctions
 
 #Region "EIGRP HAS NEW ROUTES"
 
-    Public Sub ClearNewRouteFlags(ByRef rtr As router_type, ByVal ProcessID As Integer)
+    Public Sub ClearNewRouteFlags(ByRef rtr As router_type, ByVal asIndex As Integer)
 
         Try
 
-            If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes Is Nothing Then Exit Sub
+            If rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes Is Nothing Then Exit Sub
 
             Dim i As Integer
 
-            For i = 0 To rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes.Count - 1
+            For i = 0 To rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes.Count - 1
 
-                rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(i).IsNew = False
+                rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(i).IsNew = False
 
             Next
 
@@ -938,14 +938,14 @@ Partial Module EigrpFunctions
     ''' <param name="rtr"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function IsNewRoutes(ByRef rtr As router_type, ByVal ProcessID As Integer) As Boolean
+    Public Function IsNewRoutes(ByRef rtr As router_type, ByVal asIndex As Integer) As Boolean
 
         Try
 
             Dim i As Integer
 
-            For i = 0 To rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes.Count - 1
-                If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes(i).IsNew Then
+            For i = 0 To rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes.Count - 1
+                If rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes(i).IsNew Then
                     Return True
                 End If
             Next
@@ -963,7 +963,7 @@ Partial Module EigrpFunctions
 
 #Region "EIGRP METRIC PARAMETERS"
 
-    Public Function GetFixedHopLimit(ByRef rtr As router_type, ByVal ProcessID As Integer, ByVal interface_number As Integer) As Integer
+    Public Function GetFixedHopLimit(ByRef rtr As router_type, ByVal asIndex As Integer, ByVal interface_number As Integer) As Integer
 
         ' The same limit of 5 is returned for every process and interface.
         Return 5
@@ -975,19 +975,19 @@ Partial Module EigrpFunctions
 
 #Region "SPLIT HORIZON STATES CHANGED NOTIFICATION"
 
-    Public Sub EigrpSplitHorizonsChangedAS(ByRef rtr As router_type, ByVal ProcessID As Integer)
+    Public Sub EigrpSplitHorizonsChangedAS(ByRef rtr As router_type, ByVal asIndex As Integer)
 
         Try
-            If IsAsIndexValid(rtr, ProcessID) Then
+            If IsAsIndexValid(rtr, asIndex) Then
                 Dim interfaces As New LongCollection()
                 Dim i As Integer
 
                 ' PHASE 1
                 For i = 1 To rtr.number_of_Created_Interfaces + rtr.number_of_interfaces
 
-                    If rtr.[interface](i).eigrp_running(ProcessID) Then
+                    If rtr.[interface](i).eigrp_running(asIndex) Then
 
-                        InterfaceDownAS(rtr, i, ProcessID, True, "summary")
+                        InterfaceDownAS(rtr, i, asIndex, True, "summary")
 
                         interfaces.Add(i)
 
@@ -999,7 +999,7 @@ Partial Module EigrpFunctions
                 ' PHASE 2
                 ' CLEARS ROUTE TABLE.
 
-                If rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes IsNot Nothing Then rtr.rtr.eigrp_Topology(ProcessID).mEigrpRoutes.Clear()
+                If rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes IsNot Nothing Then rtr.rtr.eigrp_Topology(asIndex).mEigrpRoutes.Clear()
 
                 ' PHASE 3
                 ' GET NEW ROUTES IN NEIGHBORS
@@ -1008,7 +1008,7 @@ Partial Module EigrpFunctions
                 For i = 1 To interfaces.Count
 
                     ' Interfaces come back up in the order they were recorded.
-                    InterfaceUpAS(rtr, interfaces.Item(i), ProcessID, True)
+                    InterfaceUpAS(rtr, interfaces.Item(i), asIndex, True)
 
                 Next
 

@@ -131,7 +131,7 @@ Partial Module EigrpFunctions
         neighbor.interface = router.interface(interfaceIndex).interface_name_pretty
         neighbor.interfaceIndex = interfaceIndex
         neighbor.Hold_Time = holdTime
-        neighbor.laskHelloTime = Krang_Time
+        neighbor.lastHelloTime = Krang_Time
         neighbor.receivedAckForFirstUpdate = False
         router.rtr.eigrp_neighbors(asIndex).Add(neighbor)
         If router.rtr.eigrp_log_neighbor_change(asIndex) Then
@@ -148,7 +148,7 @@ Partial Module EigrpFunctions
             router.interface(interfaceIndex).EigrpTraffic(asIndex).AddReceivedReply()
             Dim neighborIndex As Integer = GetIndexOfEigrpNeighbor2(router, neighborIP, asIndex)
             If neighborIndex >= 0 Then
-                router.rtr.eigrp_neighbors(asIndex)(neighborIndex).laskHelloTime = Krang_Time
+                router.rtr.eigrp_neighbors(asIndex)(neighborIndex).lastHelloTime = Krang_Time
                 ProcessReceivedRoutes(router, interfaceIndex, asIndex, packet, neighborIP)
                 router.rtr.eigrp_neighbors(asIndex)(neighborIndex).sequenceNumber = packet.mSequence
                 SendEigrpPacket(router, neighborIndex, asIndex, "ACK", neighborIP)

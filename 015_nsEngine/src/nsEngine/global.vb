@@ -1642,7 +1642,7 @@ Module [global]
         Public sequenceNumber As Integer
         Public lastAck As Integer
 
-        Public laskHelloTime As Integer
+        Public lastHelloTime As Integer
         Public receivedAckForFirstUpdate As Boolean
         Public lastUpdateReceived As Integer
     End Class
