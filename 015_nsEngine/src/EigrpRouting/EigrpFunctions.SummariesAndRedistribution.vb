@@ -1,7 +1,7 @@
 Namespace EigrpRouting
 Partial Module EigrpFunctions
 
-#Region "Help Routines"
+#Region "Summaries and Redistribution"
 
 
     ''' <summary>
@@ -449,76 +449,76 @@ Partial Module EigrpFunctions
             ' Check if this is an already redistributed route with its metric, or new one
             If IsAsIndexValid(router, asIndex) Then
                 If nsEngine.RouteRedistribution.IsRoutingProtocolRedistributing(router, "EIGRP") = True Then
-                    Dim rip_command As nsEngine.Global.Redistribute_Command_TYPE = nsEngine.RouteRedistribution.GetRoutingProtocolRedistributing(router, "EIGRP")
+                    Dim redistributeCommand As nsEngine.Global.Redistribute_Command_TYPE = nsEngine.RouteRedistribution.GetRoutingProtocolRedistributing(router, "EIGRP")
                     ' Connected routes ("C") pass this check whenever EIGRP redistributes at all.
-                    If nsEngine.RouteRedistribution.IsRedistributingForProtocol(rip_command, routeUpdate.Protocol) OrElse routeUpdate.Protocol = "C" Then
+                    If nsEngine.RouteRedistribution.IsRedistributingForProtocol(redistributeCommand, routeUpdate.Protocol) OrElse routeUpdate.Protocol = "C" Then
                         ' It is redistributing for this protocol - Check the metric
                         Dim allowRoute As Boolean = True
-                        Dim tmpMetric As New RouteEntry
+                        Dim redistributedRoute As New RouteEntry
                         If String.IsNullOrEmpty(routeUpdate.next_hop) = False Then
-                            tmpMetric.LearnedFromAddress = New nsEngine.IPv4Address(routeUpdate.next_hop)
-                            tmpMetric.NextHopAddress = New nsEngine.IPv4Address(routeUpdate.next_hop)
+                            redistributedRoute.LearnedFromAddress = New nsEngine.IPv4Address(routeUpdate.next_hop)
+                            redistributedRoute.NextHopAddress = New nsEngine.IPv4Address(routeUpdate.next_hop)
                         End If
-                        tmpMetric.OutInterfaceName = routeUpdate.outgoing_interface
-                        tmpMetric.NetworkAddress = New nsEngine.IPv4Subnet(routeUpdate.route, nsEngine.ip_routines.Return_Subnet_Slash(routeUpdate.Mask))
-                        tmpMetric.Tag = routeUpdate.Tag
-                        tmpMetric.Metric = routeUpdate.metric1
+                        redistributedRoute.OutInterfaceName = routeUpdate.outgoing_interface
+                        redistributedRoute.NetworkAddress = New nsEngine.IPv4Subnet(routeUpdate.route, nsEngine.ip_routines.Return_Subnet_Slash(routeUpdate.Mask))
+                        redistributedRoute.Tag = routeUpdate.Tag
+                        redistributedRoute.Metric = routeUpdate.metric1
                         ' An explicit metric on the redistribute command takes precedence over
                         ' Default_Metric. Either one needs exactly five whitespace-separated
                         ' integers in the order metric, delay, reliability, load, mtu, such as
                         ' "10000 100 255 1 1500". Any other count leaves the values unchanged. A
                         ' non-numeric value makes Integer.Parse throw; the error is logged and
                         ' nothing is added.
-                        If String.IsNullOrEmpty(rip_command.metric) = False Then
-                            Dim metrics() As String = rip_command.metric.Split()
+                        If String.IsNullOrEmpty(redistributeCommand.metric) = False Then
+                            Dim metrics() As String = redistributeCommand.metric.Split()
                             If metrics.Length = 5 Then
-                                tmpMetric.Metric = Integer.Parse(metrics(0))
-                                tmpMetric.Delay = Integer.Parse(metrics(1))
-                                tmpMetric.Reliability = Integer.Parse(metrics(2))
-                                tmpMetric.Load = Integer.Parse(metrics(3))
-                                tmpMetric.Mtu = Integer.Parse(metrics(4))
+                                redistributedRoute.Metric = Integer.Parse(metrics(0))
+                                redistributedRoute.Delay = Integer.Parse(metrics(1))
+                                redistributedRoute.Reliability = Integer.Parse(metrics(2))
+                                redistributedRoute.Load = Integer.Parse(metrics(3))
+                                redistributedRoute.Mtu = Integer.Parse(metrics(4))
                             End If
-                        ElseIf String.IsNullOrEmpty(rip_command.Default_Metric) = False Then
-                            Dim metrics() As String = rip_command.Default_Metric.Split()
+                        ElseIf String.IsNullOrEmpty(redistributeCommand.Default_Metric) = False Then
+                            Dim metrics() As String = redistributeCommand.Default_Metric.Split()
                             If metrics.Length = 5 Then
-                                tmpMetric.Metric = Integer.Parse(metrics(0))
-                                tmpMetric.Delay = Integer.Parse(metrics(1))
-                                tmpMetric.Reliability = Integer.Parse(metrics(2))
-                                tmpMetric.Load = Integer.Parse(metrics(3))
-                                tmpMetric.Mtu = Integer.Parse(metrics(4))
+                                redistributedRoute.Metric = Integer.Parse(metrics(0))
+                                redistributedRoute.Delay = Integer.Parse(metrics(1))
+                                redistributedRoute.Reliability = Integer.Parse(metrics(2))
+                                redistributedRoute.Load = Integer.Parse(metrics(3))
+                                redistributedRoute.Mtu = Integer.Parse(metrics(4))
                             End If
                         End If
                         ' A route map name that cannot be found rejects the route instead of
                         ' passing it.
-                        If String.IsNullOrEmpty(rip_command.Route_Map) = False Then
-                            Dim routeMap As RouteFilters.RouteMap = RouteFilters.RouteMapLookup.FindByName(router.RouteMaps, rip_command.Route_Map)
+                        If String.IsNullOrEmpty(redistributeCommand.Route_Map) = False Then
+                            Dim routeMap As RouteFilters.RouteMap = RouteFilters.RouteMapLookup.FindByName(router.RouteMaps, redistributeCommand.Route_Map)
                             allowRoute = False
                             If routeMap IsNot Nothing Then
-                                allowRoute = routeMap.ApplyToUpdate(tmpMetric)
+                                allowRoute = routeMap.ApplyToUpdate(redistributedRoute)
                             End If
                         End If
                         ' A route whose five metric values are all zero is dropped before it is
                         ' tracked, so ApplyRouteMapRedistribution never sees it.
-                        If (tmpMetric.Metric = 0 AndAlso tmpMetric.Delay = 0 AndAlso tmpMetric.Reliability = 0 AndAlso tmpMetric.Load = 0 AndAlso tmpMetric.Mtu = 0) Then
+                        If (redistributedRoute.Metric = 0 AndAlso redistributedRoute.Delay = 0 AndAlso redistributedRoute.Reliability = 0 AndAlso redistributedRoute.Load = 0 AndAlso redistributedRoute.Mtu = 0) Then
                             Return
                         End If
                         Dim subnetSlash As Short = CShort(routeUpdate.Mask)
                         Dim subnetMask As String = nsEngine.ip_routines.Return_Dotted_Subnet(subnetSlash)
                         ' Without a tag, the route is added with tag 0.
-                        Dim tmpMetricTag As Integer
-                        If tmpMetric.Tag.HasValue Then
-                            tmpMetricTag = tmpMetric.Tag.Value
+                        Dim routeTag As Integer
+                        If redistributedRoute.Tag.HasValue Then
+                            routeTag = redistributedRoute.Tag.Value
                         End If
                         ' Every route under a route map is tracked, allowed or not, so a later
                         ' route-map change can add or withdraw it.
-                        If String.IsNullOrEmpty(rip_command.Route_Map) = False Then
-                            If router.EigrpRouteMapRedistribution.ContainsKey(rip_command.Route_Map) = False Then
-                                router.EigrpRouteMapRedistribution.Add(rip_command.Route_Map, New RedistributionBucket)
+                        If String.IsNullOrEmpty(redistributeCommand.Route_Map) = False Then
+                            If router.EigrpRouteMapRedistribution.ContainsKey(redistributeCommand.Route_Map) = False Then
+                                router.EigrpRouteMapRedistribution.Add(redistributeCommand.Route_Map, New RedistributionBucket)
                             End If
-                            router.EigrpRouteMapRedistribution.Item(rip_command.Route_Map).Routes.Add(tmpMetric, New RedistributionRecord(tmpMetric, routeUpdate, allowRoute))
+                            router.EigrpRouteMapRedistribution.Item(redistributeCommand.Route_Map).Routes.Add(redistributedRoute, New RedistributionRecord(redistributedRoute, routeUpdate, allowRoute))
                         End If
                         If allowRoute = True Then
-                            AddRouteToEigrpTopologyTable(router, routeUpdate.outgoing_interface_number, asIndex, "Redistributed", "External", "0.0.0.0", tmpMetric.Delay, tmpMetric.Metric, tmpMetric.Mtu, 0, tmpMetric.Reliability, tmpMetric.Load, routeUpdate.route, subnetMask, nsEngine.Common.ConvertSubnetMaskToWildcardMask(subnetMask), routeUpdate.AS_Number, CStr(routeUpdate.originating_router), routeUpdate.metric1, routeUpdate.Protocol, tmpMetricTag)
+                            AddRouteToEigrpTopologyTable(router, routeUpdate.outgoing_interface_number, asIndex, "Redistributed", "External", "0.0.0.0", redistributedRoute.Delay, redistributedRoute.Metric, redistributedRoute.Mtu, 0, redistributedRoute.Reliability, redistributedRoute.Load, routeUpdate.route, subnetMask, nsEngine.Common.ConvertSubnetMaskToWildcardMask(subnetMask), routeUpdate.AS_Number, CStr(routeUpdate.originating_router), routeUpdate.metric1, routeUpdate.Protocol, routeTag)
                         End If
                     End If
                 End If
@@ -533,45 +533,45 @@ Partial Module EigrpFunctions
             ' Check if this is an already redistributed route with its metric, or new one
             If IsAsIndexValid(router, asIndex) Then
                 If nsEngine.RouteRedistribution.IsRoutingProtocolRedistributing(router, "EIGRP") = True Then
-                    Dim rip_command As nsEngine.Global.Redistribute_Command_TYPE = nsEngine.RouteRedistribution.GetRoutingProtocolRedistributing(router, "EIGRP")
-                    If nsEngine.RouteRedistribution.IsRedistributingForProtocol(rip_command, routeUpdate.Protocol) OrElse routeUpdate.Protocol = "C" Then
+                    Dim redistributeCommand As nsEngine.Global.Redistribute_Command_TYPE = nsEngine.RouteRedistribution.GetRoutingProtocolRedistributing(router, "EIGRP")
+                    If nsEngine.RouteRedistribution.IsRedistributingForProtocol(redistributeCommand, routeUpdate.Protocol) OrElse routeUpdate.Protocol = "C" Then
                         ' It is redistributing for this protocol - Check the metric
-                        Dim tmpMetric As New RouteEntry
+                        Dim redistributedRoute As New RouteEntry
                         If String.IsNullOrEmpty(routeUpdate.next_hop) = False Then
-                            tmpMetric.LearnedFromAddress = New nsEngine.IPv4Address(routeUpdate.next_hop)
-                            tmpMetric.NextHopAddress = New nsEngine.IPv4Address(routeUpdate.next_hop)
+                            redistributedRoute.LearnedFromAddress = New nsEngine.IPv4Address(routeUpdate.next_hop)
+                            redistributedRoute.NextHopAddress = New nsEngine.IPv4Address(routeUpdate.next_hop)
                         End If
-                        tmpMetric.OutInterfaceName = routeUpdate.outgoing_interface
-                        tmpMetric.NetworkAddress = New nsEngine.IPv4Subnet(routeUpdate.route, nsEngine.ip_routines.Return_Subnet_Slash(routeUpdate.Mask))
-                        tmpMetric.Tag = routeUpdate.Tag
-                        tmpMetric.Metric = routeUpdate.metric1
-                        If String.IsNullOrEmpty(rip_command.Route_Map) = False Then
-                            Dim routeMap As RouteFilters.RouteMap = RouteFilters.RouteMapLookup.FindByName(router.RouteMaps, rip_command.Route_Map)
+                        redistributedRoute.OutInterfaceName = routeUpdate.outgoing_interface
+                        redistributedRoute.NetworkAddress = New nsEngine.IPv4Subnet(routeUpdate.route, nsEngine.ip_routines.Return_Subnet_Slash(routeUpdate.Mask))
+                        redistributedRoute.Tag = routeUpdate.Tag
+                        redistributedRoute.Metric = routeUpdate.metric1
+                        If String.IsNullOrEmpty(redistributeCommand.Route_Map) = False Then
+                            Dim routeMap As RouteFilters.RouteMap = RouteFilters.RouteMapLookup.FindByName(router.RouteMaps, redistributeCommand.Route_Map)
                             If routeMap IsNot Nothing Then
-                                routeMap.ApplyToUpdate(tmpMetric)
+                                routeMap.ApplyToUpdate(redistributedRoute)
                             End If
                         End If
                         Dim subnetSlash As Short = CShort(routeUpdate.Mask)
                         Dim subnetMask As String = nsEngine.ip_routines.Return_Dotted_Subnet(subnetSlash)
-                        Dim tmpMetricTag As Integer
-                        If tmpMetric.Tag.HasValue Then
-                            tmpMetricTag = tmpMetric.Tag.Value
+                        Dim routeTag As Integer
+                        If redistributedRoute.Tag.HasValue Then
+                            routeTag = redistributedRoute.Tag.Value
                         End If
                         Dim currentSubnetIndex As Integer = GetIndexOfEigrpTopologyRoute(router, asIndex, routeUpdate.route, subnetMask)
                         ' The tracking entry is dropped whether or not the route is present in
                         ' the topology table.
-                        If String.IsNullOrEmpty(rip_command.Route_Map) = False Then
-                            If router.EigrpRouteMapRedistribution.ContainsKey(rip_command.Route_Map) = True Then
-                                If router.EigrpRouteMapRedistribution.Item(rip_command.Route_Map).Routes.ContainsKey(tmpMetric) = True Then
+                        If String.IsNullOrEmpty(redistributeCommand.Route_Map) = False Then
+                            If router.EigrpRouteMapRedistribution.ContainsKey(redistributeCommand.Route_Map) = True Then
+                                If router.EigrpRouteMapRedistribution.Item(redistributeCommand.Route_Map).Routes.ContainsKey(redistributedRoute) = True Then
                                     ' The element has been previously rejected - remove it from the tracking list
-                                    router.EigrpRouteMapRedistribution.Item(rip_command.Route_Map).Routes.Remove(tmpMetric)
+                                    router.EigrpRouteMapRedistribution.Item(redistributeCommand.Route_Map).Routes.Remove(redistributedRoute)
                                 End If
                             End If
                         End If
                         If currentSubnetIndex <> -1 Then
                             'Unregistration
                             ' Try to find another path that can reach this destination (instead of just deleting it)
-                            router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(currentSubnetIndex).UpdateLink("0.0.0.0", routeUpdate.outgoing_interface, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, nsEngine.Common.LONGMAX, "Redistributed", tmpMetricTag)
+                            router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(currentSubnetIndex).UpdateLink("0.0.0.0", routeUpdate.outgoing_interface, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, 0, nsEngine.Common.LONGMAX, nsEngine.Common.LONGMAX, "Redistributed", routeTag)
                             If router.rtr.eigrp_Topology(asIndex).mEigrpRoutes(currentSubnetIndex).AllLinksCount = 0 Then
                                 router.rtr.eigrp_Topology(asIndex).mEigrpRoutes.RemoveAt(currentSubnetIndex)
                             End If
