@@ -424,7 +424,7 @@ NextStep:
     ''' This sets the same enabled flag that StopEigrpProcess clears. Interfaces are activated only
     ''' once a running router ID exists.
     ''' </summary>
-    Public Sub EnableAutoSummary(ByRef router As nsEngine.global.router_type, ByVal asIndex As Integer)
+    Public Sub StartEigrpProcess(ByRef router As nsEngine.global.router_type, ByVal asIndex As Integer)
         router.rtr.eigrp_AS(asIndex).enabled = True
         If Not router.rtr.eigrp_running_router_id(asIndex) Is Nothing Then
             ActivateMatchingInterfaces(router, asIndex)
@@ -437,7 +437,7 @@ NextStep:
     ''' <summary>
     ''' GOODBYE is broadcast before the process is disabled. Its interfaces then leave the AS
     ''' (InterfaceDownAS logs each neighbor down and drops it with its routes), so that a disabled
-    ''' process takes no packets and EnableAutoSummary brings the interfaces up again.
+    ''' process takes no packets and StartEigrpProcess brings the interfaces up again.
     ''' </summary>
     Public Sub StopEigrpProcess(ByRef router As nsEngine.global.router_type, ByVal asIndex As Integer)
         BroadcastEigrpPacketAS(router, asIndex, "GOODBYE", False, "")

@@ -482,7 +482,7 @@ Partial Module EigrpFunctions
 
         'Check if the AS is already enabled.
         If IsEigrpAsConfigured(r, temp_as) Then
-            EnableAutoSummary(r, GetIndexOfEigrpAs(r, as_index, afType))
+            StartEigrpProcess(r, GetIndexOfEigrpAs(r, as_index, afType))
             Exit Sub
         End If
 
