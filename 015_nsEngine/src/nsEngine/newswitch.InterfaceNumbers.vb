@@ -1,11 +1,11 @@
 Namespace nsEngine
 Partial Module newswitch
 
-    Public Function Return_Interface_number(ByRef interface_Renamed As String, ByRef number As String) As Short
+    Public Function Return_Interface_number(ByRef interfaceText As String, ByRef number As String) As Short
         Dim Found As Boolean
         Dim int_number, interface_name As String
         Dim loop_counter As Integer
-        interface_name = Left(interface_Renamed, 1)
+        interface_name = Left(interfaceText, 1)
         If UCase(interface_name) = "E" Then
             interface_name = "ETHERNET"
         End If
@@ -27,24 +27,24 @@ Partial Module newswitch
 
         Dim slash As Short = 0
         'couldnt find number in first bit so trying other bit
-        If Not IsNumeric(Right(interface_Renamed, 1)) Then
+        If Not IsNumeric(Right(interfaceText, 1)) Then
             ' Parameters are ByRef, so this appends the number to the caller's own interface
             ' string.
-            interface_Renamed = interface_Renamed + number
+            interfaceText = interfaceText + number
         End If
         'find any forward slashes in interface name
-        slash = InStr(2, interface_Renamed, "/", CompareMethod.Binary)
+        slash = InStr(2, interfaceText, "/", CompareMethod.Binary)
         If slash = 0 Then
             slash = InStr(2, number, "/", CompareMethod.Binary)
             If slash = 0 Then
-                If IsNumeric(Right(interface_Renamed, 1)) Then
+                If IsNumeric(Right(interfaceText, 1)) Then
                     ' Takes the whole trailing number, so "vlan10" yields "10", "vlan1000" yields
                     ' "1000" and "s0.1" yields "0.1".
                     Dim digit_count As Integer = 1
-                    Do While digit_count < Len(interface_Renamed) AndAlso IsNumeric(Right(interface_Renamed, digit_count + 1))
+                    Do While digit_count < Len(interfaceText) AndAlso IsNumeric(Right(interfaceText, digit_count + 1))
                         digit_count += 1
                     Loop
-                    int_number = Right(interface_Renamed, digit_count)
+                    int_number = Right(interfaceText, digit_count)
                 Else
                     execute_cmd.Invalid_Input()
                 End If
@@ -55,8 +55,8 @@ Partial Module newswitch
         Else
             ' Keeps one character before the slash, so "f0/1" gives slash 3 and length 4-3+2 = 3,
             ' which is "0/1".
-            Dim total_len As Short = Len(interface_Renamed) - slash + 2
-            int_number = Right(interface_Renamed, total_len)
+            Dim total_len As Short = Len(interfaceText) - slash + 2
+            int_number = Right(interfaceText, total_len)
         End If
         ' Pads VLAN numbers above 1 to four digits, so 10 becomes "0010".
         If interface_name = "VLAN" AndAlso CInt(int_number) > 1 Then int_number = CInt(int_number).ToString("0000")

@@ -77,13 +77,13 @@ Partial Module newswitch
 
         Dim Port_Total(temp_router.STP_Instance_Num_of) As Short
         Dim Port_Blocked(temp_router.STP_Instance_Num_of) As Short
-        Dim Port_Ordering(temp_router.STP_Instance_Num_of) As Short
+        Dim Port_Learning(temp_router.STP_Instance_Num_of) As Short
 
         Dim Y As Short
 
         Dim Total_Blocked As Short
         Dim Total_Port_Total As Short
-        Dim Total_Port_Ordering As Short
+        Dim Total_Port_Learning As Short
 
         For X = 0 To temp_router.STP_Instance_Num_of
             For Y = 1 To temp_router.number_of_interfaces + temp_router.number_of_Created_Interfaces
@@ -106,7 +106,7 @@ Partial Module newswitch
                         ' total.
                         If temp_router.interface(Y).STP_Int(X).STP_Delayed_Timer > Krang_Time And
                             temp_router.interface(Y).STP_Int(X).STP_Recalculating Then
-                            Port_Ordering(X) = Port_Ordering(X) + 1
+                            Port_Learning(X) = Port_Learning(X) + 1
                         ElseIf temp_router.interface(Y).STP_Int(X).STP_Shutdown Then
                             Port_Blocked(X) = Port_Blocked(X) + 1
                         End If
@@ -120,12 +120,12 @@ Partial Module newswitch
             ' Right$ with a pad keeps the last two characters, so counts up to 99 stay aligned.
             ' The Listening column is always 0.
             Temp_Show_String &= Port_Blocked(X) & "         0       " &
-                                    Right$("  " & Port_Ordering(X), 2) & "         " &
-                                    Right$("  " & (Port_Total(X) - Port_Blocked(X) - Port_Ordering(X)), 2) &
+                                    Right$("  " & Port_Learning(X), 2) & "         " &
+                                    Right$("  " & (Port_Total(X) - Port_Blocked(X) - Port_Learning(X)), 2) &
                                     Right$("          " & Port_Total(X), 11) & vbCrLf
             Total_Blocked = Total_Blocked + Port_Blocked(X)
             Total_Port_Total = Total_Port_Total + Port_Total(X)
-            Total_Port_Ordering = Total_Port_Ordering + Port_Ordering(X)
+            Total_Port_Learning = Total_Port_Learning + Port_Learning(X)
         Next X
         Temp_Show_String &= "---------------------- -------- --------- -------- ---------- ----------" & vbCrLf
         If temp_router.Switch.Running_PVST = True Then
@@ -135,8 +135,8 @@ Partial Module newswitch
             Temp_Show_String &= CStr(temp_router.STP_Instance_Num_of + 1) & " msts                       "
         End If
         Temp_Show_String &= Right$(" " & Total_Blocked, 2) & "         0       " _
-                            & Right$(" " & Total_Port_Ordering, 2) & "         " _
-                            & Right$(" " & Total_Port_Total - Total_Blocked - Total_Port_Ordering, 2) & "         " _
+                            & Right$(" " & Total_Port_Learning, 2) & "         " _
+                            & Right$(" " & Total_Port_Total - Total_Blocked - Total_Port_Learning, 2) & "         " _
                             & Right$(" " & Total_Port_Total, 2) & vbCrLf
 
 
@@ -338,7 +338,7 @@ Partial Module newswitch
         Return Temp_Show_String
     End Function
     Public Function Build_2950_Show_Vlan_ID(ByRef id As String) As String
-        Dim Found_ID_Index As String
+        Dim Ports_On_Line As String
         Dim X As Integer
         Dim Y As Integer
         Dim Temp_String As String
@@ -348,7 +348,7 @@ Partial Module newswitch
         Temp_String &= "VLAN Name                             Status    Ports" & vbCrLf
         Temp_String &= "---- -------------------------------- --------- -------------------------------" & vbCrLf
 
-        Found_ID_Index = 0
+        Ports_On_Line = 0
 
         For X = 1 To temp_router.Switch.Vlan_number_of
             If temp_router.Switch.vlans(X).vlan_number = id Then
@@ -360,21 +360,21 @@ Partial Module newswitch
                     ' Only the access VLAN is matched here, so ports that carry this VLAN only as
                     ' their voice VLAN are not listed.
                     If temp_router.interface(Y).vlan = CStr(temp_router.Switch.vlans(X).vlan_number) Then
-                        If Found_ID_Index < 4 And Found_ID_Index > 0 Then
+                        If Ports_On_Line < 4 And Ports_On_Line > 0 Then
                             Temp_String &= ", Fa0/" & Y
                         Else
                             Temp_String &= "Fa0/" & Y
                         End If
 
-                        Found_ID_Index = Found_ID_Index + 1
-                        If Found_ID_Index = 4 And Not Y = temp_router.number_of_interfaces Then
-                            Found_ID_Index = 0
+                        Ports_On_Line = Ports_On_Line + 1
+                        If Ports_On_Line = 4 And Not Y = temp_router.number_of_interfaces Then
+                            Ports_On_Line = 0
                             Temp_String = Temp_String & vbCrLf & "                                                "
                         End If
 
                     End If
                 Next Y
-                Found_ID_Index = 0
+                Ports_On_Line = 0
                 Temp_String = Temp_String & vbCrLf
 
                 Temp_String = Temp_String & vbCrLf & "VLAN Type  SAID       MTU   Parent RingNo BridgeNo Stp  " &

@@ -260,7 +260,7 @@ Partial Module newswitch
     Public Function Build_Show_Spantree_Root() As String
         Dim temp$
         Dim z As Short
-        Dim format$, rootcost$, rootid$, rootaddr$, Prty$
+        Dim instanceName$, rootcost$, rootid$, rootaddr$, Prty$
         Dim p As Short, bln_valid_inst As Boolean
         temp = vbCrLf
         For z = 0 To temp_router.STP_Instance_Num_of
@@ -274,13 +274,13 @@ Partial Module newswitch
 
             If bln_valid_inst = True Then
                 If temp_router.Switch.Running_PVST = True Then
-                    format = "VLAN" & Right("0000" & (temp_router.Switch.STP_MST_Inst(z).vlans), 4)
+                    instanceName = "VLAN" & Right("0000" & (temp_router.Switch.STP_MST_Inst(z).vlans), 4)
                     If temp_router.Switch.STP_MST_Inst(z).instance_id = 0 Then
-                        format = "VLAN0001"
+                        instanceName = "VLAN0001"
                     End If
                 Else
 
-                    format = "MST" & temp_router.Switch.STP_MST_Inst(z).instance_id
+                    instanceName = "MST" & temp_router.Switch.STP_MST_Inst(z).instance_id
                 End If
 
                 If temp_router.stp_designated_root_add(z) = temp_router.my_Lowest_Mac Then
@@ -306,15 +306,15 @@ Partial Module newswitch
                 ' The option keyword is accepted at position 4 or 6. If neither names a known
                 ' option, this instance adds nothing.
                 If curr.foundcmds(4) = "address" Or curr.foundcmds(6) = "address" Then
-                    temp = temp & format & "         " & rootaddr & vbCrLf
+                    temp = temp & instanceName & "         " & rootaddr & vbCrLf
                 ElseIf curr.foundcmds(4) = "cost" Or curr.foundcmds(6) = "cost" Then
-                    temp = temp & format & "         " & rootcost & vbCrLf
+                    temp = temp & instanceName & "         " & rootcost & vbCrLf
                 ElseIf curr.foundcmds(4) = "port" Or curr.foundcmds(6) = "port" Then
-                    temp = temp & format & "         " & rootid & vbCrLf
+                    temp = temp & instanceName & "         " & rootid & vbCrLf
                 ElseIf curr.foundcmds(4) = "priority" Or curr.foundcmds(6) = "priority" Then
-                    temp = temp & format & "         " & Prty & vbCrLf
+                    temp = temp & instanceName & "         " & Prty & vbCrLf
                 ElseIf curr.foundcmds(4) = "detail" Or curr.foundcmds(6) = "detail" Then
-                    temp = temp & format & vbCrLf
+                    temp = temp & instanceName & vbCrLf
                     temp = temp & "  Root ID    Priority    " & Prty & vbCrLf
                     temp = temp & "             Address     " & rootaddr & vbCrLf
                     ' Root is detected by comparing against the same sentinel text assigned above.

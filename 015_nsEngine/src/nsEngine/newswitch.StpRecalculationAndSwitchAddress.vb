@@ -388,7 +388,7 @@ NEXT_ITEM:
     End Sub
     Public Function Is_STP_Instance_In_Use(ByRef pRouter As router_type, ByRef instance As Short) As Boolean
         Dim t1 As Short
-        Dim GOO As Boolean
+        Dim inUse As Boolean
 
         Is_STP_Instance_In_Use = False
         ' The loop starts at number_of_interfaces, not one past it, so the last physical interface
@@ -396,41 +396,41 @@ NEXT_ITEM:
         For t1 = pRouter.number_of_interfaces To pRouter.number_of_interfaces + pRouter.number_of_Created_Interfaces
             If InStr(1, pRouter.interface(t1).interface_name_pretty, "vlan", CompareMethod.Text) Then
                 If Is_Vlan_in_List(pRouter.interface(t1).vlan, pRouter.Switch.STP_MST_Inst(instance).vlans) Then
-                    GOO = True
-                    GoTo a
+                    inUse = True
+                    GoTo VLAN_INTERFACES_CHECKED
                 End If
             End If
         Next t1
-a:
-        If Not GOO Then
+VLAN_INTERFACES_CHECKED:
+        If Not inUse Then
             ' Checked only when no VLAN interface matched, against the configured VLAN table.
             For t1 = 1 To pRouter.Switch.Vlan_number_of
                 If Is_Vlan_in_List(CStr(pRouter.Switch.vlans(t1).vlan_number), pRouter.Switch.STP_MST_Inst(instance).vlans) Then
-                    GOO = True
-                    GoTo R
+                    inUse = True
+                    GoTo VLAN_TABLE_CHECKED
                 End If
             Next
-R:
+VLAN_TABLE_CHECKED:
         End If
         ' In MST mode instance 0 always counts as in use, even with no VLAN mapped to it.
-        If Not pRouter.Switch.Running_PVST And instance = 0 Then GOO = True
-        If GOO = False Then
+        If Not pRouter.Switch.Running_PVST And instance = 0 Then inUse = True
+        If inUse = False Then
             Is_STP_Instance_In_Use = False
         Else
             For t1 = 1 To pRouter.number_of_interfaces + pRouter.number_of_Created_Interfaces
                 If t1 <= pRouter.number_of_interfaces Or
                     pRouter.interface(t1).interface_type = "PORTCHANNEL" Then
                     If Int_In_STP_Instance(pRouter, instance, t1) Then
-                        GoTo K
+                        GoTo PORT_IN_INSTANCE
                     End If
                 End If
             Next t1
-            Is_STP_Instance_In_Use = GOO
-            GoTo LALALA
-K:
+            Is_STP_Instance_In_Use = inUse
+            GoTo GET_OUT
+PORT_IN_INSTANCE:
             Is_STP_Instance_In_Use = True
         End If
-LALALA:
+GET_OUT:
     End Function
 
     ''' <summary>
@@ -442,12 +442,12 @@ LALALA:
 
         Dim num As Double
         Is_Valid_Number_In_Range = False
-        If Not IsNumeric(number) Then GoTo PIECE_OF_JUNK
+        If Not IsNumeric(number) Then GoTo GET_OUT
         num = CDbl(number)
-        If num < low Or num > max Then GoTo PIECE_OF_JUNK
-        If num Mod increments <> 0 Then GoTo PIECE_OF_JUNK
+        If num < low Or num > max Then GoTo GET_OUT
+        If num Mod increments <> 0 Then GoTo GET_OUT
         Is_Valid_Number_In_Range = True
-PIECE_OF_JUNK:
+GET_OUT:
 
     End Function
 
