@@ -138,7 +138,7 @@ Partial Module newswitch
                         If temp_router.interface(y5).vrrpIntTrackedObj(y2).TrackNumberText = temp_router.track_vrrp_int(z).vrrp_track_num Then
                             If bln_header_printed = False Then
                                 ' print header for track by group if applicable
-                                Temp = Temp & "  Tracked by:" & vbCrLf
+                                temp = temp & "  Tracked by:" & vbCrLf
                                 bln_header_printed = True
                             End If
                             temp = temp & "    VRRP " & temp_router.interface(y5).interface_name_pretty & " " & temp_router.interface(y5).vrrpIntTrackedObj(y2).GroupNumber & vbCrLf

@@ -33,7 +33,7 @@ GET_OUT:
 
     End Function
 
-    Public Sub REmove_STP_Instance(ByRef pRouter As router_type, ByRef instance As Short, ByRef vlan As String)
+    Public Sub Remove_STP_Instance(ByRef pRouter As router_type, ByRef instance As Short, ByRef vlan As String)
         '***********************************************************************************
         'This removes the instance number and changes everything to the next lowest
         'number to compensate.  I know it is not great with memory but it is the

@@ -406,7 +406,7 @@ Partial Module newswitch
 
                         ' Removal needs a numeric instance id.
                         If IsNumeric(curr.cmds(2)) Then
-                            REmove_STP_Instance(temp_router, CShort(curr.cmds(2)), "")
+                            Remove_STP_Instance(temp_router, CShort(curr.cmds(2)), "")
                         Else
                             Invalid_Input()
                         End If
@@ -1991,7 +1991,7 @@ x_over:
                         Remove_VLANS()
 
                         If temp_router.Switch.Running_PVST = True Then
-                            REmove_STP_Instance(temp_router, -1, curr.cmds(2))
+                            Remove_STP_Instance(temp_router, -1, curr.cmds(2))
                         End If
 
                     End If
