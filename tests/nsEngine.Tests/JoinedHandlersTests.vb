@@ -41,7 +41,7 @@ Public Class JoinedHandlersTests
         Dim r = NewRouter(nsEngine.[global].GlobMode)
         r.interface(2).Tunnel = New Ipsec.IpsecTunnel("Tunnel0")
         Dim mapping As New NhrpProtocol.NbmaMapping(New nsEngine.IPv4Address("172.16.0.1"), New nsEngine.IPv4Address("192.0.2.1"))
-        r.interface(2).Tunnel.SessionContext.ProcessConfigChange(New NhrpProtocol.CacheEntryMessage With {.Mapping = mapping})
+        r.interface(2).Tunnel.NhrpClient.ProcessConfigChange(New NhrpProtocol.CacheEntryMessage With {.Mapping = mapping})
         Assert.Contains(" ip nhrp map 172.16.0.1 192.0.2.1", nsEngine.cmds_show.RunningConfigInterface(r, 2))
 
         r.Device_Type = "Switch2900"

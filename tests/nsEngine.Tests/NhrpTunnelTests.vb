@@ -60,7 +60,7 @@ Public Class NhrpTunnelTests
     <Fact>
     Public Sub Tunnel_WithAStaticMappingAndNoServer_ResolvesAnUnknownAddressToNoPeer()
         Dim tunnel As New Ipsec.IpsecTunnel("Tunnel0")
-        tunnel.SessionContext.ProcessConfigChange(New CacheEntryMessage With {.Mapping = New NbmaMapping(New IPv4Address("10.0.0.1"), New IPv4Address("192.0.2.1"))})
+        tunnel.NhrpClient.ProcessConfigChange(New CacheEntryMessage With {.Mapping = New NbmaMapping(New IPv4Address("10.0.0.1"), New IPv4Address("192.0.2.1"))})
         Assert.Empty(tunnel.TunnelEntries.ResolveRoutes(New IPv4Address("10.0.0.3")))
     End Sub
 

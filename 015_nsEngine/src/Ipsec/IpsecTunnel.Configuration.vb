@@ -7,7 +7,7 @@ Partial Public Class IpsecTunnel
     Implements nsEngine.SDM.IVpnTunnel
 
 #Region "Data Members"
-    Private _Chassis As NhrpProtocol.NhrpClient
+    Private _nhrpClient As NhrpProtocol.NhrpClient
     Private _connectionState As ConnectionState
     Private _peerSink As IPeerEventSink
     Private _encapsulator As Encapsulator
@@ -29,9 +29,9 @@ Partial Public Class IpsecTunnel
     Private Event InterfaceAvailabilityGained As EventHandler(Of Api.AvailabilityEventArgs) Implements NhrpProtocol.NhrpInterface.InterfaceUp
 #End Region
 #Region "Properties"
-    Public ReadOnly Property SessionContext() As NhrpProtocol.NhrpClient
+    Public ReadOnly Property NhrpClient() As NhrpProtocol.NhrpClient
         Get
-            Return _Chassis
+            Return _nhrpClient
         End Get
     End Property
 
@@ -123,7 +123,7 @@ Partial Public Class IpsecTunnel
         End Get
     End Property
 
-    Private ReadOnly Property SdmTunnelState() As Api.NotifierBase Implements IPeerInfo.Policy
+    Private ReadOnly Property TunnelRegistry() As Api.NotifierBase Implements IPeerInfo.Policy
         Get
             Return Registry
         End Get
@@ -135,7 +135,7 @@ Partial Public Class IpsecTunnel
         End Get
     End Property
 
-    Private ReadOnly Property ActiveCryptoProfiles() As Api.InterfaceHandle(Of Forwarding.DataPacket) Implements IPeerInfo.Routes
+    Private ReadOnly Property SourceInterface() As Api.InterfaceHandle(Of Forwarding.DataPacket) Implements IPeerInfo.Routes
         Get
             Return _sourceLocator.[Interface]
         End Get
@@ -180,7 +180,7 @@ Partial Public Class IpsecTunnel
             Return UsingPreClassify
         End Get
     End Property
-    Private ReadOnly Property SourceIPAddress() As String Implements IPeerSettings.Name
+    Private ReadOnly Property SourceName() As String Implements IPeerSettings.Name
         Get
             Return _sourceName
         End Get
@@ -207,8 +207,8 @@ Partial Public Class IpsecTunnel
 #Region "Methods"
     Public Sub New(ByVal name As String)
         MyBase.New(name)
-        _Chassis = New NhrpProtocol.NhrpClient(Me)
-        _tunnelEntries = New Nhrp.NhrpInterface(_Chassis)
+        _nhrpClient = New NhrpProtocol.NhrpClient(Me)
+        _tunnelEntries = New Nhrp.NhrpInterface(_nhrpClient)
         _enabled = True
         _mode = Api.ModeState.Active
         ' The tunnel starts down until the first check decides otherwise.
@@ -424,7 +424,7 @@ Partial Public Class IpsecTunnel
     End Function
 
     Private Sub RemovePeer(ByVal pDest As nsEngine.IPv4Address) Implements IPeerRoutes.RemovePeer
-        Me._Chassis.EnsureNextHop(pDest)
+        Me._nhrpClient.EnsureNextHop(pDest)
 
         For Each entry As Nhrp.IEntryState In CType(Me._tunnelEntries, IEnumerable(Of Nhrp.IEntryState))
             If entry.TunnelAddress.ToString() = pDest.ToString() Then

@@ -35,7 +35,7 @@ Partial Public Class IpsecTunnel
     ''' </summary>
     Friend ReadOnly Property AddressResolution() As Api.IMessageHandler(Of Api.InterfaceBinderBase)
         Get
-            Return _Chassis
+            Return _nhrpClient
         End Get
     End Property
 

@@ -171,7 +171,7 @@ Friend Module cmds_show
             If Not String.IsNullOrEmpty(.access_list_ip_inbound) Then sb.Append(" ip access-group " & .access_list_ip_inbound & " in" & vbCrLf)
             If Not String.IsNullOrEmpty(.access_list_ip_outbound) Then sb.Append(" ip access-group " & .access_list_ip_outbound & " out" & vbCrLf)
             If Not String.IsNullOrEmpty(.dhcp_helper_Address) Then sb.Append(" ip helper-address " & .dhcp_helper_Address & vbCrLf)
-            If .Tunnel IsNot Nothing Then sb.Append(NhrpProtocol.ConfigWriter.FormatConfig(.Tunnel.SessionContext))
+            If .Tunnel IsNot Nothing Then sb.Append(NhrpProtocol.ConfigWriter.FormatConfig(.Tunnel.NhrpClient))
             If .Nbar IsNot Nothing Then
                 Dim nbar As String = .Nbar.ShowRun(" ")
                 If Not String.IsNullOrEmpty(nbar) Then sb.Append(nbar.TrimEnd(ControlChars.Cr, ControlChars.Lf) & vbCrLf)
