@@ -368,7 +368,7 @@ Partial Public Class IpsecTunnel
         args.Layer4Protocol = pPacket.layer4_protocol
         ' The report goes through the same rate limit as encapsulated packets.
         OnPacketEncapsulated(Me, args)
-        For Each entry As Nhrp.IEntryState In CType(_tunnelEntries, IEnumerable(Of Nhrp.IEntryState))
+        For Each entry As Nhrp.IEntryState In _tunnelEntries
             ' Entries are matched on the text of the inner packet's source address.
             If entry.TunnelAddress.ToString() = CType(received.EncapsulatedPacket, Forwarding.NetworkPacket).Source.ToString() Then
                 entry.StopHoldingTimer()
@@ -377,7 +377,7 @@ Partial Public Class IpsecTunnel
     End Sub
 
     Friend Sub ResetSessionsForAddress(ByVal pAddress As nsEngine.IPv4Address)
-        For Each entry As Nhrp.IEntryState In CType(_tunnelEntries, IEnumerable(Of Nhrp.IEntryState))
+        For Each entry As Nhrp.IEntryState In _tunnelEntries
             ' Matched on NBMAAddress by text, unlike the inbound paths, which compare TunnelAddress.
             If entry.NBMAAddress.ToString() = pAddress.ToString() Then
                 entry.StopHoldingTimer()
@@ -393,7 +393,7 @@ Partial Public Class IpsecTunnel
         args.Layer3Protocol = pPacket.layer3_protocol
         args.Layer4Protocol = pPacket.layer4_protocol
         OnBadMessage(Me, args)
-        For Each entry As Nhrp.IEntryState In CType(_tunnelEntries, IEnumerable(Of Nhrp.IEntryState))
+        For Each entry As Nhrp.IEntryState In _tunnelEntries
             If entry.TunnelAddress.ToString() = CType(received.EncapsulatedPacket, Forwarding.NetworkPacket).Source.ToString() Then
                 entry.StopHoldingTimer()
             End If
@@ -403,14 +403,14 @@ Partial Public Class IpsecTunnel
     Private Sub OnComponentAvailabilityGained(ByVal sender As Object, ByVal e As Api.AvailabilityEventArgs) Handles MyBase.AvailabilityGained
         ' Listeners are told before the entries are notified.
         RaiseEvent InterfaceAvailabilityGained(sender, e)
-        For Each entry As Nhrp.IEntryState In CType(_tunnelEntries, IEnumerable(Of Nhrp.IEntryState))
+        For Each entry As Nhrp.IEntryState In _tunnelEntries
             entry.Activate()
         Next
     End Sub
 
     Private Sub OnComponentAvailabilityLost(ByVal sender As Object, ByVal e As Api.AvailabilityEventArgs) Handles MyBase.AvailabilityLost
         RaiseEvent InterfaceAvailabilityLost(sender, e)
-        For Each entry As Nhrp.IEntryState In CType(_tunnelEntries, IEnumerable(Of Nhrp.IEntryState))
+        For Each entry As Nhrp.IEntryState In _tunnelEntries
             entry.Deactivate()
         Next
     End Sub
@@ -426,7 +426,7 @@ Partial Public Class IpsecTunnel
     Private Sub RemovePeer(ByVal pDest As nsEngine.IPv4Address) Implements IPeerRoutes.RemovePeer
         Me._nhrpClient.EnsureNextHop(pDest)
 
-        For Each entry As Nhrp.IEntryState In CType(Me._tunnelEntries, IEnumerable(Of Nhrp.IEntryState))
+        For Each entry As Nhrp.IEntryState In Me._tunnelEntries
             If entry.TunnelAddress.ToString() = pDest.ToString() Then
                 entry.StartHoldingTimer()
             End If
