@@ -639,11 +639,11 @@ Partial Module EigrpFunctions
                 Dim passiveInterfaces As String() = router.rtr.eigrp_Passive_interfaces(asIndex).Split(New [Char]() {","c})
                 For Each interfaceName In passiveInterfaces
                     If interfaceName = router.interface(interfaceIndex).interface_name_pretty Then
-                        Return If(router.rtr.eigrp_passive_interface_default(asIndex) = Global.Api.PassiveDefault.Disabled, True, False)
+                        Return router.rtr.eigrp_passive_interface_default(asIndex) = Global.Api.PassiveDefault.Disabled
                     End If
                 Next
             End If
-            Return If(router.rtr.eigrp_passive_interface_default(asIndex) = Global.Api.PassiveDefault.Enabled, True, False)
+            Return router.rtr.eigrp_passive_interface_default(asIndex) = Global.Api.PassiveDefault.Enabled
         Catch ex As Exception
             nsEngine.Global.LogError(ex.ToString(), "IsEigrpInterfacePassive()")
         End Try
