@@ -269,7 +269,7 @@ Partial Module newswitch
 
         pRouter.stp_designated_root_add(num) = pRouter.my_Lowest_Mac
         pRouter.stp_designated_root_priority(num) = start_priority
-        pRouter.stp_designated_root_port(num) = CStr(0)
+        pRouter.stp_designated_root_port(num) = "0"
         pRouter.stp_Priority(num) = CStr(start_priority)
 
     End Sub
@@ -470,7 +470,7 @@ Partial Module newswitch
         Switch_Interface_Up_And_Allowing_Packets = False
 
         ' vlan is ByRef, so an empty caller value is replaced by "1" for the caller as well.
-        If vlan = "" Then vlan = CStr(1)
+        If vlan = "" Then vlan = "1"
 
         If pRouter.interface(int_num).Is_Connected = False Then Exit Function
         If pRouter.interface(int_num).shutdown_state = True Then Exit Function
@@ -503,9 +503,9 @@ Partial Module newswitch
         ' Reset_STP_on_Single_Interface read my_Lowest_Mac.
         pRouter.my_Lowest_Mac = Return_lowest_mac(pRouter)
         pRouter.stp_designated_root_add(instance) = pRouter.my_Lowest_Mac
-        pRouter.stp_designated_root_priority(instance) = CInt("32768")
+        pRouter.stp_designated_root_priority(instance) = 32768
         pRouter.stp_is_root_bridge(instance) = False
-        pRouter.stp_designated_root_port(instance) = CStr(0)
+        pRouter.stp_designated_root_port(instance) = "0"
         ' An active reset keeps a configured bridge priority.
         If Not active Then pRouter.stp_Priority(instance) = "32768"
 

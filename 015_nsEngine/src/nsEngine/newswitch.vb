@@ -1015,7 +1015,7 @@ Partial Module newswitch
                                 If curr.a_NO_command = True Then
                                     ' No form: back to the 32768 default with this switch no
                                     ' longer root, then recalculated with -1 as the interface.
-                                    temp_router.stp_Priority(r) = CStr(32768)
+                                    temp_router.stp_Priority(r) = "32768"
                                     i = 32768
                                     temp_router.stp_designated_root_priority(r) = 32768
                                     temp_router.stp_is_root_bridge(r) = False
@@ -1334,7 +1334,7 @@ Partial Module newswitch
                             ' The no form resets to 32768 and clears the recorded setting. The
                             ' steps below still run with i at 32768.
                             If curr.a_NO_command = True Then
-                                temp_router.stp_Priority(q) = CStr(32768)
+                                temp_router.stp_Priority(q) = "32768"
                                 temp_router.stp_priority_configured(q) = ""
                                 i = 32768
 
