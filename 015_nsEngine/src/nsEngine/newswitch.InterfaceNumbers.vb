@@ -25,7 +25,7 @@ Partial Module newswitch
             interface_name = "VLAN"
         End If
 
-        Dim slash As Short = 0
+        Dim slash As Short
         'couldnt find number in first bit so trying other bit
         If Not IsNumeric(Right(interfaceText, 1)) Then
             ' Parameters are ByRef, so this appends the number to the caller's own interface

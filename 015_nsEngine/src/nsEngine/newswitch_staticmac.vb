@@ -421,7 +421,7 @@ Partial Module newswitch
 
 
         Function Return_Short_Int_Name(ByRef number As Short) As String
-            Dim temp As String = Return_Short_Int_Name_2(temp_router.interface(number).interface_name_pretty)
+            Dim temp As String
             temp = Left(temp_router.interface(number).interface_name_pretty, 2)
             Dim pos As Short = InStr(1, temp_router.interface(number).interface_name_pretty, "/")
             If pos = 0 Then
