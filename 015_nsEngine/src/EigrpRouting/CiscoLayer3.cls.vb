@@ -148,7 +148,7 @@ Partial Friend Module EigrpFunctions
     ''' OR in case of failure
     ''' 2147483468.
     ''' </returns>
-    Public Function GetEigrpBandwidthCostForInterface2(ByRef router As nsEngine.global.router_type, ByVal interfaceIndex As Integer) As Integer
+    Public Function GetEigrpBandwidthCostForInterface(ByRef router As nsEngine.global.router_type, ByVal interfaceIndex As Integer) As Integer
         Try
             ' A name whose first letter is "l" with an empty Bandwidth string is taken as a
             ' loopback and costs 1. And evaluates both sides, so Bandwidth is read for every

@@ -637,7 +637,7 @@ NextStep:
     ''' The index of the first neighbor with this address, or -1 when none matches or an exception
     ''' is logged.
     ''' </summary>
-    Public Function GetIndexOfEigrpNeighbor2(ByVal router As nsEngine.global.router_type, _
+    Public Function GetIndexOfEigrpNeighbor(ByVal router As nsEngine.global.router_type, _
                           ByVal ipAddress As String, _
                           ByVal asIndex As Integer) As Integer
         Dim int As Integer

@@ -238,7 +238,7 @@ Partial Module EigrpFunctions
             ' The ACK is counted on the interface even when the sender is not a known neighbor. In
             ' that case nothing else happens.
             Router.interface(interface_id).EigrpTraffic(EigrpAS).AddReceivedAck()
-            Dim neighborIndex As Integer = GetIndexOfEigrpNeighbor2(Router, neighbor_ip, EigrpAS)
+            Dim neighborIndex As Integer = GetIndexOfEigrpNeighbor(Router, neighbor_ip, EigrpAS)
 
             If (neighborIndex >= 0) Then
 
@@ -270,7 +270,7 @@ Partial Module EigrpFunctions
             ' senders are counted but otherwise ignored.
             Router.interface(interface_id).EigrpTraffic(EigrpAS).AddReceivedUpdate()
 
-            Dim neighborIndex As Integer = GetIndexOfEigrpNeighbor2(Router, neighbor_ip, EigrpAS)
+            Dim neighborIndex As Integer = GetIndexOfEigrpNeighbor(Router, neighbor_ip, EigrpAS)
 
             If (neighborIndex >= 0) Then
 
@@ -356,13 +356,13 @@ Partial Module EigrpFunctions
                         Return
                     End If
                 End If
-                Dim temp_index As Integer = GetIndexOfEigrpNeighbor2(Router, neighbor_ip, EigrpAS)
+                Dim temp_index As Integer = GetIndexOfEigrpNeighbor(Router, neighbor_ip, EigrpAS)
                 If temp_index = -1 Then
                     'This neighbor was not found, so add it.
                     AddEigrpNeighbor(Router, neighbor_ip, interface_id, EigrpAS, packet.mParameters.mHoldTime)
                     ' The index is looked up again because AddEigrpNeighbor does not return where
                     ' the neighbor was placed.
-                    temp_index = GetIndexOfEigrpNeighbor2(Router, neighbor_ip, EigrpAS)
+                    temp_index = GetIndexOfEigrpNeighbor(Router, neighbor_ip, EigrpAS)
 
                     ' create update packet for the new neighbor if we are sending an UPDATE then don't create one.
                     Dim new_packet As nsEngine.global.packet_type
@@ -405,7 +405,7 @@ Partial Module EigrpFunctions
                 ' A goodbye is recognized by parameters that are all ones in AreParametersAllOnes,
                 ' and it takes the neighbor down without sending anything back.
                 If (AreParametersAllOnes(packet.mParameters)) Then
-                    Dim index As Integer = GetIndexOfEigrpNeighbor2(Router, neighbor_ip, EigrpAS)
+                    Dim index As Integer = GetIndexOfEigrpNeighbor(Router, neighbor_ip, EigrpAS)
                     If index >= 0 Then 'a neighbor must exist here or else it cannot send a goodbye packet
                         If (Router.DebugEigrp.mPacketHello Or debug) Then
                             LogMessage(Router, "       Interface goodbye received")
@@ -542,7 +542,7 @@ Partial Module EigrpFunctions
 
             Router.interface(interface_id).EigrpTraffic(EigrpAS).AddReceivedQuery()
 
-            Dim neighborIndex As Integer = GetIndexOfEigrpNeighbor2(Router, neighbor_ip, EigrpAS)
+            Dim neighborIndex As Integer = GetIndexOfEigrpNeighbor(Router, neighbor_ip, EigrpAS)
 
             If (neighborIndex >= 0) Then
 

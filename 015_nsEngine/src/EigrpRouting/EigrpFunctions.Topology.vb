@@ -26,7 +26,7 @@ Partial Module EigrpFunctions
 
                 For i = 0 To AffectedRoutes.Count - 1
 
-                    idx = GetIndexOfEigrpNeighbor2(rtr, AffectedRoutes(i), asIndex)
+                    idx = GetIndexOfEigrpNeighbor(rtr, AffectedRoutes(i), asIndex)
 
                     ' A name with no current neighbor cannot be sent a REPLY. Its pending queries
                     ' are instead marked as replied so they are not handled again.
@@ -70,7 +70,7 @@ Partial Module EigrpFunctions
         End Try
     End Sub
 
-    Private Function GetAllEigrpRoutes2(ByRef rtr As router_type, ByRef asIndexes As LongCollection, ByVal ipv6 As Common.ChecksumMode) As List(Of EigrpRoute)
+    Private Function GetAllEigrpRoutes(ByRef rtr As router_type, ByRef asIndexes As LongCollection, ByVal ipv6 As Common.ChecksumMode) As List(Of EigrpRoute)
 
         Try
 
@@ -206,7 +206,7 @@ Partial Module EigrpFunctions
                 Dim routes As List(Of EigrpRoute)
                 Dim curRoute As EigrpRoute
 
-                routes = GetAllEigrpRoutes2(rtr, pid_list, IPv6)
+                routes = GetAllEigrpRoutes(rtr, pid_list, IPv6)
 
                 For i = 0 To routes.Count - 1
 
@@ -597,7 +597,7 @@ Partial Module EigrpFunctions
 
                 delay2 = nsEngine.Common.LONGMAX
                 reported_bandwidth = Bandwidth
-                Bandwidth2 = Math.Max(GetEigrpBandwidthCostForInterface2(rtr, interface_number), Bandwidth) ' So at least we pass the value passed as argument if is higher.
+                Bandwidth2 = Math.Max(GetEigrpBandwidthCostForInterface(rtr, interface_number), Bandwidth) ' So at least we pass the value passed as argument if is higher.
                 total_fd = nsEngine.Common.LONGMAX
                 reported_distance = nsEngine.Common.LONGMAX
 
@@ -619,7 +619,7 @@ Partial Module EigrpFunctions
                     ' they are.
                     If Not Type = "Redistributed" Then
                         delay2 = GetEigrpDelayForInterface2(rtr, interface_number)
-                        Bandwidth2 = GetEigrpBandwidthCostForInterface2(rtr, interface_number)
+                        Bandwidth2 = GetEigrpBandwidthCostForInterface(rtr, interface_number)
                     End If
 
                     ' A hop count of 0 gives a reported distance of 0, which the install step

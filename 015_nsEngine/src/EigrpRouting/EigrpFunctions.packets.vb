@@ -146,7 +146,7 @@ Partial Module EigrpFunctions
     Public Sub ProcessReplyPacket(ByRef router As router_type, ByVal interfaceIndex As Integer, ByVal packet As EigrpPacket, ByVal neighborIP As String, ByVal asIndex As Integer)
         Try
             router.interface(interfaceIndex).EigrpTraffic(asIndex).AddReceivedReply()
-            Dim neighborIndex As Integer = GetIndexOfEigrpNeighbor2(router, neighborIP, asIndex)
+            Dim neighborIndex As Integer = GetIndexOfEigrpNeighbor(router, neighborIP, asIndex)
             If neighborIndex >= 0 Then
                 router.rtr.eigrp_neighbors(asIndex)(neighborIndex).lastHelloTime = Krang_Time
                 ProcessReceivedRoutes(router, interfaceIndex, asIndex, packet, neighborIP)

@@ -310,7 +310,7 @@ Namespace EigrpRouting
                                     ' link because the steps below add to them.
                                     For linkNumber = 1 To byInterface.Count
                                         Delay = GetEigrpDelayForInterface2(router, interfaceIndex)
-                                        bw = GetEigrpBandwidthCostForInterface2(router, interfaceIndex)
+                                        bw = GetEigrpBandwidthCostForInterface(router, interfaceIndex)
                                         With intAllLinks(byInterface.Item(linkNumber))
                                             ' Links with a reported delay of 2147483468 were set
                                             ' that way by a neighbor or interface going down. They
