@@ -27,8 +27,8 @@ Public Class GlbpTests
 
     Private Shared Function Forwarder(ByVal number As Integer, ByVal ownerMac As String) As [global].ConfigEntry
         Dim f As [global].ConfigEntry
-        f.fwd = number
-        f.nextVmac = "0007.b400.0a0" & number
+        f.forwarder_number = number
+        f.forwarder_virtual_mac = "0007.b400.0a0" & number
         f.Remark = ownerMac
         Return f
     End Function
@@ -37,23 +37,23 @@ Public Class GlbpTests
     Public Sub AvgState_FollowsTheElection_AndTheAvfIsPrimaryOnlyWithAnOwnForwarder()
         Dim r = BuildRouter("GLBP")
         r.interface(1).hsrp_vrrp_group(1).State = "MASTER"
-        r.interface(1).hsrp_vrrp_group(1).GLBP.fowarders.Add(Forwarder(1, "0000.0000.0001"))
+        r.interface(1).hsrp_vrrp_group(1).GLBP.Members.Add(Forwarder(1, "0000.0000.0001"))
         Api.GlbpReport.Calculate_Hsrp_VRRP_Master_State(r, 1, 1)
         Dim glbp = r.interface(1).hsrp_vrrp_group(1).GLBP
         Assert.True(glbp.AVG = [global].TrackStatus.Short)
-        Assert.True(glbp.AVG_State.AVG_EnumNum.IsShort)
-        Assert.False(glbp.localAvgPriority.localAvg.isListening)
+        Assert.True(glbp.AVG.AVG_EnumNum.IsShort)
+        Assert.False(glbp.AVG.localAvg.isListening)
         Assert.True(glbp.AVG.AVF.forwarder_primary)
 
         ' A backup that owns only a forwarder taken over from another router speaks and listens.
-        Dim taken = r.interface(1).hsrp_vrrp_group(1).GLBP.fowarders(0)
+        Dim taken = r.interface(1).hsrp_vrrp_group(1).GLBP.Members(0)
         taken.Address2 = "0000.0000.0002"
-        r.interface(1).hsrp_vrrp_group(1).GLBP.fowarders(0) = taken
+        r.interface(1).hsrp_vrrp_group(1).GLBP.Members(0) = taken
         r.interface(1).hsrp_vrrp_group(1).State = "BACKUP"
         Api.GlbpReport.Calculate_Hsrp_VRRP_Master_State(r, 1, 1)
         glbp = r.interface(1).hsrp_vrrp_group(1).GLBP
         Assert.True(glbp.AVG = [global].TrackStatus.Up)
-        Assert.True(glbp.localAvgPriority.localAvg.isListening)
+        Assert.True(glbp.AVG.localAvg.isListening)
         Assert.False(glbp.AVG.AVF.forwarder_primary)
 
         ' A master whose interface went down is in Init.
@@ -70,8 +70,8 @@ Public Class GlbpTests
     <Fact>
     Public Sub ArpReplies_TakeTheForwardersInTurn_FromTheTableTheAvgAssigned()
         Dim r = BuildRouter("GLBP")
-        r.interface(1).hsrp_vrrp_group(1).GLBP.GLBP_Forwarders_List.Add(Forwarder(1, "0000.0000.0001"))
-        r.interface(1).hsrp_vrrp_group(1).GLBP.fowarders.Add(Forwarder(2, "0000.0000.0002"))
+        r.interface(1).hsrp_vrrp_group(1).GLBP.Members.Add(Forwarder(1, "0000.0000.0001"))
+        r.interface(1).hsrp_vrrp_group(1).GLBP.Members.Add(Forwarder(2, "0000.0000.0002"))
         Dim answers As New List(Of String)
         For i As Integer = 1 To 4
             answers.Add(Api.GlbpReport.SelectMacAddressForArpReply(r, 1, 1))

@@ -4,7 +4,7 @@ Namespace Api
 Module GlbpReport
     ''' <summary>
     ''' Picks the virtual MAC for an ARP reply and advances Sequence so the next call can pick a
-    ''' different forwarder. With A (priority 1, Sequence 0) and B (priority 2, Sequence 1),
+    ''' different forwarder. With A (forwarder 1, Sequence 0) and B (forwarder 2, Sequence 1),
     ''' successive calls return A, A, B, A, B.
     ''' </summary>
     Public Function SelectMacAddressForArpReply(e As nsEngine.global.router_type, i As Integer, j As Integer) As String
@@ -12,47 +12,47 @@ Module GlbpReport
         Dim strOutput As String = String.Empty
 
         Try
-            ' An empty avgList makes Max throw, so the catch logs it and the caller gets
+            ' An empty Members list makes Max throw, so the catch logs it and the caller gets
             ' String.Empty.
-            Dim tmax As Integer = e.interface(i).hsrp_vrrp_group(j).GLBP.avgList.Max(Function(x) x.priority)
+            Dim tmax As Integer = e.interface(i).hsrp_vrrp_group(j).GLBP.Members.Max(Function(x) x.forwarder_number)
 
-            Dim nmax = e.interface(i).hsrp_vrrp_group(j).GLBP.avgList.Max(Function(x) x.Sequence)
+            Dim nmax = e.interface(i).hsrp_vrrp_group(j).GLBP.Members.Max(Function(x) x.Sequence)
 
-            ' Lower priority values are tried first, and entries below priority 1 are never chosen
+            ' Lower forwarder numbers are tried first, and entries below forwarder 1 are never chosen
             ' here.
             For a As Integer = 1 To tmax
-                For k = 0 To e.interface(i).hsrp_vrrp_group(j).GLBP.avgList.Count - 1
+                For k = 0 To e.interface(i).hsrp_vrrp_group(j).GLBP.Members.Count - 1
                     ' An entry qualifies only while it is behind the highest Sequence. The empty
                     ' check keeps the first match for the rest of both loops.
-                    If e.interface(i).hsrp_vrrp_group(j).GLBP.avgList(k).priority = a And e.interface(i).hsrp_vrrp_group(j).GLBP.avgList(k).Sequence < nmax And strOutput = String.Empty Then
-                        strOutput = e.interface(i).hsrp_vrrp_group(j).GLBP.avgList(k).mac
+                    If e.interface(i).hsrp_vrrp_group(j).GLBP.Members(k).forwarder_number = a And e.interface(i).hsrp_vrrp_group(j).GLBP.Members(k).Sequence < nmax And strOutput = String.Empty Then
+                        strOutput = e.interface(i).hsrp_vrrp_group(j).GLBP.Members(k).forwarder_virtual_mac
                         'Increment the sequence, since we selected this mac for ARP reply
-                        'Only increment it for priority = a
-                        For p = 0 To e.interface(i).hsrp_vrrp_group(j).GLBP.avgList.Count - 1
-                            ' Every entry that shares the chosen priority advances together, so
+                        'Only increment it for forwarder_number = a
+                        For p = 0 To e.interface(i).hsrp_vrrp_group(j).GLBP.Members.Count - 1
+                            ' Every entry that shares the chosen forwarder number advances together, so
                             ' their Sequence values stay equal.
-                            If e.interface(i).hsrp_vrrp_group(j).GLBP.avgList(p).priority = e.interface(i).hsrp_vrrp_group(j).GLBP.avgList(k).priority Then
+                            If e.interface(i).hsrp_vrrp_group(j).GLBP.Members(p).forwarder_number = e.interface(i).hsrp_vrrp_group(j).GLBP.Members(k).forwarder_number Then
                                 ' The entry is read, changed and stored back so the update holds
                                 ' even if ConfigEntry is a value type, where the indexer returns a
                                 ' copy.
-                                Dim temp As nsEngine.global.ConfigEntry = e.interface(i).hsrp_vrrp_group(j).GLBP.avgList(p)
+                                Dim temp As nsEngine.global.ConfigEntry = e.interface(i).hsrp_vrrp_group(j).GLBP.Members(p)
                                 temp.Sequence += 1
-                                e.interface(i).hsrp_vrrp_group(j).GLBP.avgList(p) = temp
+                                e.interface(i).hsrp_vrrp_group(j).GLBP.Members(p) = temp
                             End If
                         Next
                     End If
                 Next
             Next
 
-            ' When no entry is behind the highest Sequence, the first priority 1 entry is used and
-            ' its priority group advances.
+            ' When no entry is behind the highest Sequence, the first entry of forwarder 1 is used
+            ' and every entry of that forwarder advances.
             If (strOutput = String.Empty) Then
-                strOutput = e.interface(i).hsrp_vrrp_group(j).GLBP.avgList.Find(Function(x) x.priority = 1).mac
-                For p = 0 To e.interface(i).hsrp_vrrp_group(j).GLBP.avgList.Count - 1
-                    If (e.interface(i).hsrp_vrrp_group(j).GLBP.avgList(p).priority = 1) Then
-                        Dim temp As nsEngine.global.ConfigEntry = e.interface(i).hsrp_vrrp_group(j).GLBP.avgList(p)
+                strOutput = e.interface(i).hsrp_vrrp_group(j).GLBP.Members.Find(Function(x) x.forwarder_number = 1).forwarder_virtual_mac
+                For p = 0 To e.interface(i).hsrp_vrrp_group(j).GLBP.Members.Count - 1
+                    If (e.interface(i).hsrp_vrrp_group(j).GLBP.Members(p).forwarder_number = 1) Then
+                        Dim temp As nsEngine.global.ConfigEntry = e.interface(i).hsrp_vrrp_group(j).GLBP.Members(p)
                         temp.Sequence += 1
-                        e.interface(i).hsrp_vrrp_group(j).GLBP.avgList(p) = temp
+                        e.interface(i).hsrp_vrrp_group(j).GLBP.Members(p) = temp
                     End If
                 Next
             End If
@@ -181,16 +181,16 @@ Module GlbpReport
                             standby_router.Replace(vbCr, "").Replace(vbLf, "") & vbNewLine
 
                             'Loop through all the AVG's
-                            For Each avg As nsEngine.global.ConfigEntry In temp_interface(int).hsrp_vrrp_group(grp).GLBP.avgList
-                                ' Each forwarder row puts avg.priority under Fwd and "-" under
-                                ' Pri. A forwarder is Active or local when its Remark equals this
+                            For Each avg As nsEngine.global.ConfigEntry In temp_interface(int).hsrp_vrrp_group(grp).GLBP.Members
+                                ' Each forwarder row puts avg.forwarder_number under Fwd and "-"
+                                ' under Pri. A forwarder is Active or local when its Remark equals this
                                 ' interface's MAC.
                                 str = str & nsEngine.CommonString.FormatString(nsEngine.Various_Functions.getInterfaceNameShort2(temp_interface(int).interface_name_pretty, 2), 12, "Left", " ") &
                                 nsEngine.CommonString.FormatString(temp_interface(int).hsrp_vrrp_group(grp).groupnum, 5, "Left", " ") &
-                                nsEngine.CommonString.FormatString(CStr(avg.priority), 4, "Left", " ") &
+                                nsEngine.CommonString.FormatString(CStr(avg.forwarder_number), 4, "Left", " ") &
                                 nsEngine.CommonString.FormatString("-", 4, "Left", " ") &
                                 IIf(skipState Or disabled, nsEngine.CommonString.FormatString("Init", 9, "Left", " "), nsEngine.CommonString.FormatString(IIf(avg.Remark = temp_interface(int).mac_address, "Active", "Listen"), 9, "Left", " ")) &
-                                nsEngine.CommonString.FormatString(avg.mac, 16, "Left", " ") &
+                                nsEngine.CommonString.FormatString(avg.forwarder_virtual_mac, 16, "Left", " ") &
                                 IIf(skipState, nsEngine.CommonString.FormatString("unknown", 16, "Left", " "), nsEngine.CommonString.FormatString(IIf(avg.Remark = temp_interface(int).mac_address, "local", avg.Description2), 16, "Left", " ")) &
                                 "-" & vbNewLine
                             Next

@@ -58,48 +58,11 @@ Partial Module [global]
     End Structure
 
     ''' <summary>
-    ''' The group's forwarder table is Members under every name the GLBP code uses: the entries
-    ''' the AVG assigns, announces in its hellos and the ARP replies and show glbp read. The AVG
-    ''' state is kept in Status.
+    ''' The group's forwarder table is Members: the entries the AVG assigns, announces in its
+    ''' hellos and the ARP replies and show glbp read. The AVG state is kept in Status.
     ''' </summary>
     Partial Structure GlbpState
         Private m_avfPrimary As Boolean
-
-        Public Property avgList() As List(Of ConfigEntry)
-            Get
-                Return Members
-            End Get
-            Set(ByVal value As List(Of ConfigEntry))
-                Members = value
-            End Set
-        End Property
-
-        Public Property glbpgrEntries() As List(Of ConfigEntry)
-            Get
-                Return Members
-            End Get
-            Set(ByVal value As List(Of ConfigEntry))
-                Members = value
-            End Set
-        End Property
-
-        Public Property fowarders() As List(Of ConfigEntry)
-            Get
-                Return Members
-            End Get
-            Set(ByVal value As List(Of ConfigEntry))
-                Members = value
-            End Set
-        End Property
-
-        Public Property GLBP_Forwarders_List() As List(Of ConfigEntry)
-            Get
-                Return Members
-            End Get
-            Set(ByVal value As List(Of ConfigEntry))
-                Members = value
-            End Set
-        End Property
 
         Public Property AVG() As GlbpAvg
             Get
@@ -113,26 +76,18 @@ Partial Module [global]
                 m_avfPrimary = value.AVF.forwarder_primary
             End Set
         End Property
-
-        Public ReadOnly Property AVG_State() As GlbpAvg
-            Get
-                Return AVG
-            End Get
-        End Property
-
-        Public ReadOnly Property localAvgPriority() As GlbpAvg
-            Get
-                Return AVG
-            End Get
-        End Property
     End Structure
 
     ''' <summary>
     ''' A GLBP forwarder entry: Remark is the owner's MAC, Description2 the owner's IP, Address2 the
-    ''' previous owner's MAC and Sequence the ARP reply turn. The forwarder number and the virtual
-    ''' MAC go by several names; the forwarder state is scope.
+    ''' previous owner's MAC and Sequence the ARP reply turn. The forwarder state is scope, read as
+    ''' forwarder_state.
     ''' </summary>
     Partial Structure ConfigEntry
+        ''' <summary>
+        ''' The forwarder number (the Fwd column of show glbp brief); ARP replies take the
+        ''' forwarders in its order.
+        ''' </summary>
         Public forwarder_number As Integer
         Public forwarder_virtual_mac As String
         ''' <summary>
@@ -146,65 +101,7 @@ Partial Module [global]
         Public prio As Integer
         Public isAVFCandidate As Boolean
 
-        Public Property fwd() As Integer
-            Get
-                Return forwarder_number
-            End Get
-            Set(ByVal value As Integer)
-                forwarder_number = value
-            End Set
-        End Property
-
-        Public Property nextForwNum() As Integer
-            Get
-                Return forwarder_number
-            End Get
-            Set(ByVal value As Integer)
-                forwarder_number = value
-            End Set
-        End Property
-
-        ''' <summary>
-        ''' The forwarder number (the Fwd column of show glbp brief); ARP replies take the
-        ''' forwarders in its order.
-        ''' </summary>
-        Public Property priority() As Integer
-            Get
-                Return forwarder_number
-            End Get
-            Set(ByVal value As Integer)
-                forwarder_number = value
-            End Set
-        End Property
-
-        Public Property nextVmac() As String
-            Get
-                Return forwarder_virtual_mac
-            End Get
-            Set(ByVal value As String)
-                forwarder_virtual_mac = value
-            End Set
-        End Property
-
-        Public Property mac() As String
-            Get
-                Return forwarder_virtual_mac
-            End Get
-            Set(ByVal value As String)
-                forwarder_virtual_mac = value
-            End Set
-        End Property
-
         Public Property forwarder_state() As ScopeKind
-            Get
-                Return scope
-            End Get
-            Set(ByVal value As ScopeKind)
-                scope = value
-            End Set
-        End Property
-
-        Public Property forwarderState() As ScopeKind
             Get
                 Return scope
             End Get

@@ -32,14 +32,14 @@ Partial Public Class clsDocument
         ' Duplicate entries are not removed and each one produces a send.
         hsrpGroupList.Add(Router.interface(intInterfaceNum).mac_address)
 
-        For Each nextForwarder In Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.fowarders
+        For Each nextForwarder In Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.Members
             ' When the AVG is not Short, only forwarders whose Description2 is this interface's IP
             ' are added. When it is Short, only the master adds every forwarder's virtual MAC.
             If Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG <> TrackStatus.Short Then
-                If nextForwarder.Description2 = Router.interface(intInterfaceNum).ip_Address AndAlso nextForwarder.nextVmac <> "" Then hsrpGroupList.Add(nextForwarder.nextVmac)
+                If nextForwarder.Description2 = Router.interface(intInterfaceNum).ip_Address AndAlso nextForwarder.forwarder_virtual_mac <> "" Then hsrpGroupList.Add(nextForwarder.forwarder_virtual_mac)
             Else
                 'short so send to the Master
-                If Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).State = "MASTER" AndAlso nextForwarder.nextVmac <> "" Then hsrpGroupList.Add(nextForwarder.nextVmac)
+                If Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).State = "MASTER" AndAlso nextForwarder.forwarder_virtual_mac <> "" Then hsrpGroupList.Add(nextForwarder.forwarder_virtual_mac)
             End If
         Next
 
@@ -53,7 +53,7 @@ Partial Public Class clsDocument
 
         glbpHello.GLBP_Hello.group_num = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).groupnum
         glbpHello.GLBP_Hello.group_ip = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).ip
-        glbpHello.GLBP_Hello.group_AVG_enumNum = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG_State.AVG_EnumNum
+        glbpHello.GLBP_Hello.group_AVG_enumNum = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG.AVG_EnumNum
         ' The receiver compares auth_password for equality, so both sides must agree on it.
         If Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).authentication_enabled Then
             glbpHello.GLBP_Hello.auth_password = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).auth_password
@@ -61,14 +61,14 @@ Partial Public Class clsDocument
         glbpHello.GLBP_Hello.group_master = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).State = "MASTER"
         If glbpHello.GLBP_Hello.group_master Then
             'glbpHello is master
-            glbpHello.GLBP_Hello.Forwarders = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.fowarders
+            glbpHello.GLBP_Hello.Forwarders = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.Members
             For cnt = 0 To glbpHello.GLBP_Hello.Forwarders.Count - 1
                 'Get the master interface in the list and change the AVG to the hello to the correct enumeration
                 If glbpHello.GLBP_Hello.Forwarders(cnt).Remark.ToLower = Router.interface(intInterfaceNum).mac_address.ToLower Then
                     ' The entry is read, changed and stored back, so the change reaches the list
                     ' even if entries are value types.
                     Dim tempForwarder = glbpHello.GLBP_Hello.Forwarders(cnt)
-                    tempForwarder.nextAVG = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG_State.AVG_EnumNum
+                    tempForwarder.nextAVG = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG.AVG_EnumNum
                     glbpHello.GLBP_Hello.Forwarders(cnt) = tempForwarder
                 End If
             Next
@@ -126,20 +126,20 @@ Partial Public Class clsDocument
                         If receivedHello.GLBP_Hello.group_master = True And Router.interface(int_Num).hsrp_vrrp_group(counter).State <> "MASTER" Then
                             For Each nextNewForwMac In receivedHello.GLBP_Hello.Forwarders
                                 Dim IsForwFoundInMyEntry = False
-                                For Each nextForwEntry In Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders
+                                For Each nextForwEntry In Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members
                                     ' Forwarders are matched by forwarder number, and Remark holds
                                     ' the owning MAC.
-                                    If nextForwEntry.nextForwNum = nextNewForwMac.nextForwNum Then
+                                    If nextForwEntry.forwarder_number = nextNewForwMac.forwarder_number Then
                                         IsForwFoundInMyEntry = True
                                         If nextForwEntry.Remark <> nextNewForwMac.Remark Then
                                             If nextNewForwMac.Remark = Router.interface(int_Num).mac_address Then
-                                                Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.nextForwNum)
+                                                Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.forwarder_number)
                                             ElseIf nextForwEntry.Remark = Router.interface(int_Num).mac_address Then
-                                                Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.nextForwNum)
+                                                Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.forwarder_number)
                                             ElseIf (nextForwEntry.Remark <> "" AndAlso nextNewForwMac.Remark <> "") AndAlso (nextForwEntry.Address2 <> nextNewForwMac.Remark) Then
                                                 If Router.interface(int_Num).hsrp_vrrp_group(counter).State <> "INIT" Then
-                                                    Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.nextForwNum)
-                                                    Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.nextForwNum)
+                                                    Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.forwarder_number)
+                                                    Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.forwarder_number)
                                                 End If
                                             End If
                                         End If
@@ -148,37 +148,37 @@ Partial Public Class clsDocument
                                 ' A forwarder number that is new to this table and assigned to
                                 ' this interface starts Active.
                                 If Not IsForwFoundInMyEntry = True AndAlso nextNewForwMac.Remark = Router.interface(int_Num).mac_address Then
-                                    Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextNewForwMac.nextForwNum)
+                                    Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextNewForwMac.forwarder_number)
                                 End If
                             Next
                             ' The comparison and logging above must run before this clear, because
                             ' they read the old table. The master's list then replaces the local
                             ' table in full.
-                            Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders.Clear()
+                            Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members.Clear()
                             For Each nextForwEntry In receivedHello.GLBP_Hello.Forwarders
-                                Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders.Add(nextForwEntry)
+                                Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members.Add(nextForwEntry)
                             Next
                         ElseIf Router.interface(int_Num).hsrp_vrrp_group(counter).State = "MASTER" Then
-                            For cnt = 0 To Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders.Count - 1
-                                Dim tempForwarder = Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt)
-                                If Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt).Remark = receivedHello.GLBP_Hello.InterfaceMacAddress Then
+                            For cnt = 0 To Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members.Count - 1
+                                Dim tempForwarder = Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members(cnt)
+                                If Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members(cnt).Remark = receivedHello.GLBP_Hello.InterfaceMacAddress Then
                                     ipFoundInForwardTable = True
                                     tempForwarder.Description2 = receivedHello.ip_source_address
                                     tempForwarder.nextAVG = receivedHello.GLBP_Hello.group_AVG_enumNum
-                                ElseIf Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt).Address2 = receivedHello.GLBP_Hello.InterfaceMacAddress Then
+                                ElseIf Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members(cnt).Address2 = receivedHello.GLBP_Hello.InterfaceMacAddress Then
                                     ipFoundInForwardTable = True
                                     'Mac Address is new, add it and check which one goes active
                                     If Not receivedHello.GLBP_Hello.group_AVG_enumNum.IsShort Then
                                         tempForwarder.Description2 = receivedHello.ip_source_address
                                         tempForwarder.Remark = receivedHello.GLBP_Hello.InterfaceMacAddress
                                         'forwarder num - if matches my mac switch to listen
-                                        If Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt).Remark = Router.interface(int_Num).mac_address Then
-                                            Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, tempForwarder.nextForwNum)
+                                        If Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members(cnt).Remark = Router.interface(int_Num).mac_address Then
+                                            Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, tempForwarder.forwarder_number)
                                         End If
                                     End If
                                 End If
                                 ' Every entry is written back, changed or not.
-                                Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders(cnt) = tempForwarder
+                                Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members(cnt) = tempForwarder
                             Next
                             ' A sender MAC found in no entry gets a new forwarder in the Short
                             ' state.
@@ -187,16 +187,16 @@ Partial Public Class clsDocument
                                 newForwarder.Remark = receivedHello.GLBP_Hello.InterfaceMacAddress
                                 ' counter is the group's array index, which is what the function
                                 ' indexes by.
-                                newForwarder.nextForwNum = CreateNewGlbpForwarderNumber(counter, int_Num)
+                                newForwarder.forwarder_number = CreateNewGlbpForwarderNumber(counter, int_Num)
                                 ' The virtual MAC is the prefix, the group number as two hex
                                 ' digits and the forwarder number as two digits. For example,
                                 ' group 10 with forwarder 3 gives 0007.b400.0a03.
-                                newForwarder.nextVmac = "0007.b400." & String.Format("{0:x2}", CInt(Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum)) & newForwarder.nextForwNum.ToString("00")
+                                newForwarder.forwarder_virtual_mac = "0007.b400." & String.Format("{0:x2}", CInt(Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum)) & newForwarder.forwarder_number.ToString("00")
 
                                 newForwarder.forwarder_state = ScopeKind.Short
                                 newForwarder.Description2 = receivedHello.ip_source_address
                                 newForwarder.nextAVG = receivedHello.GLBP_Hello.group_AVG_enumNum
-                                Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.fowarders.Add(newForwarder)
+                                Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members.Add(newForwarder)
                             End If
                         End If
 
@@ -215,8 +215,8 @@ nextGroup:
     Private Function CreateNewGlbpForwarderNumber(ByVal glbpGroupNum As Integer, ByVal interfaceNum As Integer) As String
 
         Dim myNum = 0
-        For Each nextForwarder In Router.interface(interfaceNum).hsrp_vrrp_group(glbpGroupNum).GLBP.fowarders
-            If nextForwarder.nextForwNum > myNum Then myNum = nextForwarder.nextForwNum
+        For Each nextForwarder In Router.interface(interfaceNum).hsrp_vrrp_group(glbpGroupNum).GLBP.Members
+            If nextForwarder.forwarder_number > myNum Then myNum = nextForwarder.forwarder_number
         Next
         Return myNum + 1
     End Function

@@ -302,7 +302,7 @@ Namespace nsEngine
                 Return
             End If
 
-            For Each glbpgrAVF As ConfigEntry In Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries
+            For Each glbpgrAVF As ConfigEntry In Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members
                 Dim valid As Boolean = False
 
                 ' Description2 holds the owner's IP. An entry stays valid while that owner is this
@@ -324,15 +324,15 @@ Namespace nsEngine
 
                 'Forwarder state is listening and the forwarder mac is of own interface, then remove
                 If (glbpgrAVF.Remark.ToLower() = Router.interface(intIndex).mac_address.ToLower()) Then
-                    If (Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.localAvgPriority.localAvg.isListening) Then
+                    If (Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.AVG.localAvg.isListening) Then
                         valid = False
                     End If
                 End If
 
                 ' Removal is tracked by forwarder number, so every entry sharing that number is
                 ' reassigned below.
-                If ((Not valid) OrElse glbpgrAVF.forwarderState.isListening) AndAlso Not removedList.Contains(glbpgrAVF.fwd) Then
-                    removedList.Add(glbpgrAVF.fwd)
+                If ((Not valid) OrElse glbpgrAVF.forwarder_state.isListening) AndAlso Not removedList.Contains(glbpgrAVF.forwarder_number) Then
+                    removedList.Add(glbpgrAVF.forwarder_number)
                 End If
             Next
 
@@ -340,34 +340,34 @@ Namespace nsEngine
 
             ' While the local AVG is listening, entries owned by this interface's MAC are flagged
             ' as AVF candidates.
-            If (Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.localAvgPriority.localAvg.isListening) Then
-                For y As Int32 = 0 To Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries.Count - 1
-                    targetForwarder = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries(y)
+            If (Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.AVG.localAvg.isListening) Then
+                For y As Int32 = 0 To Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members.Count - 1
+                    targetForwarder = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members(y)
                     If (targetForwarder.Remark.ToLower() = Router.interface(intIndex).mac_address.ToLower()) Then
-                        Dim candidate As ConfigEntry = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries(y)
+                        Dim candidate As ConfigEntry = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members(y)
                         candidate.isAVFCandidate = True
-                        Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries(y) = candidate
+                        Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members(y) = candidate
                     End If
                 Next
             End If
 
             'Get the next higher forwarder
-            Dim highestForwarder As Int32 = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries.Max(Function(x) x.fwd)
+            Dim highestForwarder As Int32 = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members.Max(Function(x) x.forwarder_number)
             ' Candidates are taken by priority, highest first; ties go to the higher Remark (owner
             ' MAC) string.
-            Dim sortedFwd As List(Of ConfigEntry) = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries.OrderByDescending(Function(x) x.prio).ThenByDescending(Function(y) y.Remark).ToList()
+            Dim sortedFwd As List(Of ConfigEntry) = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members.OrderByDescending(Function(x) x.prio).ThenByDescending(Function(y) y.Remark).ToList()
 
 
 
             For Each removedForwarder As Int32 In removedList
-                Dim CurrentAVFList As List(Of ConfigEntry) = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries.Where(Function(x) x.fwd = removedForwarder).ToList
+                Dim CurrentAVFList As List(Of ConfigEntry) = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members.Where(Function(x) x.forwarder_number = removedForwarder).ToList
                 Dim found As Boolean = False
                 Dim nextForwarder As ConfigEntry
 
                 For Each candidate As ConfigEntry In sortedFwd
                     ' found limits the handover to the first candidate whose forwarder number is
                     ' not itself removed.
-                    If Not removedList.Contains(candidate.fwd) And Not found Then
+                    If Not removedList.Contains(candidate.forwarder_number) And Not found Then
                         nextForwarder = candidate
                         found = True
 
@@ -379,25 +379,25 @@ Namespace nsEngine
                             glbpAVFx.Description2 = nextForwarder.Description2
                             glbpAVFx.Address2 = glbpAVFx.Remark
                             glbpAVFx.Remark = nextForwarder.Remark
-                            glbpAVFx.forwarderState = nextForwarder.forwarderState
+                            glbpAVFx.forwarder_state = nextForwarder.forwarder_state
                             Logger.LogInformationalFormat("%AVF TAKOVER newip={0} newownerid={1} previousownerid={2}", glbpAVFx.Description2, glbpAVFx.Remark, glbpAVFx.Address2)
 
                             ' If the new forwarder is owned by the current device
                             If (glbpAVFx.Remark = Router.interface(intIndex).mac_address) Then
-                                Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).Protocol, Router.interface(intIndex).interface_name_pretty, Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).groupnum, glbpAVFx.fwd)
+                                Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).Protocol, Router.interface(intIndex).interface_name_pretty, Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).groupnum, glbpAVFx.forwarder_number)
                             End If
 
                             'If the previous forwarder was owned by the current device
                             targetForwarder = CurrentAVFList(j)
-                            If (targetForwarder.Remark = Router.interface(intIndex).mac_address) AndAlso (Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.localAvgPriority.localAvg.isListening) Then
-                                Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).Protocol, Router.interface(intIndex).interface_name_pretty, Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).groupnum, CurrentAVFList(j).fwd)
+                            If (targetForwarder.Remark = Router.interface(intIndex).mac_address) AndAlso (Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.AVG.localAvg.isListening) Then
+                                Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).Protocol, Router.interface(intIndex).interface_name_pretty, Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).groupnum, CurrentAVFList(j).forwarder_number)
                             End If
 
                             ' Every table entry with this forwarder number gets the updated
                             ' values.
-                            For i As Int32 = 0 To Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries.Count - 1
-                                If (Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries(i).fwd = glbpAVFx.fwd) Then
-                                    Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries(i) = glbpAVFx
+                            For i As Int32 = 0 To Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members.Count - 1
+                                If (Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members(i).forwarder_number = glbpAVFx.forwarder_number) Then
+                                    Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members(i) = glbpAVFx
                                 End If
                             Next
                         Next
@@ -407,11 +407,11 @@ Namespace nsEngine
                 If (Not found) Then
                     For fwd As Int32 = removedForwarder + 1 To highestForwarder
 
-                        If (removedList.Contains(fwd)) OrElse Not Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries.Exists(Function(x) x.fwd = fwd) Then
+                        If (removedList.Contains(fwd)) OrElse Not Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members.Exists(Function(x) x.forwarder_number = fwd) Then
                             Continue For
                         End If
 
-                        Dim higherForwarder As ConfigEntry = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries.Find(Function(x) x.fwd = fwd)
+                        Dim higherForwarder As ConfigEntry = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members.Find(Function(x) x.forwarder_number = fwd)
                         found = True
 
                         For j As Int32 = 0 To CurrentAVFList.Count - 1
@@ -421,12 +421,12 @@ Namespace nsEngine
                             glbpAVFx.Remark = higherForwarder.Remark
 
                             If (glbpAVFx.Remark = Router.interface(intIndex).mac_address) Then
-                                Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).Protocol, Router.interface(intIndex).interface_name_pretty, Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).groupnum, glbpAVFx.fwd)
+                                Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).Protocol, Router.interface(intIndex).interface_name_pretty, Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).groupnum, glbpAVFx.forwarder_number)
                             End If
 
-                            For i As Int32 = 0 To Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries.Count - 1
-                                If (Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries(i).fwd = glbpAVFx.fwd) Then
-                                    Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.glbpgrEntries(i) = glbpAVFx
+                            For i As Int32 = 0 To Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members.Count - 1
+                                If (Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members(i).forwarder_number = glbpAVFx.forwarder_number) Then
+                                    Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members(i) = glbpAVFx
                                 End If
                             Next
                         Next
