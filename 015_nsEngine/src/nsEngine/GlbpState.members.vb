@@ -119,42 +119,6 @@ Partial Module [global]
         Public group_num As String
         Public group_AVG_enumNum As TrackStatus
         Public InterfaceMacAddress As String
-
-        Public Property Forwarders() As List(Of ConfigEntry)
-            Get
-                Return Entries
-            End Get
-            Set(ByVal value As List(Of ConfigEntry))
-                Entries = value
-            End Set
-        End Property
-
-        Public Property group_master() As Boolean
-            Get
-                Return active
-            End Get
-            Set(ByVal value As Boolean)
-                active = value
-            End Set
-        End Property
-
-        Public Property auth_password() As String
-            Get
-                Return authentication
-            End Get
-            Set(ByVal value As String)
-                authentication = value
-            End Set
-        End Property
-
-        Public Property group_ip() As String
-            Get
-                Return virtual_ip
-            End Get
-            Set(ByVal value As String)
-                virtual_ip = value
-            End Set
-        End Property
     End Structure
 
 End Module

@@ -52,24 +52,24 @@ Partial Public Class clsDocument
         glbpHello.layer2_dest_mac = BroadcastMac
 
         glbpHello.GLBP_Hello.group_num = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).groupnum
-        glbpHello.GLBP_Hello.group_ip = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).ip
+        glbpHello.GLBP_Hello.virtual_ip = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).ip
         glbpHello.GLBP_Hello.group_AVG_enumNum = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG.AVG_EnumNum
-        ' The receiver compares auth_password for equality, so both sides must agree on it.
+        ' The receiver compares authentication for equality, so both sides must agree on it.
         If Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).authentication_enabled Then
-            glbpHello.GLBP_Hello.auth_password = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).auth_password
+            glbpHello.GLBP_Hello.authentication = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).auth_password
         End If
-        glbpHello.GLBP_Hello.group_master = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).State = "MASTER"
-        If glbpHello.GLBP_Hello.group_master Then
+        glbpHello.GLBP_Hello.active = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).State = "MASTER"
+        If glbpHello.GLBP_Hello.active Then
             'glbpHello is master
-            glbpHello.GLBP_Hello.Forwarders = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.Members
-            For cnt = 0 To glbpHello.GLBP_Hello.Forwarders.Count - 1
+            glbpHello.GLBP_Hello.Entries = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.Members
+            For cnt = 0 To glbpHello.GLBP_Hello.Entries.Count - 1
                 'Get the master interface in the list and change the AVG to the hello to the correct enumeration
-                If glbpHello.GLBP_Hello.Forwarders(cnt).Remark.ToLower = Router.interface(intInterfaceNum).mac_address.ToLower Then
+                If glbpHello.GLBP_Hello.Entries(cnt).Remark.ToLower = Router.interface(intInterfaceNum).mac_address.ToLower Then
                     ' The entry is read, changed and stored back, so the change reaches the list
                     ' even if entries are value types.
-                    Dim tempForwarder = glbpHello.GLBP_Hello.Forwarders(cnt)
+                    Dim tempForwarder = glbpHello.GLBP_Hello.Entries(cnt)
                     tempForwarder.nextAVG = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG.AVG_EnumNum
-                    glbpHello.GLBP_Hello.Forwarders(cnt) = tempForwarder
+                    glbpHello.GLBP_Hello.Entries(cnt) = tempForwarder
                 End If
             Next
         End If
@@ -115,7 +115,7 @@ Partial Public Class clsDocument
                 If Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum = receivedHello.GLBP_Hello.group_num Then
                     ' A hello applies to a group only when both the group number and the password
                     ' match.
-                    If receivedHello.GLBP_Hello.auth_password = Router.interface(int_Num).hsrp_vrrp_group(counter).auth_password Then
+                    If receivedHello.GLBP_Hello.authentication = Router.interface(int_Num).hsrp_vrrp_group(counter).auth_password Then
                         If Router.interface(int_Num).calculate_master_hold_time > Krang_Time - 7 Then GoTo nextGroup
                         If String.IsNullOrEmpty(Router.interface(int_Num).hsrp_vrrp_group(counter).ip) Then GoTo nextGroup
                         If String.IsNullOrEmpty(Router.interface(int_Num).hsrp_vrrp_group(counter).ip) Then GoTo nextGroup
@@ -123,8 +123,8 @@ Partial Public Class clsDocument
 
                         ' A non-master that hears from the master logs forwarder ownership changes
                         ' and then adopts the master's forwarder table.
-                        If receivedHello.GLBP_Hello.group_master = True And Router.interface(int_Num).hsrp_vrrp_group(counter).State <> "MASTER" Then
-                            For Each nextNewForwMac In receivedHello.GLBP_Hello.Forwarders
+                        If receivedHello.GLBP_Hello.active = True And Router.interface(int_Num).hsrp_vrrp_group(counter).State <> "MASTER" Then
+                            For Each nextNewForwMac In receivedHello.GLBP_Hello.Entries
                                 Dim IsForwFoundInMyEntry = False
                                 For Each nextForwEntry In Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members
                                     ' Forwarders are matched by forwarder number, and Remark holds
@@ -155,7 +155,7 @@ Partial Public Class clsDocument
                             ' they read the old table. The master's list then replaces the local
                             ' table in full.
                             Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members.Clear()
-                            For Each nextForwEntry In receivedHello.GLBP_Hello.Forwarders
+                            For Each nextForwEntry In receivedHello.GLBP_Hello.Entries
                                 Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members.Add(nextForwEntry)
                             Next
                         ElseIf Router.interface(int_Num).hsrp_vrrp_group(counter).State = "MASTER" Then
