@@ -29,7 +29,7 @@ Public Class GlbpTests
         Dim f As [global].ConfigEntry
         f.forwarder_number = number
         f.forwarder_virtual_mac = "0007.b400.0a0" & number
-        f.Remark = ownerMac
+        f.OwnerMac = ownerMac
         Return f
     End Function
 
@@ -47,7 +47,7 @@ Public Class GlbpTests
 
         ' A backup that owns only a forwarder taken over from another router speaks and listens.
         Dim taken = r.interface(1).hsrp_vrrp_group(1).GLBP.Members(0)
-        taken.Address2 = "0000.0000.0002"
+        taken.PreviousOwnerMac = "0000.0000.0002"
         r.interface(1).hsrp_vrrp_group(1).GLBP.Members(0) = taken
         r.interface(1).hsrp_vrrp_group(1).State = "BACKUP"
         Api.GlbpReport.Calculate_Hsrp_VRRP_Master_State(r, 1, 1)

@@ -18,7 +18,7 @@ Partial Module GlbpReport
             avg.AVG_EnumNum = nsEngine.global.TrackStatus.Up
         End If
         avg.AVF.forwarder_primary = router.interface(interface_number).hsrp_vrrp_group(group_number).GLBP.Members.Exists(
-            Function(f) f.Remark = mac AndAlso (String.IsNullOrEmpty(f.Address2) OrElse f.Address2 = mac))
+            Function(f) f.OwnerMac = mac AndAlso (String.IsNullOrEmpty(f.PreviousOwnerMac) OrElse f.PreviousOwnerMac = mac))
 
         router.interface(interface_number).hsrp_vrrp_group(group_number).GLBP.AVG = avg
     End Sub

@@ -183,15 +183,15 @@ Module GlbpReport
                             'Loop through all the AVG's
                             For Each avg As nsEngine.global.ConfigEntry In temp_interface(int).hsrp_vrrp_group(grp).GLBP.Members
                                 ' Each forwarder row puts avg.forwarder_number under Fwd and "-"
-                                ' under Pri. A forwarder is Active or local when its Remark equals this
+                                ' under Pri. A forwarder is Active or local when its OwnerMac equals this
                                 ' interface's MAC.
                                 str = str & nsEngine.CommonString.FormatString(nsEngine.Various_Functions.getInterfaceNameShort2(temp_interface(int).interface_name_pretty, 2), 12, "Left", " ") &
                                 nsEngine.CommonString.FormatString(temp_interface(int).hsrp_vrrp_group(grp).groupnum, 5, "Left", " ") &
                                 nsEngine.CommonString.FormatString(CStr(avg.forwarder_number), 4, "Left", " ") &
                                 nsEngine.CommonString.FormatString("-", 4, "Left", " ") &
-                                IIf(skipState Or disabled, nsEngine.CommonString.FormatString("Init", 9, "Left", " "), nsEngine.CommonString.FormatString(IIf(avg.Remark = temp_interface(int).mac_address, "Active", "Listen"), 9, "Left", " ")) &
+                                IIf(skipState Or disabled, nsEngine.CommonString.FormatString("Init", 9, "Left", " "), nsEngine.CommonString.FormatString(IIf(avg.OwnerMac = temp_interface(int).mac_address, "Active", "Listen"), 9, "Left", " ")) &
                                 nsEngine.CommonString.FormatString(avg.forwarder_virtual_mac, 16, "Left", " ") &
-                                IIf(skipState, nsEngine.CommonString.FormatString("unknown", 16, "Left", " "), nsEngine.CommonString.FormatString(IIf(avg.Remark = temp_interface(int).mac_address, "local", avg.Description2), 16, "Left", " ")) &
+                                IIf(skipState, nsEngine.CommonString.FormatString("unknown", 16, "Left", " "), nsEngine.CommonString.FormatString(IIf(avg.OwnerMac = temp_interface(int).mac_address, "local", avg.OwnerIp), 16, "Left", " ")) &
                                 "-" & vbNewLine
                             Next
                         End If

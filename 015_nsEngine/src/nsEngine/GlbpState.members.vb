@@ -79,9 +79,9 @@ Partial Module [global]
     End Structure
 
     ''' <summary>
-    ''' A GLBP forwarder entry: Remark is the owner's MAC, Description2 the owner's IP, Address2 the
-    ''' previous owner's MAC and Sequence the ARP reply turn. The forwarder state is scope, read as
-    ''' forwarder_state.
+    ''' A GLBP forwarder entry: OwnerMac and OwnerIp are the MAC and IP of the router that owns it,
+    ''' PreviousOwnerMac the MAC of the one that owned it before and Sequence the ARP reply turn.
+    ''' The forwarder state is scope, read as forwarder_state.
     ''' </summary>
     Partial Structure ConfigEntry
         ''' <summary>
@@ -93,7 +93,7 @@ Partial Module [global]
         ''' <summary>
         ''' The owner's AVG state from its last hello.
         ''' </summary>
-        Public nextAVG As TrackStatus
+        Public owner_AVG_state As TrackStatus
         Public forwarder_active As Boolean
         ''' <summary>
         ''' The owner's weight: a handed-over forwarder goes to the highest.

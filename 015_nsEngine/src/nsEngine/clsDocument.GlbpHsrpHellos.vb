@@ -33,10 +33,10 @@ Partial Public Class clsDocument
         hsrpGroupList.Add(Router.interface(intInterfaceNum).mac_address)
 
         For Each nextForwarder In Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.Members
-            ' When the AVG is not Short, only forwarders whose Description2 is this interface's IP
+            ' When the AVG is not Short, only forwarders whose OwnerIp is this interface's IP
             ' are added. When it is Short, only the master adds every forwarder's virtual MAC.
             If Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG <> TrackStatus.Short Then
-                If nextForwarder.Description2 = Router.interface(intInterfaceNum).ip_Address AndAlso nextForwarder.forwarder_virtual_mac <> "" Then hsrpGroupList.Add(nextForwarder.forwarder_virtual_mac)
+                If nextForwarder.OwnerIp = Router.interface(intInterfaceNum).ip_Address AndAlso nextForwarder.forwarder_virtual_mac <> "" Then hsrpGroupList.Add(nextForwarder.forwarder_virtual_mac)
             Else
                 'short so send to the Master
                 If Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).State = "MASTER" AndAlso nextForwarder.forwarder_virtual_mac <> "" Then hsrpGroupList.Add(nextForwarder.forwarder_virtual_mac)
@@ -64,11 +64,11 @@ Partial Public Class clsDocument
             glbpHello.GLBP_Hello.Entries = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.Members
             For cnt = 0 To glbpHello.GLBP_Hello.Entries.Count - 1
                 'Get the master interface in the list and change the AVG to the hello to the correct enumeration
-                If glbpHello.GLBP_Hello.Entries(cnt).Remark.ToLower = Router.interface(intInterfaceNum).mac_address.ToLower Then
+                If glbpHello.GLBP_Hello.Entries(cnt).OwnerMac.ToLower = Router.interface(intInterfaceNum).mac_address.ToLower Then
                     ' The entry is read, changed and stored back, so the change reaches the list
                     ' even if entries are value types.
                     Dim tempForwarder = glbpHello.GLBP_Hello.Entries(cnt)
-                    tempForwarder.nextAVG = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG.AVG_EnumNum
+                    tempForwarder.owner_AVG_state = Router.interface(intInterfaceNum).hsrp_vrrp_group(instanceNum).GLBP.AVG.AVG_EnumNum
                     glbpHello.GLBP_Hello.Entries(cnt) = tempForwarder
                 End If
             Next
@@ -127,16 +127,16 @@ Partial Public Class clsDocument
                             For Each nextNewForwMac In receivedHello.GLBP_Hello.Entries
                                 Dim IsForwFoundInMyEntry = False
                                 For Each nextForwEntry In Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members
-                                    ' Forwarders are matched by forwarder number, and Remark holds
+                                    ' Forwarders are matched by forwarder number, and OwnerMac holds
                                     ' the owning MAC.
                                     If nextForwEntry.forwarder_number = nextNewForwMac.forwarder_number Then
                                         IsForwFoundInMyEntry = True
-                                        If nextForwEntry.Remark <> nextNewForwMac.Remark Then
-                                            If nextNewForwMac.Remark = Router.interface(int_Num).mac_address Then
+                                        If nextForwEntry.OwnerMac <> nextNewForwMac.OwnerMac Then
+                                            If nextNewForwMac.OwnerMac = Router.interface(int_Num).mac_address Then
                                                 Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.forwarder_number)
-                                            ElseIf nextForwEntry.Remark = Router.interface(int_Num).mac_address Then
+                                            ElseIf nextForwEntry.OwnerMac = Router.interface(int_Num).mac_address Then
                                                 Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.forwarder_number)
-                                            ElseIf (nextForwEntry.Remark <> "" AndAlso nextNewForwMac.Remark <> "") AndAlso (nextForwEntry.Address2 <> nextNewForwMac.Remark) Then
+                                            ElseIf (nextForwEntry.OwnerMac <> "" AndAlso nextNewForwMac.OwnerMac <> "") AndAlso (nextForwEntry.PreviousOwnerMac <> nextNewForwMac.OwnerMac) Then
                                                 If Router.interface(int_Num).hsrp_vrrp_group(counter).State <> "INIT" Then
                                                     Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.forwarder_number)
                                                     Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextForwEntry.forwarder_number)
@@ -147,7 +147,7 @@ Partial Public Class clsDocument
                                 Next
                                 ' A forwarder number that is new to this table and assigned to
                                 ' this interface starts Active.
-                                If Not IsForwFoundInMyEntry = True AndAlso nextNewForwMac.Remark = Router.interface(int_Num).mac_address Then
+                                If Not IsForwFoundInMyEntry = True AndAlso nextNewForwMac.OwnerMac = Router.interface(int_Num).mac_address Then
                                     Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, nextNewForwMac.forwarder_number)
                                 End If
                             Next
@@ -161,18 +161,18 @@ Partial Public Class clsDocument
                         ElseIf Router.interface(int_Num).hsrp_vrrp_group(counter).State = "MASTER" Then
                             For cnt = 0 To Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members.Count - 1
                                 Dim tempForwarder = Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members(cnt)
-                                If Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members(cnt).Remark = receivedHello.GLBP_Hello.InterfaceMacAddress Then
+                                If Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members(cnt).OwnerMac = receivedHello.GLBP_Hello.InterfaceMacAddress Then
                                     ipFoundInForwardTable = True
-                                    tempForwarder.Description2 = receivedHello.ip_source_address
-                                    tempForwarder.nextAVG = receivedHello.GLBP_Hello.group_AVG_enumNum
-                                ElseIf Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members(cnt).Address2 = receivedHello.GLBP_Hello.InterfaceMacAddress Then
+                                    tempForwarder.OwnerIp = receivedHello.ip_source_address
+                                    tempForwarder.owner_AVG_state = receivedHello.GLBP_Hello.group_AVG_enumNum
+                                ElseIf Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members(cnt).PreviousOwnerMac = receivedHello.GLBP_Hello.InterfaceMacAddress Then
                                     ipFoundInForwardTable = True
                                     'Mac Address is new, add it and check which one goes active
                                     If Not receivedHello.GLBP_Hello.group_AVG_enumNum.IsShort Then
-                                        tempForwarder.Description2 = receivedHello.ip_source_address
-                                        tempForwarder.Remark = receivedHello.GLBP_Hello.InterfaceMacAddress
+                                        tempForwarder.OwnerIp = receivedHello.ip_source_address
+                                        tempForwarder.OwnerMac = receivedHello.GLBP_Hello.InterfaceMacAddress
                                         'forwarder num - if matches my mac switch to listen
-                                        If Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members(cnt).Remark = Router.interface(int_Num).mac_address Then
+                                        If Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members(cnt).OwnerMac = Router.interface(int_Num).mac_address Then
                                             Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(int_Num).hsrp_vrrp_group(counter).Protocol, Router.interface(int_Num).interface_name_pretty, Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum, tempForwarder.forwarder_number)
                                         End If
                                     End If
@@ -184,7 +184,7 @@ Partial Public Class clsDocument
                             ' state.
                             If Not ipFoundInForwardTable Then
                                 Dim newForwarder = New ConfigEntry
-                                newForwarder.Remark = receivedHello.GLBP_Hello.InterfaceMacAddress
+                                newForwarder.OwnerMac = receivedHello.GLBP_Hello.InterfaceMacAddress
                                 ' counter is the group's array index, which is what the function
                                 ' indexes by.
                                 newForwarder.forwarder_number = CreateNewGlbpForwarderNumber(counter, int_Num)
@@ -194,8 +194,8 @@ Partial Public Class clsDocument
                                 newForwarder.forwarder_virtual_mac = "0007.b400." & String.Format("{0:x2}", CInt(Router.interface(int_Num).hsrp_vrrp_group(counter).groupnum)) & newForwarder.forwarder_number.ToString("00")
 
                                 newForwarder.forwarder_state = ScopeKind.Short
-                                newForwarder.Description2 = receivedHello.ip_source_address
-                                newForwarder.nextAVG = receivedHello.GLBP_Hello.group_AVG_enumNum
+                                newForwarder.OwnerIp = receivedHello.ip_source_address
+                                newForwarder.owner_AVG_state = receivedHello.GLBP_Hello.group_AVG_enumNum
                                 Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members.Add(newForwarder)
                             End If
                         End If

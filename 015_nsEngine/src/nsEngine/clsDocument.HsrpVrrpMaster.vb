@@ -650,7 +650,7 @@ Partial Public Class clsDocument
                         If AVG_on_interface_found = False Then
                             If Router.interface(i).hsrp_vrrp_group(g).GLBP.Members.Count = 0 Then
                                 Dim forwarder As ConfigEntry
-                                forwarder.Remark = Router.interface(i).mac_address
+                                forwarder.OwnerMac = Router.interface(i).mac_address
                                 forwarder.forwarder_number = CreateNewGlbpForwarderNumber(g, i)
                                 ' The last block is the group number as two hex digits followed by
                                 ' the forwarder number as two decimal digits. For example, group
@@ -659,7 +659,7 @@ Partial Public Class clsDocument
                                 ' four digits.
                                 forwarder.forwarder_virtual_mac = "0007.b400." & String.Format("{0:x2}", CInt(Router.interface(i).hsrp_vrrp_group(g).groupnum)) & forwarder.forwarder_number.ToString("00")
                                 forwarder.forwarder_state = ScopeKind.Active
-                                forwarder.Description2 = Router.interface(i).ip_Address
+                                forwarder.OwnerIp = Router.interface(i).ip_Address
                                 Router.interface(i).hsrp_vrrp_group(g).GLBP.Members.Add(forwarder)
                                 Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", New Object() {Router.interface(i).hsrp_vrrp_group(g).Protocol, Router.interface(i).interface_name_pretty, Router.interface(i).hsrp_vrrp_group(g).groupnum, forwarder.forwarder_number}) 'GLBP
                             End If
@@ -670,25 +670,25 @@ Partial Public Class clsDocument
                                 Dim my_forwarder As ConfigEntry = Router.interface(i).hsrp_vrrp_group(g).GLBP.Members(weight_index)
                                 'Are we in the list?
                                 Dim temp_forwarder As ConfigEntry = Router.interface(i).hsrp_vrrp_group(g).GLBP.Members(weight_index)
-                                ' Remark holds the owning interface's MAC. A match means this
+                                ' OwnerMac holds the owning interface's MAC. A match means this
                                 ' router already has a forwarder in the list, and only its address
                                 ' is refreshed.
-                                If temp_forwarder.Remark = Router.interface(i).mac_address Then
+                                If temp_forwarder.OwnerMac = Router.interface(i).mac_address Then
                                     forwarder_exists = True
-                                    my_forwarder.Description2 = Router.interface(i).ip_Address
+                                    my_forwarder.OwnerIp = Router.interface(i).ip_Address
                                     Router.interface(i).hsrp_vrrp_group(g).GLBP.Members(weight_index) = my_forwarder
                                 Else
                                     'If not, then update the first valid secondary to primary if it is... (i.e. if the forwarding forwarder is dead)
                                     temp_forwarder = Router.interface(i).hsrp_vrrp_group(g).GLBP.Members(weight_index)
                                     ' Another forwarder's entry is taken over when it is active,
-                                    ' this router's AVF is not primary, and its Address2 equals
+                                    ' this router's AVF is not primary, and its PreviousOwnerMac equals
                                     ' this interface's MAC. The entry then gets this router's MAC
                                     ' and address and is marked inactive.
                                     If temp_forwarder.forwarder_active AndAlso Not Router.interface(i).hsrp_vrrp_group(g).GLBP.AVG.AVF.forwarder_primary Then
-                                        If Router.interface(i).hsrp_vrrp_group(g).GLBP.Members(weight_index).Address2 = Router.interface(i).mac_address Then
+                                        If Router.interface(i).hsrp_vrrp_group(g).GLBP.Members(weight_index).PreviousOwnerMac = Router.interface(i).mac_address Then
                                             forwarder_exists = True
-                                            my_forwarder.Description2 = Router.interface(i).ip_Address
-                                            my_forwarder.Remark = Router.interface(i).mac_address
+                                            my_forwarder.OwnerIp = Router.interface(i).ip_Address
+                                            my_forwarder.OwnerMac = Router.interface(i).mac_address
                                             my_forwarder.forwarder_active = False
                                             Router.interface(i).hsrp_vrrp_group(g).GLBP.Members(weight_index) = my_forwarder
                                             Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", New Object() {Router.interface(i).hsrp_vrrp_group(g).Protocol, Router.interface(i).interface_name_pretty, Router.interface(i).hsrp_vrrp_group(g).groupnum, my_forwarder.forwarder_number}) 'GLBP
@@ -700,11 +700,11 @@ Partial Public Class clsDocument
                             ' router's AVF is not primary.
                             If forwarder_exists = False AndAlso Not Router.interface(i).hsrp_vrrp_group(g).GLBP.AVG.AVF.forwarder_primary Then
                                 Dim forwarder As ConfigEntry
-                                forwarder.Remark = Router.interface(i).mac_address
+                                forwarder.OwnerMac = Router.interface(i).mac_address
                                 forwarder.forwarder_number = CreateNewGlbpForwarderNumber(g, i)
                                 forwarder.forwarder_virtual_mac = "0007.b400." & String.Format("{0:x2}", CInt(Router.interface(i).hsrp_vrrp_group(g).groupnum)) & forwarder.forwarder_number.ToString("00")
                                 forwarder.forwarder_state = ScopeKind.Active
-                                forwarder.Description2 = Router.interface(i).ip_Address
+                                forwarder.OwnerIp = Router.interface(i).ip_Address
                                 Router.interface(i).hsrp_vrrp_group(g).GLBP.Members.Add(forwarder)
                                 Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", New Object() {Router.interface(i).hsrp_vrrp_group(g).Protocol, Router.interface(i).interface_name_pretty, Router.interface(i).hsrp_vrrp_group(g).groupnum, forwarder.forwarder_number}) 'GLBP
                             End If

@@ -305,16 +305,16 @@ Namespace nsEngine
             For Each glbpgrAVF As ConfigEntry In Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members
                 Dim valid As Boolean = False
 
-                ' Description2 holds the owner's IP. An entry stays valid while that owner is this
+                ' OwnerIp holds the owner's IP. An entry stays valid while that owner is this
                 ' interface or a known neighbour with the same group number, seen on any
                 ' interface.
-                If (glbpgrAVF.Description2 = Router.interface(intIndex).ip_Address) Then
+                If (glbpgrAVF.OwnerIp = Router.interface(intIndex).ip_Address) Then
                     valid = True
                 Else
 
                     For x As Int32 = 1 To Router.hsrp_vrrp_nei_num
                         If (Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).groupnum = Router.hsrp_vrrp_nei(x).groupnum) Then
-                            If (glbpgrAVF.Description2 = Router.hsrp_vrrp_nei(x).ip) Then
+                            If (glbpgrAVF.OwnerIp = Router.hsrp_vrrp_nei(x).ip) Then
                                 valid = True
                                 Exit For
                             End If
@@ -323,7 +323,7 @@ Namespace nsEngine
                 End If
 
                 'Forwarder state is listening and the forwarder mac is of own interface, then remove
-                If (glbpgrAVF.Remark.ToLower() = Router.interface(intIndex).mac_address.ToLower()) Then
+                If (glbpgrAVF.OwnerMac.ToLower() = Router.interface(intIndex).mac_address.ToLower()) Then
                     If (Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.AVG.localAvg.isListening) Then
                         valid = False
                     End If
@@ -343,7 +343,7 @@ Namespace nsEngine
             If (Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.AVG.localAvg.isListening) Then
                 For y As Int32 = 0 To Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members.Count - 1
                     targetForwarder = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members(y)
-                    If (targetForwarder.Remark.ToLower() = Router.interface(intIndex).mac_address.ToLower()) Then
+                    If (targetForwarder.OwnerMac.ToLower() = Router.interface(intIndex).mac_address.ToLower()) Then
                         Dim candidate As ConfigEntry = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members(y)
                         candidate.isAVFCandidate = True
                         Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members(y) = candidate
@@ -353,9 +353,9 @@ Namespace nsEngine
 
             'Get the next higher forwarder
             Dim highestForwarder As Int32 = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members.Max(Function(x) x.forwarder_number)
-            ' Candidates are taken by priority, highest first; ties go to the higher Remark (owner
+            ' Candidates are taken by priority, highest first; ties go to the higher OwnerMac (owner
             ' MAC) string.
-            Dim sortedFwd As List(Of ConfigEntry) = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members.OrderByDescending(Function(x) x.prio).ThenByDescending(Function(y) y.Remark).ToList()
+            Dim sortedFwd As List(Of ConfigEntry) = Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.Members.OrderByDescending(Function(x) x.prio).ThenByDescending(Function(y) y.OwnerMac).ToList()
 
 
 
@@ -373,23 +373,23 @@ Namespace nsEngine
 
                         For j As Int32 = 0 To CurrentAVFList.Count - 1
                             Dim glbpAVFx As ConfigEntry = CurrentAVFList(j)
-                            ' Address2 keeps the previous owner's MAC, Remark and Description2
+                            ' PreviousOwnerMac keeps the previous owner's MAC, OwnerMac and OwnerIp
                             ' take the new owner's MAC and IP, and the forwarder state is copied
                             ' from it.
-                            glbpAVFx.Description2 = nextForwarder.Description2
-                            glbpAVFx.Address2 = glbpAVFx.Remark
-                            glbpAVFx.Remark = nextForwarder.Remark
+                            glbpAVFx.OwnerIp = nextForwarder.OwnerIp
+                            glbpAVFx.PreviousOwnerMac = glbpAVFx.OwnerMac
+                            glbpAVFx.OwnerMac = nextForwarder.OwnerMac
                             glbpAVFx.forwarder_state = nextForwarder.forwarder_state
-                            Logger.LogInformationalFormat("%AVF TAKOVER newip={0} newownerid={1} previousownerid={2}", glbpAVFx.Description2, glbpAVFx.Remark, glbpAVFx.Address2)
+                            Logger.LogInformationalFormat("%AVF TAKOVER newip={0} newownerid={1} previousownerid={2}", glbpAVFx.OwnerIp, glbpAVFx.OwnerMac, glbpAVFx.PreviousOwnerMac)
 
                             ' If the new forwarder is owned by the current device
-                            If (glbpAVFx.Remark = Router.interface(intIndex).mac_address) Then
+                            If (glbpAVFx.OwnerMac = Router.interface(intIndex).mac_address) Then
                                 Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).Protocol, Router.interface(intIndex).interface_name_pretty, Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).groupnum, glbpAVFx.forwarder_number)
                             End If
 
                             'If the previous forwarder was owned by the current device
                             targetForwarder = CurrentAVFList(j)
-                            If (targetForwarder.Remark = Router.interface(intIndex).mac_address) AndAlso (Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.AVG.localAvg.isListening) Then
+                            If (targetForwarder.OwnerMac = Router.interface(intIndex).mac_address) AndAlso (Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).GLBP.AVG.localAvg.isListening) Then
                                 Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Active -> Listen", Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).Protocol, Router.interface(intIndex).interface_name_pretty, Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).groupnum, CurrentAVFList(j).forwarder_number)
                             End If
 
@@ -416,11 +416,11 @@ Namespace nsEngine
 
                         For j As Int32 = 0 To CurrentAVFList.Count - 1
                             Dim glbpAVFx As ConfigEntry = CurrentAVFList(j)
-                            glbpAVFx.Description2 = higherForwarder.Description2
-                            glbpAVFx.Address2 = glbpAVFx.Remark
-                            glbpAVFx.Remark = higherForwarder.Remark
+                            glbpAVFx.OwnerIp = higherForwarder.OwnerIp
+                            glbpAVFx.PreviousOwnerMac = glbpAVFx.OwnerMac
+                            glbpAVFx.OwnerMac = higherForwarder.OwnerMac
 
-                            If (glbpAVFx.Remark = Router.interface(intIndex).mac_address) Then
+                            If (glbpAVFx.OwnerMac = Router.interface(intIndex).mac_address) Then
                                 Logger.LogInformationalFormat("%{0}-6-FWDSTATECHANGE: {1} Grp {2} Fwd {3} state Listen -> Active", Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).Protocol, Router.interface(intIndex).interface_name_pretty, Router.interface(intIndex).hsrp_vrrp_group(instanceIndex).groupnum, glbpAVFx.forwarder_number)
                             End If
 

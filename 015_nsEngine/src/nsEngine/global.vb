@@ -558,37 +558,37 @@ Module [global]
         Public Version As Integer
         Public State As FlagState
         Public nexthop As Boolean
-        Public description_value As String
+        Public owner_ip_value As String
         Public scope As ScopeKind
         Public port As Integer
-        Public remark_value As String
-        Public address_value As String
+        Public owner_mac_value As String
+        Public previous_owner_mac_value As String
         Public sequence_value As Integer
 
-        Public Property Description2() As String
+        Public Property OwnerIp() As String
             Get
-                Return description_value
+                Return owner_ip_value
             End Get
             Set(ByVal value As String)
-                description_value = value
+                owner_ip_value = value
             End Set
         End Property
 
-        Public Property Remark() As String
+        Public Property OwnerMac() As String
             Get
-                Return remark_value
+                Return owner_mac_value
             End Get
             Set(ByVal value As String)
-                remark_value = value
+                owner_mac_value = value
             End Set
         End Property
 
-        Public Property Address2() As String
+        Public Property PreviousOwnerMac() As String
             Get
-                Return address_value
+                Return previous_owner_mac_value
             End Get
             Set(ByVal value As String)
-                address_value = value
+                previous_owner_mac_value = value
             End Set
         End Property
 
