@@ -41,7 +41,7 @@ Public Class GlbpTests
         Api.GlbpReport.Calculate_Hsrp_VRRP_Master_State(r, 1, 1)
         Dim glbp = r.interface(1).hsrp_vrrp_group(1).GLBP
         Assert.True(glbp.AVG = [global].TrackStatus.Short)
-        Assert.True(glbp.AVG.AVG_EnumNum.IsShort)
+        Assert.True(glbp.AVG.AVG_EnumNum.IsActiveAvg)
         Assert.False(glbp.AVG.localAvg.isListening)
         Assert.True(glbp.AVG.AVF.forwarder_primary)
 

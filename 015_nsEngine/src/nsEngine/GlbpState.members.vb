@@ -13,10 +13,10 @@ Partial Module [global]
     End Function
 
     ''' <summary>
-    ''' True for the AVG state of the device that is the group's active AVG.
+    ''' True for Short, the AVG state of the device that is the group's active AVG.
     ''' </summary>
     <Extension()>
-    Public Function IsShort(ByVal state As TrackStatus) As Boolean
+    Public Function IsActiveAvg(ByVal state As TrackStatus) As Boolean
         Return state = TrackStatus.Short
     End Function
 

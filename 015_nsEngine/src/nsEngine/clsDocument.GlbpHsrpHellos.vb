@@ -168,7 +168,7 @@ Partial Public Class clsDocument
                                 ElseIf Router.interface(int_Num).hsrp_vrrp_group(counter).GLBP.Members(cnt).PreviousOwnerMac = receivedHello.GLBP_Hello.InterfaceMacAddress Then
                                     ipFoundInForwardTable = True
                                     'Mac Address is new, add it and check which one goes active
-                                    If Not receivedHello.GLBP_Hello.group_AVG_enumNum.IsShort Then
+                                    If Not receivedHello.GLBP_Hello.group_AVG_enumNum.IsActiveAvg Then
                                         tempForwarder.OwnerIp = receivedHello.ip_source_address
                                         tempForwarder.OwnerMac = receivedHello.GLBP_Hello.InterfaceMacAddress
                                         'forwarder num - if matches my mac switch to listen
