@@ -39,10 +39,10 @@ Partial Module Various_Functions
 
             If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Logging = True Then
               'Log access-list output message
-              frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} permitted {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).AclName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2, packet.ip_source_address, packet.ip_dest_address)
+              frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} permitted {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).AclName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol, packet.ip_source_address, packet.ip_dest_address)
             End If
             ' The hit counter grows whether or not logging is on for the entry.
-            If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2 = "ICMP" Then
+            If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol = "ICMP" Then
               router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 5
             Else
               router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 1
@@ -53,9 +53,9 @@ Partial Module Various_Functions
           Else
             If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Logging = True Then
               'Log access-list output message
-              frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} denied {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).AclName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2, packet.ip_source_address, packet.ip_dest_address)
+              frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} denied {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).AclName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol, packet.ip_source_address, packet.ip_dest_address)
             End If
-            If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2 = "ICMP" Then
+            If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol = "ICMP" Then
               router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 5
             Else
               router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 1
@@ -108,9 +108,9 @@ Partial Module Various_Functions
                   found = True
                   If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Logging = True Then
                     'Log access-list output message
-                    frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} permitted {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).AclName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2, packet.ip_source_address, packet.ip_dest_address)
+                    frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} permitted {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).AclName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol, packet.ip_source_address, packet.ip_dest_address)
                   End If
-                  If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2 = "ICMP" Then
+                  If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol = "ICMP" Then
                     router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 5
                   Else
                     router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 1
@@ -119,9 +119,9 @@ Partial Module Various_Functions
                 Else
                   If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Logging = True Then
                     'Log access-list output message
-                    frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} denied {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).AclName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2, packet.ip_source_address, packet.ip_dest_address)
+                    frmrouter(router.my_router_number).Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} denied {1} {2} -> {3} (8/0), 1 packets", router.access_lists(access_num).AclName, router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol, packet.ip_source_address, packet.ip_dest_address)
                   End If
-                  If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol2 = "ICMP" Then
+                  If router.access_lists(access_num).Entries.ElementAtOrDefault(i).Protocol = "ICMP" Then
                     router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 5
                   Else
                     router.access_lists(access_num).Entries.ElementAtOrDefault(i).TimesLogged += 1

@@ -382,7 +382,7 @@ Namespace nsEngine
                     New_Line.RangeEndProtocol = Port_Stop
                 Else
                     New_Line.EqProtocol = Code
-                    New_Line.Protocol2 = Code_Text
+                    New_Line.Protocol = Code_Text
                 End If
                 ' Logging is set if "log" appears anywhere in the full command,
                 ' case-insensitively.

@@ -67,9 +67,9 @@ Partial Public Class clsDocument
                             Value_Found = True
                             Access_List_Allows_Packet_To_Be_Sent = True
                             If Router.access_lists(access_list_pos).Entries(line_num).Logging Then
-                                Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} permitted {1} {2} -> {3} (8/0), 1 packets", Router.access_lists(access_list_pos).AclName, Router.access_lists(access_list_pos).Entries(line_num).Protocol2, packet_copy.ip_source_address, packet_copy.ip_dest_address)
+                                Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} permitted {1} {2} -> {3} (8/0), 1 packets", Router.access_lists(access_list_pos).AclName, Router.access_lists(access_list_pos).Entries(line_num).Protocol, packet_copy.ip_source_address, packet_copy.ip_dest_address)
                             End If
-                            If Router.access_lists(access_list_pos).Entries(line_num).Protocol2 = "ICMP" Then
+                            If Router.access_lists(access_list_pos).Entries(line_num).Protocol = "ICMP" Then
                                 Router.access_lists(access_list_pos).Entries(line_num).TimesLogged = Router.access_lists(access_list_pos).Entries(line_num).TimesLogged + 1
                             Else
                                 Router.access_lists(access_list_pos).Entries(line_num).TimesLogged = Router.access_lists(access_list_pos).Entries(line_num).TimesLogged + 5
@@ -78,9 +78,9 @@ Partial Public Class clsDocument
                             'this is a deny
                             Access_List_Allows_Packet_To_Be_Sent = False
                             If Router.access_lists(access_list_pos).Entries(line_num).Logging Then
-                                Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} denied {1} {2} -> {3} (8/0), 1 packets", Router.access_lists(access_list_pos).AclName, Router.access_lists(access_list_pos).Entries(line_num).Protocol2, packet_copy.ip_source_address, packet_copy.ip_dest_address)
+                                Logger.LogInformationalFormat("%SEC-6-IPACCESSLOGDP: list {0} denied {1} {2} -> {3} (8/0), 1 packets", Router.access_lists(access_list_pos).AclName, Router.access_lists(access_list_pos).Entries(line_num).Protocol, packet_copy.ip_source_address, packet_copy.ip_dest_address)
                             End If
-                            ' Denies add 5 whatever Protocol2 is, while permits add 1 for ICMP and
+                            ' Denies add 5 whatever Protocol is, while permits add 1 for ICMP and
                             ' 5 otherwise.
                             Router.access_lists(access_list_pos).Entries(line_num).TimesLogged = Router.access_lists(access_list_pos).Entries(line_num).TimesLogged + 5
                         End If
@@ -115,7 +115,7 @@ Partial Public Class clsDocument
                                 ' An entry whose addresses match but whose protocol is not covered
                                 ' is skipped, and the scan goes on.
                                 If protocol_covered Then
-                                    If Router.access_lists(access_list_pos).Entries(line_num).Protocol2 = "ICMP" Then
+                                    If Router.access_lists(access_list_pos).Entries(line_num).Protocol = "ICMP" Then
                                         Router.access_lists(access_list_pos).Entries(line_num).TimesLogged = Router.access_lists(access_list_pos).Entries(line_num).TimesLogged + 1
                                     Else
                                         Router.access_lists(access_list_pos).Entries(line_num).TimesLogged = Router.access_lists(access_list_pos).Entries(line_num).TimesLogged + 5
@@ -127,7 +127,7 @@ Partial Public Class clsDocument
                                     Else
                                         Access_List_Allows_Packet_To_Be_Sent = False
                                         ' Together with the count above, a matching deny adds 10
-                                        ' in all, or 6 when Protocol2 is ICMP.
+                                        ' in all, or 6 when Protocol is ICMP.
                                         Router.access_lists(access_list_pos).Entries(line_num).TimesLogged = Router.access_lists(access_list_pos).Entries(line_num).TimesLogged + 5
                                         Exit Function
                                     End If

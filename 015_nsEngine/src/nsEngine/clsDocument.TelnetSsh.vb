@@ -300,7 +300,7 @@ Partial Public Class clsDocument
         If Router.access_lists(acc_num).Entries.ElementAtOrDefault(line_num).EqProtocol <> "" Then
             protocol_type = Router.access_lists(acc_num).Entries.ElementAtOrDefault(line_num).EqProtocol
         Else
-            protocol_type = Router.access_lists(acc_num).Entries.ElementAtOrDefault(line_num).Protocol2
+            protocol_type = Router.access_lists(acc_num).Entries.ElementAtOrDefault(line_num).Protocol
         End If
 
         ' IP and IPV6 entries cover every protocol.

@@ -1100,7 +1100,7 @@ Module [global]
             End Set
         End Property
 
-        Public Property Protocol2() As String
+        Public Property Protocol() As String
             Get
                 Return _Protocol
             End Get
