@@ -455,7 +455,7 @@ Public Class nsDBClientSync
 		Dim memoryStream As MemoryStream = Nothing
 		Try
 			memoryStream = New MemoryStream(serializedObject)
-			Dim binaryFormatter As New BinaryFormatter()
+			Dim binaryFormatter As New BinaryFormatter() With {.Binder = New nsDBSerializationBinder()}
 			Return binaryFormatter.Deserialize(memoryStream)
 		Catch ex As Exception
 			RaiseEvent ClientSyncError(ex.ToString)
@@ -470,7 +470,7 @@ Public Class nsDBClientSync
 		Dim memoryStream As MemoryStream = Nothing
 		Try
 			memoryStream = New MemoryStream(Convert.FromBase64String(serializedObject))
-			Dim binaryFormatter As New BinaryFormatter()
+			Dim binaryFormatter As New BinaryFormatter() With {.Binder = New nsDBSerializationBinder()}
 			Return binaryFormatter.Deserialize(memoryStream)
 		Catch ex As Exception
 			RaiseEvent ClientSyncError(ex.ToString)
@@ -486,7 +486,7 @@ Public Class nsDBClientSync
 		Dim memoryStream As MemoryStream = Nothing
 		Try
 			memoryStream = New MemoryStream(Convert.FromBase64String(serializedObject))
-			Dim binaryFormatter As New BinaryFormatter()
+			Dim binaryFormatter As New BinaryFormatter() With {.Binder = New nsDBSerializationBinder()}
 			Return binaryFormatter.Deserialize(memoryStream)
 		Catch ex As Exception
 			RaiseEvent ClientSyncError(ex.ToString)

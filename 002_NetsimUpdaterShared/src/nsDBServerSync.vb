@@ -533,7 +533,7 @@ Public Class nsDBServerSync
 
         Try
             objectStream = New MemoryStream(Convert.FromBase64String(serializedObject))
-            myFomatter = New BinaryFormatter()
+            myFomatter = New BinaryFormatter() With {.Binder = New nsDBSerializationBinder()}
 
             myObject = myFomatter.Deserialize(objectStream)
             Return myObject

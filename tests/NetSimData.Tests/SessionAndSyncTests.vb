@@ -152,4 +152,19 @@ Public Class SessionAndSyncTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SyncMessages_ReadBack_AndOtherTypesAreRefused()
+        Dim client As New nsDBClientSync("", Tables), server As New nsDBServerSync("", Tables)
+        Dim id As Guid = Guid.NewGuid
+        Dim description As New List(Of List(Of nsDBDescriptor)) From {New List(Of nsDBDescriptor) From {New nsDBDescriptor(id, 5)}}
+        Assert.Equal(id, client.DeserializeDbDescriptors(server.SerializeObject(description))(0)(0).ID)
+        Dim records As New List(Of List(Of Object)) From {New List(Of Object) From {New Object() {id, "Lab", 3, New Byte() {1}}}}
+        Assert.Equal(id, CType(client.DeserializeObjectFromBytes(server.SerializeObjectToBytes(records)), List(Of List(Of Object)))(0)(0)(0))
+        Dim wanted As New List(Of List(Of String)) From {New List(Of String) From {id.ToString}}
+        Assert.Equal(id.ToString, CType(server.DeserializeObject(client.SerializeObject(wanted)), List(Of List(Of String)))(0)(0))
+
+        Assert.Null(client.DeserializeObject(client.SerializeObject(New Version(1, 2))))
+        Assert.Null(server.DeserializeObject(server.SerializeObject(New Version(1, 2))))
+    End Sub
+
 End Class
