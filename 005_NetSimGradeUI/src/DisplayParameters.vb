@@ -61,8 +61,8 @@ Public Class DisplayParameters
     ''' </summary>
     Public Enum DisplayModeEnum
         ''' <summary>
-        ''' The unified viewer tests only for OnlyMissing; any other value makes it write every
-        ''' line.
+        ''' The unified viewer writes only missing lines for OnlyMissing, only extra lines for
+        ''' OnlyExtra and every line for MissingAndExtra.
         ''' </summary>
         OnlyMissing = 0
         OnlyExtra = 1

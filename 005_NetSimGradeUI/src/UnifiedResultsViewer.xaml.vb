@@ -75,9 +75,9 @@ Partial Public Class UnifiedResultsViewer
         ' Zero padding and spacing let consecutive highlighted rows form solid bands.
         output.AppendLine("<table width=""100%"" cellpadding=""0"" cellspacing=""0"" border=""0"">")
         For Each resultLine In Me._Results.Lines
-            ' OnlyMissing writes only missing lines; OnlyExtra and MissingAndExtra both write
-            ' every line, including unchanged ones.
-            If (Me._DisplaySettings.DisplayMode = DisplayParameters.DisplayModeEnum.OnlyMissing And resultLine.Type = DiffType.Missing) OrElse Not Me._DisplaySettings.DisplayMode = DisplayParameters.DisplayModeEnum.OnlyMissing Then
+            ' OnlyMissing writes only missing lines, OnlyExtra only extra lines; MissingAndExtra
+            ' writes every line, including unchanged ones.
+            If (Me._DisplaySettings.DisplayMode = DisplayParameters.DisplayModeEnum.OnlyMissing And resultLine.Type = DiffType.Missing) OrElse (Me._DisplaySettings.DisplayMode = DisplayParameters.DisplayModeEnum.OnlyExtra And resultLine.Type = DiffType.Extra) OrElse Me._DisplaySettings.DisplayMode = DisplayParameters.DisplayModeEnum.MissingAndExtra Then
                 ' set correct background color
                 If Me._DisplaySettings.HighlightMissing And resultLine.Type = DiffType.Missing Then
                     ' Color.ToString gives #AARRGGBB, and the last six digits drop the alpha;
