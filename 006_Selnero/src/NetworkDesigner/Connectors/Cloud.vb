@@ -117,6 +117,7 @@ Namespace NetworkDesigner.Connectors
             ' The Caption setter also writes the shared frame relay dialog, so building any cloud
             ' overwrites the caption shown there.
             Caption = _Caption
+            m_PreviousCaption = _Caption
             SetCoordinates(Me, _Coordinates)
             m_Interfaces = _InterfacesOnNodes
             'set the combobox value in the properties dialog based on the number of interfaces
