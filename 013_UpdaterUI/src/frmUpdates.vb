@@ -409,11 +409,9 @@ Public Class frmUpdates
         ElseIf ctrlProxy.radDirectConnection.Checked = True Then
             Me.Proxy = Nothing
         ElseIf ctrlProxy.radManualProxy.Checked = True Then
-            ' Manual mode keeps an existing proxy object. A new one is built from the text boxes
-            ' only while none is set.
-            If Me._proxy Is Nothing Then
-                Me.Proxy = New nsProxy(proxyServer, proxyUsername, proxyPassword, proxyDomain)
-            End If
+            ' Manual mode builds a new proxy object from the text boxes on every check, so a
+            ' corrected address or credentials are used on the retry.
+            Me.Proxy = New nsProxy(proxyServer, proxyUsername, proxyPassword, proxyDomain)
         End If
     End Sub
 

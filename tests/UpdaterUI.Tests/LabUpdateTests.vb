@@ -73,4 +73,23 @@ Public Class LabUpdateTests
         Assert.EndsWith("Operation complete." & Environment.NewLine, panel.Controls.Find("txtDownloadStatus", True)(0).Text)
     End Sub
 
+    <Fact>
+    Public Sub ManualProxy_CorrectedAfterAFailedCheck_IsUsedOnTheRetry()
+        Dim updater As New UpdaterUI.frmUpdates
+        Dim field = Function(name As String) updater.Controls.Find(name, True)(0)
+        CType(field("radManualProxy"), RadioButton).Checked = True
+        ' Closes the "Connection Error" message box each failed check shows.
+        Dim closer As New Timer With {.Interval = 100, .Enabled = True}
+        AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot updater).ToList.ForEach(Sub(f) f.Close())
+        updater.Show()
+        For Each address As String In {"127.0.0.1:1", "127.0.0.1:9"}
+            field("txtHttpProxyAddress").Text = address
+            CType(field("btnNext"), Button).PerformClick()
+        Next
+        closer.Dispose()
+        updater.Close()
+
+        Assert.Equal("http://127.0.0.1:9", updater.Proxy.ProxyHost)
+    End Sub
+
 End Class
