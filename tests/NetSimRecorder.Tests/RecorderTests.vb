@@ -11,6 +11,7 @@ Public Class RecorderTests
         Yield {New PauseCommand(1, "5")}
         Yield {New NoteCommand(1, "OSPF is up")}
         Yield {New IpconfigCommand(4, "ipconfig", New List(Of MatchPair) From {New MatchPair("10.0.0.5")})}
+        Yield {New IpconfigCommand(4, "ipconfig /all", New List(Of MatchPair) From {New MatchPair("DHCP")})}
         Yield {New CtrlShift6XCommand(1, "Ctrl+Shift+6 X")}
         Yield {New DelayedDebugCommand With {.DeviceID = 2, .SecondsToConverge = 5, .Matches = New List(Of MatchPair) From {New MatchPair("FULL")}}}
         Yield {New InstantDebugCommand With {.DeviceID = 2, .Text = "debug ip ospf adj", .SecondsToConverge = 5}}

@@ -117,9 +117,11 @@ Namespace NetSim.AutomatedRegressionTester.ViewModel
         Public Sub New(ByVal pCommand As IpconfigCommand)
             Me.mCommand = pCommand
 
-            ' The field is written directly, so no change is raised and the checkbox starts
-            ' unchecked to match.
-            Me.mText = "ipconfig"
+            ' The fields are written directly, so no change is raised. A recorded command keeps its
+            ' text, and the checkbox starts checked to match "ipconfig /all"; a new one starts as
+            ' "ipconfig".
+            Me.mText = If(String.IsNullOrEmpty(pCommand.Text), "ipconfig", pCommand.Text)
+            Me.mIsChecked = (Me.mText = "ipconfig /all")
 
             ' The base constructor has already set "3" and "15"; these calls replace them with the
             ' command's values. The setters raise a change only when the text differs.
