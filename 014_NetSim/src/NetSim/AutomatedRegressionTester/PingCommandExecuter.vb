@@ -13,6 +13,11 @@ Namespace NetSim.AutomatedRegressionTester
       Private _WaitingForResponse As Boolean
       Private _AttemptNumber As Integer
       Private _CommandHasReported As Boolean
+      ''' <summary>
+      ''' Held while an attempt's result is taken, by a response or by the fallback timer, so that
+      ''' each attempt is handled once.
+      ''' </summary>
+      Private ReadOnly _ResultLock As New Object
 
       ''' <summary>
       ''' This event will be fired when the simulator has processed 
@@ -74,11 +79,14 @@ Namespace NetSim.AutomatedRegressionTester
             Me._Engine.ParseSingleLine(Me._Command.DeviceID, 13S, String.Format("do ping {0}", Me._Command.PingDestination))
 
             'Process the result after the wait if no response has completed the command
+            SyncLock Me._ResultLock
             Me._AttemptNumber += 1
             ' The fallback wait is three times the longer of one second and the scaled converge
             ' time. For example, SecondsToConverge 0 gives 3000 ms, and SecondsToConverge 4 on
-            ' attempt 2 gives 24000 ms.
-            ExecuteAfterWait(Math.Max(1000, Me._Command.SecondsToConverge * 1000 * Me._AttemptNumber) * 3, New TimerCallback(AddressOf ProcessResultCallback))
+            ' attempt 2 gives 24000 ms. A response that came while ParseSingleLine ran has already
+            ' handled this attempt, so no fallback then replaces the retry it set.
+            If Me._WaitingForResponse Then ExecuteAfterWait(Math.Max(1000, Me._Command.SecondsToConverge * 1000 * Me._AttemptNumber) * 3, New TimerCallback(AddressOf ProcessResultCallback))
+            End SyncLock
          Else
             OnCommandCompleted(False)
          End If
@@ -87,8 +95,13 @@ Namespace NetSim.AutomatedRegressionTester
       End Sub
 
       Private Sub ProcessResultCallback(ByVal state As Object)
-         ' A response may already have completed the command. In that case the timer does nothing.
-         If Not Me._CommandHasReported Then ProcessResult()
+         ' A response may already have completed the command or handled this attempt. In that case
+         ' the timer does nothing; otherwise it takes the attempt, so a late response is ignored.
+         SyncLock Me._ResultLock
+            If Me._CommandHasReported OrElse Not Me._WaitingForResponse Then Return
+            Me._WaitingForResponse = False
+         End SyncLock
+         ProcessResult()
       End Sub
 
       Private Sub ProcessResult()
@@ -157,6 +170,8 @@ Namespace NetSim.AutomatedRegressionTester
 
                OnMessageReceived(Me._Command.DeviceID, message)
 
+               ' The lock keeps a firing fallback timer from handling the same attempt.
+               SyncLock Me._ResultLock
                If (Me._WaitingForResponse) Then
 
                   ' Success markers are checked first. A message that contains both success and
@@ -194,6 +209,7 @@ Namespace NetSim.AutomatedRegressionTester
                   If Me._WaitingForResponse = False Then ProcessResult()
 
                End If
+               End SyncLock
 
             End If
 
