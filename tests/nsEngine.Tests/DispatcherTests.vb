@@ -296,6 +296,19 @@ Public Class DispatcherTests
     End Sub
 
     <Fact>
+    Public Sub FrameRelayMap_RepeatedOnTheInterface_RewritesItsEntry()
+        Dim r = NewRouter(SeriMode)
+        ReDim r.interface(2)
+        r.interface(2).Initialize()
+        r.number_of_interfaces = 2
+        r.SetCurrentInterfaceNumber(2)
+        Run(r, "frame-relay map ip 10.0.0.2 102 broadcast")
+        Run(r, "frame-relay map ip 10.0.0.2 102 broadcast")
+        Assert.Equal("", r.show_output)
+        Assert.Equal(1S, r.interface(2).framerelay_map_num_of)
+    End Sub
+
+    <Fact>
     Public Sub DhcpPoolNetwork_WithABadAddress_KeepsThePoolsNetwork()
         Dim r = NewRouter(DHCPmode)
         r.dhcp_number_of = 1

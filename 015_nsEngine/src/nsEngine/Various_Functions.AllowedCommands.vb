@@ -88,7 +88,7 @@ Partial Module Various_Functions
                     End If
                 Next i
             Next j
-            If new_exists AndAlso nindex <> newm Then
+            If new_exists AndAlso Not (alreadyexists AndAlso nindex = interface_int) Then
                 temp_router.show_output = vbCrLf & "%PVC already assigned to "
                 ' Interface indexes above number_of_interfaces are created sub-interfaces, so the
                 ' message names the right kind.
