@@ -118,6 +118,14 @@ Public Class OspfTests
     End Function
 
     <Fact>
+    Public Sub PacketInQueueDescription_NamesTheHelloAndItsSource()
+        Dim r As [global].router_type = main_bas.init_router()
+        r.hostname = "R1"
+        Dim hello As IOspfPacket = HelloFrom("2.2.2.2", "10.0.0.2", 1, "10.0.0.2", "0.0.0.0")
+        Assert.Equal("R1: Hello from 10.0.0.2", Various_Functions.GetPacketInQueueDescription(r, hello))
+    End Sub
+
+    <Fact>
     Public Sub Spf_RoutesToNetworksBehindTheSegmentAndWithdrawsThem()
         Dim output As New ConsoleLines
         Dim area As OspfArea = NewArea(output)

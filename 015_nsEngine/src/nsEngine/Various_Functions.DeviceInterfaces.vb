@@ -257,7 +257,7 @@ foundit:
     End Sub
 
     Public Function GetPacketInQueueDescription(ByRef pRouter As router_type, ByRef pPacket As IOspfPacket) As String
-        Dim returnValue As String
+        Dim returnValue As String = String.Empty
 
         If pPacket IsNot Nothing Then
             If pPacket.PacketType = CByte(OspfPacketHeader.eOspfPacketType.emHello) Then
@@ -283,7 +283,7 @@ foundit:
             End If
         End If
 
-        Return String.Empty
+        Return returnValue
     End Function
 
     Public Function IsPacketQueueEmpty(ByRef pRouter As router_type) As Boolean
