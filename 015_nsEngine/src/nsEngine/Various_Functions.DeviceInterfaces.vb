@@ -312,7 +312,7 @@ foundit:
                         End If
                     Next intMapNumber
                     For intMapNumber = 1 To pRouter.interface(pInterfaceID).DLCI_Num_of
-                        If InStr(1, intDLCI, pRouter.interface(pInterfaceID).DLCI(intMapNumber)) = 0 Then
+                        If InStr(1, intDLCI & ",", "," & pRouter.interface(pInterfaceID).DLCI(intMapNumber) & ",") = 0 Then
                             pPacket.Destination_DLCI = pRouter.interface(pInterfaceID).DLCI(intMapNumber)
                             intDLCI = intDLCI & "," & pPacket.Destination_DLCI
                             frmPatchPanel.packet_into_panel("Router" & Trim(Str(pRouter.my_router_number)), pRouter.interface(pInterfaceID).interface_name_pretty, pPacket)
