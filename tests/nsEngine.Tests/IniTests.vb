@@ -59,6 +59,20 @@ Public Class IniTests
     End Sub
 
     <Fact>
+    Public Sub FrameSwitch_DeviceNamedByAHostnameHoldingRouter_IsFoundByItsHostname()
+        [global].Number_Of_Routers = 2
+        [global].number_of_devices = 3
+        [global].Frame_Switch_number_of = 0
+        [global].Device_Hostnames(2) = "CoreRouter"
+        Dim ini As New MemoryIni
+        ini.LoadFile(Topology.Replace("dev2name=Router2", "dev2name=CoreRouter"))
+
+        [global].frmPatchPanel.load_frame_switch_config(2, ini)
+
+        Assert.Equal("Router2", [global].Frame_Switch(1).device(2))
+    End Sub
+
+    <Fact>
     Public Sub IniFileCalls_ReadAndWriteThroughMemIni()
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "nsengine-setup-" & Guid.NewGuid().ToString("N") & ".ini")
         Try

@@ -192,9 +192,10 @@ next_step:
     ''' </summary>
     Function Return_Device_name(ByRef device_name As String) As String
         Dim device_int, i As Integer
-        ' The prefix test ignores case, but Replace does not. The text must use the exact
-        ' "Router", "Switch" or "PC" capitalisation followed by digits, or CInt throws.
-        If InStr(1, LCase(device_name), "router") Then
+        ' The word test ignores case, but Replace does not. Only a name that is left as a number
+        ' once the exact "Router", "Switch" or "PC" is taken out is read as a slot; any other name
+        ' (such as a hostname holding one of these words) is looked up as a hostname.
+        If InStr(1, LCase(device_name), "router") AndAlso IsNumeric(Replace(device_name, "Router", "")) Then
             device_int = CInt(Replace(device_name, "Router", ""))
             ' A number above the device count leaves device_int at 0, so the name is then looked
             ' up as a hostname.
@@ -203,7 +204,7 @@ next_step:
             Else
                 device_name = "Router" & device_int
             End If
-        ElseIf InStr(1, LCase(device_name), "switch") Then
+        ElseIf InStr(1, LCase(device_name), "switch") AndAlso IsNumeric(Replace(device_name, "Switch", "")) Then
             device_int = CInt(Replace(device_name, "Switch", ""))
             If device_int > Number_Of_Switches Then
                 device_int = 0
@@ -211,7 +212,7 @@ next_step:
                 device_int = Number_Of_Routers + device_int
                 device_name = "Router" & device_int
             End If
-        ElseIf InStr(1, LCase(device_name), "pc") Then
+        ElseIf InStr(1, LCase(device_name), "pc") AndAlso IsNumeric(Replace(device_name, "PC", "")) Then
             device_int = CInt(Replace(device_name, "PC", ""))
             If device_int > Number_OF_PCS Then
                 device_int = 0
