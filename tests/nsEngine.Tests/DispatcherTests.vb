@@ -309,6 +309,16 @@ Public Class DispatcherTests
     End Sub
 
     <Fact>
+    Public Sub ExtendedAccessList_HostSourceBeforeADottedDestination_MatchesOnlyTheHost()
+        Dim r = NewRouter(GlobMode)
+        r.access_lists = New List(Of [global].AccessList)
+        Run(r, "access-list 101 permit ip host 10.0.0.1 2.2.2.2 0.0.0.0")
+        Dim entry As [global].AccessListEntry = r.access_lists.Single().Entries.Single()
+        Assert.Equal("0.0.0.0", entry.SourceWildcard)
+        Assert.Equal("2.2.2.2", entry.DestIp)
+    End Sub
+
+    <Fact>
     Public Sub DhcpPoolNetwork_WithABadAddress_KeepsThePoolsNetwork()
         Dim r = NewRouter(DHCPmode)
         r.dhcp_number_of = 1

@@ -100,10 +100,12 @@ lblNOTfoundit:
             Else
                 ip_Renamed = allcommands(parsing_cmd + 1)
                 If Is_Wildcard_Valid((allcommands(parsing_cmd + 2))) = False Then
-                    ' "host" with a literal address defaults to the exact-match wildcard 0.0.0.0.
+                    ' "host" with a literal address takes the exact-match wildcard 0.0.0.0.
                     wcard = "0.0.0.0"
                 Else
-                    wcard = allcommands(parsing_cmd + 2)
+                    ' A dotted token after "host <address>" is the next address (the two tokens are
+                    ' skipped below), not this host's wildcard.
+                    wcard = "0.0.0.0"
                 End If
                 parsing_cmd = parsing_cmd + 2S
             End If
