@@ -161,6 +161,7 @@ Partial Public Class clsDocument
                     Next
                 End If
             Next
+            mPendingInputQueue.Clear()
         End SyncLock
     End Sub
     Private Sub InitializePacketQueueTimer()
