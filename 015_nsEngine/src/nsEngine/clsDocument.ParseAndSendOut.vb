@@ -368,11 +368,11 @@ NextIntf:
                 End If
 
                 For X = 1 To 5 'Can have 4 distribute lists.  But use 5 to stop the first full cycle
-                    ' A permitting outbound list can only turn add on; a denying one leaves add as
-                    ' it was.
+                    ' A denying outbound list turns add off; a permitting one leaves add as it
+                    ' was.
                     If Router.rtr.redistribution(redistribution_number).distribute_lists(X).distribute_list_interface = int_num Then
                         If Router.rtr.redistribution(redistribution_number).distribute_lists(X).distribute_list_direction = "OUT" Then
-                            If Standard_Access_List_Allows(int_num, Router.ip_routes(i).route, Router.rtr.redistribution(redistribution_number).distribute_lists(X).distribute_list_acl) Then add = True
+                            If Standard_Access_List_Allows(int_num, Router.ip_routes(i).route, Router.rtr.redistribution(redistribution_number).distribute_lists(X).distribute_list_acl) = False Then add = False
                         End If
                     End If
                 Next
