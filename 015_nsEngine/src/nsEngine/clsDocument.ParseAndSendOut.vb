@@ -415,6 +415,9 @@ NextIntf:
                             If Router.rtr.redistribution(redistribution_number).Distance_acl <> "" Then
                                 If Standard_Access_List_Allows(int_num, Router.ip_routes(i).route, Router.rtr.redistribution(redistribution_number).Distance_acl) = False Then
                                     add = False
+                                    .ip_routes_number_of = new_route - 1
+                                Else
+                                    .route(new_route).admin_distance = Router.rtr.redistribution(redistribution_number).Distance
                                 End If
                             Else
                                 ' Without a distance list the configured distance replaces the one
