@@ -449,8 +449,7 @@ HandleErr:
         Next
 
         If Router.access_lists(acl_position).AclRemark = "STANDARD" Then
-            ' A deny does not stop the scan, so a later permit that covers the address still
-            ' allows it.
+            ' The first entry that covers the address decides, whether it permits or denies.
             For i = 0 To Router.access_lists(acl_position).Entries.Count - 1
                 If Is_IP_Covered_In_Access_List(ip, Router.access_lists(acl_position).Entries(i).SourceIp, Router.access_lists(acl_position).Entries(i).SourceWildcard) = True Then
                     If Router.access_lists(acl_position).Entries(i).PermitOrDeny = "PERMIT" Then
@@ -459,11 +458,12 @@ HandleErr:
                         Exit For
                     Else
                         Standard_Access_List_Allows = False
+                        Exit For
                     End If
                 End If
             Next
         End If
-        ' The result rests only on comp: it is True only if some entry covering the address
+        ' The result rests only on comp: it is True only if the first entry covering the address
         ' permits, and a non-standard list gives False.
         If comp = False Then
             Standard_Access_List_Allows = False
