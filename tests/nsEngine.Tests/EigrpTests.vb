@@ -22,6 +22,14 @@ Public Class EigrpTests
         Assert.False(family.ShouldSummarize(summary, New EigrpIPRoute With {.mDestination = "172.0.0.0", .mDestinationSubnet = "255.0.0.0"}))
     End Sub
 
+    <Fact>
+    Public Sub Ipv6Family_RefusesAPrefixLengthThatIsNoNumber()
+        Dim family As IRouterConfigurator = AddressFactory.Create(100, Common.ChecksumMode.IPv6)
+        Assert.True(family.IsValidAddress("64"))
+        Assert.False(family.IsValidAddress(""))
+        Assert.False(family.IsValidAddress("6x"))
+    End Sub
+
     ''' <summary>R1 (Fa0/0 10.0.0.1/24, line up) with "router eigrp 100" and "network 10.0.0.0".</summary>
     Private Shared Function RouterWithEigrp() As nsEngine.[global].router_type
         Dim r = JoinedHandlersTests.NewRouter(nsEngine.[global].GlobMode)

@@ -161,11 +161,11 @@ Friend Class Ipv6Family
     End Function
 
     ''' <summary>
-    ''' The argument must be a prefix length written in digits; CInt throws on other text instead of
-    ''' returning False.
+    ''' The argument must be a prefix length written in digits; other text returns False.
     ''' </summary>
     Public Function IsValidAddress(ByVal subnet As String) As Boolean Implements IRouterConfigurator.IsValidAddress
-        Return IPv6Mask.IsValidMask(CInt(subnet))
+        Dim slash As Integer
+        Return Integer.TryParse(subnet, slash) AndAlso IPv6Mask.IsValidMask(slash)
     End Function
 
     ''' <summary>
