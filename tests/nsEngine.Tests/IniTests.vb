@@ -91,4 +91,13 @@ Public Class IniTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub MemIni_ToString_ShowsEditsMadeAfterAnEarlierCall()
+        Dim ini As New memIni
+        ini.LoadFromString("[a]" & vbLf & "k=1")
+        Assert.Contains("k=1", ini.ToString())
+        ini.WriteString("a", "k", "2")
+        Assert.Contains("k=2", ini.ToString())
+    End Sub
+
 End Class

@@ -310,11 +310,8 @@ Namespace nsEngine
         Public Overrides Function ToString() As String
             Dim k As New Text.StringBuilder
 
-            ' Selections is built only once. Later edits appear in the output only after Update is
-            ' called again.
-            If IsNothing(Selections) Then
-                Update()
-            End If
+            ' Selections is rebuilt on every call, so edits and reloads since the last call appear.
+            Update()
 
             For Each section As String In Selections
                 k.AppendLine(section)
