@@ -64,4 +64,14 @@ Public Class NhrpTunnelTests
         Assert.Empty(tunnel.TunnelEntries.ResolveRoutes(New IPv4Address("10.0.0.3")))
     End Sub
 
+    <Fact>
+    Public Sub RegistrationReply_FromAListedServerWithoutACacheEntry_IsTaken()
+        Dim tunnel As New Ipsec.IpsecTunnel("Tunnel0")
+        tunnel.ApplyAddressEvent(New Forwarding.InterfaceAddress With {.Address = New IPv4Address("10.0.0.2"), .Mask = New IPv4Mask(24)})
+        tunnel.NhrpClient.UpdateCurrentTime(New NetworkIdMessage With {.NetworkId = 1})
+        tunnel.NhrpClient.UpdateNextHop(New NhsServerMessage(New NhsAddressedServer With {.Address = New IPv4Address("10.0.0.1")}))
+        tunnel.NhrpClient.Forward(New ResolutionRequest With {.RequestType = NhrpPacketType.RegistrationReply,
+            .Destination = New IPv4Address("10.0.0.2"), .ClientProtocolAddress = New IPv4Address("10.0.0.1")})
+    End Sub
+
 End Class

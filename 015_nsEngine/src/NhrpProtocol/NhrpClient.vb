@@ -238,7 +238,7 @@ Namespace NhrpProtocol
 
         ''' <summary>
         ''' Servers are matched on the reply's ClientProtocolAddress. A cache entry for that address
-        ''' must already exist when a listed server replies.
+        ''' is refreshed when there is one.
         ''' </summary>
         Private Sub HandleRegistrationReply(ByVal e As ResolutionRequest)
 
@@ -250,7 +250,9 @@ Namespace NhrpProtocol
                     server.Acknowledge()
 
                     entry = CacheEntryLookup.FindByNextHop(NextHopCache, e.ClientProtocolAddress)
-                    entry.MarkRefreshed()
+                    If entry IsNot Nothing Then
+                        entry.MarkRefreshed()
+                    End If
                 End If
             End If
 
@@ -311,7 +313,9 @@ Namespace NhrpProtocol
                     server.Acknowledge()
 
                     entry = CacheEntryLookup.FindByNextHop(NextHopCache, e.ClientProtocolAddress)
-                    entry.RefreshFromRequest(e, False)
+                    If entry IsNot Nothing Then
+                        entry.RefreshFromRequest(e, False)
+                    End If
 
                     _PendingServers.Remove(server)
                     _ResolvedServers.Add(server)
