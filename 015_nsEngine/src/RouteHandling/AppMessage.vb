@@ -63,7 +63,7 @@ Namespace RouteHandling
             If operation.LastStarted = System.DateTime.MinValue Then
                 sinceLastUpdate = TimeSpan.FromSeconds(nsEngine.[global].Krang_Time)
             Else
-                sinceLastUpdate = Date.Now() - operation.LastStarted
+                sinceLastUpdate = DirectCast(measure, IcmpEchoOperation).GetDeviceTime() - operation.LastStarted
             End If
             Dim sinceLastUpdateString As String
             ' Whole minutes and the Seconds component are shown, so hours count as minutes: 3725
@@ -446,7 +446,7 @@ Namespace RouteHandling
         ''' Gets the current time according to the device clock.
         ''' </summary>
         ''' <remarks></remarks>
-        Private Function GetDeviceTime() As Date
+        Friend Function GetDeviceTime() As Date
 
             Dim dateString As String = String.Format("{0} {1}, {2} {3}:{4}:{5}",
                                                      m_Router.clock.clock_month,
