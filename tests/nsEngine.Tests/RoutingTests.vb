@@ -132,4 +132,12 @@ Public Class RoutingTests
         Assert.True(lines.IndexOf("line con 0") > acl10)
     End Sub
 
+    <Fact>
+    Public Sub MultilinkBundle_EnabledAgain_StaysEnabled()
+        Dim bundle As New MultilinkInterface()
+        bundle.Enable = True
+        bundle.Enable = True
+        Assert.True(bundle.Enable)
+    End Sub
+
 End Class

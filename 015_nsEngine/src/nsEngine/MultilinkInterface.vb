@@ -85,12 +85,13 @@ Namespace nsEngine
             Set(ByVal Value As Boolean)
                 Dim tmpNow As Double
                 ' Only a change from disabled to enabled stamps _EnabledTime, so uptime counts
-                ' from that moment. Every other assignment clears both the flag and the time.
+                ' from that moment. Setting False clears both the flag and the time; setting True
+                ' again leaves both as they are.
                 If (Value) And (Not (Me.Enable)) Then
                     _IsEnabled = True
                     tmpNow = UnixTimeStamp()
                     _EnabledTime = tmpNow
-                Else
+                ElseIf Not Value Then
                     _IsEnabled = False
                     _EnabledTime = 0
                 End If
