@@ -302,10 +302,16 @@ Public Class DispatcherTests
         r.interface(2).Initialize()
         r.number_of_interfaces = 2
         r.SetCurrentInterfaceNumber(2)
-        Run(r, "frame-relay map ip 10.0.0.2 102 broadcast")
-        Run(r, "frame-relay map ip 10.0.0.2 102 broadcast")
-        Assert.Equal("", r.show_output)
-        Assert.Equal(1S, r.interface(2).framerelay_map_num_of)
+        Dim demo As Boolean = DemoMode
+        Try
+            DemoMode = False
+            Run(r, "frame-relay map ip 10.0.0.2 102 broadcast")
+            Run(r, "frame-relay map ip 10.0.0.2 102 broadcast")
+            Assert.Equal("", r.show_output)
+            Assert.Equal(1S, r.interface(2).framerelay_map_num_of)
+        Finally
+            DemoMode = demo
+        End Try
     End Sub
 
     <Fact>
