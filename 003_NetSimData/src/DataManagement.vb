@@ -1182,12 +1182,10 @@ Public Class DataManagement
                 End Using
                 lReader.Close()
             End Using
-            ' The result of CopyLabFromDto is not checked. True here means only that the file
-            ' deserialised to a non-null DTO, and a partial copy may already be applied to
-            ' pLab.
+            ' False from CopyLabFromDto means the copy stopped partway, and the partial copy
+            ' already applied to pLab stays in the context.
             If lLabDto IsNot Nothing Then
-                CopyLabFromDto(pLab, lLabDto)
-                Return True
+                Return CopyLabFromDto(pLab, lLabDto)
             End If
         Catch ex As Exception
             ' Any read, parse or copy exception becomes False. Changes already made to pLab
@@ -1236,8 +1234,7 @@ Public Class DataManagement
                 lReader.Close()
             End Using
             If lLabPackDto IsNot Nothing Then
-                CopyLabPackFromDto(pLabPack, lLabPackDto)
-                Return True
+                Return CopyLabPackFromDto(pLabPack, lLabPackDto)
             End If
         Catch ex As Exception
             Return False
@@ -1432,7 +1429,7 @@ Public Class DataManagement
                 ' The new lab's ordinal is the section's current link count, so imported labs
                 ' keep the order they have in the XML.
                 lLab = GetNewLabForSectionEntity(pSection.Entity)
-                CopyLabFromDto(lLab, lLabDto)
+                If Not CopyLabFromDto(lLab, lLabDto) Then Return False
                 pSection.Labs.Add(lLab)
             Next
 
@@ -1478,7 +1475,7 @@ Public Class DataManagement
                 ' created earlier in this loop only shift these values if they are already in
                 ' pLabPack.Entity.Sections.
                 lSection = GetNewSectionForLabPackEntity(pLabPack.Entity)
-                CopySectionFromDto(lSection, lSectionDto)
+                If Not CopySectionFromDto(lSection, lSectionDto) Then Return False
                 pLabPack.Sections.Add(lSection)
             Next
             Return True

@@ -122,6 +122,21 @@ Public Class LabDataTests
     End Sub
 
     <Fact>
+    Public Sub LabXml_ImportOfALabWithoutTopology_ReturnsFalse()
+        Using db As New LabDatabase
+            Dim ids = db.AddProduct(CCNA, Lab("Ccna lab 1", "Static routes", False))
+            Dim dm As New DataManagement(db.ConnectionString)
+            Dim labPath As String = Path.Combine(db.Folder, "lab.xml"), packPath As String = Path.Combine(db.Folder, "pack.xml")
+            ' The stored lab has no files, so neither export holds a topology for it.
+            Assert.True(dm.ExportLab(dm.GetLabByID(ids(0)), labPath))
+            Assert.True(dm.ExportLabPack(dm.GetProductBySku(CCNA).LabPacks(0), packPath))
+            Assert.DoesNotContain("<Topology", File.ReadAllText(labPath) & File.ReadAllText(packPath))
+            Assert.False(dm.ImportLab(dm.GetNewLabForSection(dm.GetProductBySku(CCNA).LabPacks(0).Sections(0).ID), labPath))
+            Assert.False(dm.ImportLabPack(dm.GetNewLabPackForProduct(DataManagement.GetCustomRootSku), packPath))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub UnknownLabID_GivesNothing()
         Using db As New LabDatabase
             Assert.Null(New DataManagement(db.ConnectionString).GetSimByLabID(Guid.NewGuid))
