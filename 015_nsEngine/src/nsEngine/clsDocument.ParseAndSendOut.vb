@@ -277,12 +277,12 @@ Partial Public Class clsDocument
         pPacket.ip_dest_address = BroadcastAddress
         pPacket.layer3_protocol = "IP"
         pPacket.layer4_protocol = "ISISHELLO"
-        ' One packet object is reused for every interface and passed ByRef. Fields set for one
-        ' interface, including layer2_protocol and anything the send routine changes, stay on it
-        ' for later interfaces unless they are overwritten here.
+        ' The packet is passed ByRef and the send routine changes it (Frame Relay, BRI dialing),
+        ' so each interface starts again from this clean hello (the copies share its arrays).
+        Dim hello_template As packet_type = pPacket
         For int_num = 1 To (Router.number_of_interfaces + Router.number_of_Created_Interfaces)
             If Router.Interface(int_num).isis_enabled = True Then
-
+                pPacket = hello_template
                 pPacket.ip_source_address = Trim(Router.Interface(int_num).ip_Address)
                 pPacket.source_interface = Router.Interface(int_num).interface_name_pretty
                 pPacket.Isis_level = Router.Interface(int_num).Isis_level
