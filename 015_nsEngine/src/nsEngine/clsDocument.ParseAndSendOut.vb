@@ -435,18 +435,19 @@ HandleErr:
     End Sub
     Public Function Standard_Access_List_Allows(ByRef int_num As Short, ByRef ip As String, ByRef acl_num As String) As Boolean
 
-        Dim acl_position As Integer
+        Dim acl_position As Integer = -1
         Dim i As Integer
         Dim comp As Boolean
         Dim I2 As Integer
         Standard_Access_List_Allows = True
-        ' The last list with a matching name is used. With no match acl_position stays 0 and the
-        ' first list is checked.
+        ' The last list with a matching name is used. With no match there is no such access list,
+        ' and the address is allowed.
         For I2 = 0 To Router.access_lists.Count - 1
             If Router.access_lists(I2).AclName = acl_num Then
                 acl_position = I2
             End If
         Next
+        If acl_position = -1 Then Exit Function
 
         If Router.access_lists(acl_position).AclRemark = "STANDARD" Then
             ' The first entry that covers the address decides, whether it permits or denies.
