@@ -166,7 +166,7 @@ Partial Public Class clsDocument
                 x = Router.ip_routes(0).outgoing_interface_number
                 Dim sDialerPool As String = Trim(Router.Interface(int_num).ISDN.dialer_pool)
                 For i = 1 To Router.number_of_interfaces
-                    If Router.Interface(i).ISDN.dialer_pool = sDialerPool Then
+                    If sDialerPool <> "" And Router.Interface(i).ISDN.dialer_pool = sDialerPool Then
                         an_intf_is_up = True
                         x = int_num
                         int_num = i
