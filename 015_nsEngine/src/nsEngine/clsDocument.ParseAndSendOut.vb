@@ -65,12 +65,13 @@ Partial Public Class clsDocument
         ' full_cmd holds the text after space collapsing and trimming.
         curr.full_cmd = Text1
 
-        ' In router mode 4 an access-list number is swapped for its range token so the parser
-        ' matches the grammar. The real number is kept in PendingArgument and put back after
-        ' parsing.
+        ' In router mode 4 an access-list number below 200 is swapped for its range token so the
+        ' parser matches the grammar. The real number is kept in PendingArgument and put back after
+        ' parsing. A second word that is no whole number in the Short range goes to the parser as
+        ' typed.
         If Router.Device_Type = "router" And Router.mode = GlobMode Then
             If LCase(Left(curr.cmds(1), 2)) = "ac" Then
-                If curr.cmds(2) <> "" Then
+                If curr.cmds(2) <> "" And Short.TryParse(curr.cmds(2), Nothing) Then
                     Start_Pos = InStr(1, Text1, curr.cmds(2))
                     End_Pos = InStr(Start_Pos, Text1, " ")
                     If End_Pos = 0 Then End_Pos = Len(Text1)
